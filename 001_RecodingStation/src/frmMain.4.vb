@@ -1,0 +1,690 @@
+Imports RenleTro.CabineTRACK.CALVENEX
+Imports RenleTro
+Imports RenleTro.Logger
+Imports RenleTro.Windows.Forms
+Imports RenleTro.RFID.ThingMagic
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+#Region " Form Events "
+
+
+    Protected Overrides Sub OnLoad(e As System.EventArgs)
+        MyBase.OnLoad(e)
+
+
+        tsslVersion.Text = String.Format("v{0}", My.Application.Info.Version.ToString)
+
+        pnlLogIn.BringToFront()
+
+
+        RestoreWindowState()
+
+        'Setup the application logger
+        AppLogger.Clear()
+        chkFIUnRecode.Visible = False
+        If App.Configuration.VerboseLoggingEnabled Then
+            AppLogger.Add(New FileLogger(LogLevel.Debug))
+        Else
+            AppLogger.Add(New FileLogger(LogLevel.Information))
+        End If
+
+        AppLogger.LogMsgUncond(LogLevel.Debug, "{0} v{1} has started", New Object() {My.Application.Info.Title, My.Application.Info.Version.ToString})
+        AppLogger.LogMsgUncond(LogLevel.Debug, "Logging Level: {0}", New Object() {If(App.Configuration.VerboseLoggingEnabled = True, "Verbose", "Normal")})
+
+        ' Shows the disabled notice whenever the configuration is in the duplicate-tag disable
+        ' state.
+        lblTagInitDisabled.Visible = App.Configuration.InDuplicateTagDisableState
+
+        'Build the Validators
+        'Tag Initialization Tab
+        _initValidator = New FormValidator
+        AddHandler _initValidator.ControlValidated, AddressOf initValidator_ControlValidated
+        _initValidator.AddCustom(Me.txtItemNumber, Nothing, AddressOf ValidateItemNum, True)
+        _initValidator.AddCustomRegEx(Me.txtComment, Nothing, "[a-zA-Z0-9_-]*[\s]*\S+[a-zA-Z0-9_-]+", False)
+        _initValidator.AddInteger(Me.txtQuantity, 0, 1, 9999, False, False)
+        'Recode Tag Tab
+        _recodeValidator = New FormValidator
+        AddHandler _recodeValidator.ControlValidated, AddressOf mRecodeValidator_ControlValidated
+
+        _recodeValidator.AddCustom(Me.txtRecodeCurrentItemNumber, Nothing, AddressOf ValidateRecodeFromItemNum, True)
+        _recodeValidator.AddCustom(Me.txtRecodeNewItemNumber, Nothing, AddressOf ValidateRecodeItemNum, True)
+        _recodeValidator.AddInteger(Me.txtRecodeQty, 0, 1, 9999, False, False)
+        'Paint Recode Tab
+        _paintRecodeValidator = New FormValidator
+        AddHandler _paintRecodeValidator.ControlValidated, AddressOf _paintRecodeValidator_Control_Validated
+
+        _paintRecodeValidator.AddNotBlank(Me.cmbPaintColorCode, Nothing)
+        _paintRecodeValidator.AddInteger(Me.txtPaintQty, 0, 1, 9999, False, False)
+
+        'Repair Recode Tab
+        _repairRecodeValidator = New FormValidator
+        AddHandler _repairRecodeValidator.ControlValidated, AddressOf _repairRecodeValidator_Control_Validated
+
+        _killValidator = New FormValidator
+        AddHandler _killValidator.ControlValidated, AddressOf _killValidator_ControlValidated
+        'Rewrite Validation tab Construction
+        _rewriteValidator = New FormValidator
+
+        AddHandler _rewriteValidator.ControlValidated, AddressOf _rewriteValidator_ControlValidated
+        _rewriteValidator.AddCustomRegEx(Me.txtBayNumber, Nothing, "[0-9]", False)
+
+
+        _rewriteRecodeValidator = New FormValidator
+        AddHandler _rewriteRecodeValidator.ControlValidated, AddressOf _rewriteRecodeValidator_Control_Validated
+        _rewriteRecodeValidator.AddCustom(Me.txtRWCurrentItemNumber, Nothing, AddressOf ValidateRewriteFromItemNum, True)
+        _rewriteRecodeValidator.AddCustom(Me.txtRWItemNumber, Nothing, AddressOf ValidateRewriteItemNum, True)
+        _rewriteRecodeValidator.AddInteger(Me.txtRWQuantity, 1, 1, 9999, False, False)
+
+        ' InitializeReasonCodeUI adds rules to all five validators, so it has to run after every
+        ' one of them is constructed above.
+        InitializeReasonCodeUI()
+
+#Region " Clear All Status Fields "
+        Me.lblUser.Text = Nothing
+
+        Me.lblNextTagIdValue.Text = Nothing
+        Me.lblCountStatus.Text = Nothing
+        Me.lblLastTagIdValue.Text = Nothing
+        Me.lblResultValue.Text = Nothing
+        Me.lblMessageValue.Text = Nothing
+
+        Me.lblInitItemNumDescription.Text = Nothing
+
+        Me.lblRecodeCountStatus.Text = Nothing
+        Me.lblRecodeMessage.Text = Nothing
+        Me.lblRecodeResult.Text = Nothing
+        Me.lblRecodeCurrentItemNumDescription.Text = Nothing
+        Me.lblRecodeNewItemNumDescription.Text = Nothing
+
+        Me.lsvRecodeRecords.Items.Clear()
+
+        Me.lblKillLastTagId.Text = Nothing
+        Me.lblKillMessage.Text = Nothing
+        Me.lblKillResult.Text = Nothing
+        Me.lblKillTagId.Text = Nothing
+
+        Me.lblPaintCountStatus.Text = Nothing
+        Me.lblPaintShiftCount.Text = Nothing
+
+        Me.lblBayResult.Text = Nothing
+#End Region
+
+        SetupRequiredFields()
+        LoadReasonCodes()
+        LoadPaintColorCodes()
+
+        'Initialize the Run Mode
+        _runMode = RunModes.Idle
+
+        'Initialize the shift manager
+        _shiftManager = New ShiftManager(App.Configuration.Shift1StartTime, App.Configuration.Shift2StartTime, App.Configuration.Shift3StartTime)
+        ' The tag manager below is built with this shift manager, so the shift manager is created
+        ' first.
+        AddHandler _shiftManager.OnShiftChange, AddressOf _shiftManager_OnShiftChange
+
+        'Initialize the Tag Manager
+        _tagManager = New TagManager(_shiftManager)
+
+        'Start the INV Color update Timer
+        InitializeInventoryColorUpdateTimer()
+        tmrInventoryColorUpdate.Interval = 1000
+
+        'Initialize the Badge Reader
+        InitializeBadgeReader()
+
+        'Initialize the Database Manager
+        _dbManager = New DBManager(Globals.GetConnectionString(App.Configuration.SQLCabineTRACKInitialCatalog))
+
+        'Initialize the Core Client Control
+        _coreClient = New CoreClientControl(App.Configuration.HostIPAdrs, App.Configuration.HostPort, Globals.GetConnectionString(App.Configuration.SQLSnapshotInitialCatalog))
+        ' Handlers are attached before Start, so events raised while the client starts up are not
+        ' lost.
+        AddHandler _coreClient.ConnectionStatusChanged, AddressOf _coreClient_ConnectionStatusChanged
+        AddHandler _coreClient.TagObservationSent, AddressOf _coreClient_TagObservationSent
+        AddHandler _coreClient.TagObservationStored, AddressOf _coreClient_TagObservationStored
+        AddHandler _coreClient.DuplicateTagProduced, AddressOf _coreClient_DuplicateTagProduced
+        _coreClient.Start()
+        ' The station reports False for all three status flags until later code changes them.
+        _coreClient.SetStationStatus(False, False, False)
+
+        'Initialize the RFID Control
+
+        _rfidControl = New M5eControl
+        AddHandler _rfidControl.ConnectionStatusChanged, AddressOf _rfidControl_ConnectionStatusChanged
+        AddHandler _rfidControl.ReaderInformationChange, AddressOf _rfidControl_ReaderInformationChange
+        AddHandler _rfidControl.StatusChange, AddressOf _rfidControl_StatusChange
+        AddHandler _rfidControl.RFIDProcessTimeout, AddressOf _rfidControl_RFIDProcessTimeout
+        AddHandler _rfidControl.RFIDTagsRead, AddressOf _rfidControl_RFIDTagsRead
+        AddHandler _rfidControl.TagWriteResponse, AddressOf _rfidControl_TagWriteResponse
+        AddHandler _rfidControl.KillTagResponse, AddressOf _rfidControl_KillTagResponse
+        AddHandler Me.dgvTags.DataError, AddressOf dgvTags_DataError
+        AddHandler _rfidControl.RecodeResponse, AddressOf _rfidControl_RecodeResponse
+        AddHandler _rfidControl.RewriteResponse, AddressOf _rfidControl_RewriteResponse
+        AddHandler _rfidControl.RFIDTagRead, AddressOf _rfidControl_RFIDTagRead
+        AddHandler _rfidControl.FinishAction, AddressOf _rfidControl_FinishAction
+
+        ' IsMatch is not anchored, so any value containing "COM" and a digit, such as "COM3", is
+        ' used as a port name. Any other value is passed to the reader as a serial number.
+        If System.Text.RegularExpressions.Regex.IsMatch(App.Configuration.RG900_SerialNumber, "COM(\d\d|\d|\d)") Then
+            _rfidControl.ComPort = App.Configuration.RG900_SerialNumber
+        Else
+            _rfidControl.SerialNumber = App.Configuration.RG900_SerialNumber
+        End If
+
+        _rfidControl.Antenna = App.Configuration.RG900_Antenna
+        _rfidControl.TxPower = App.Configuration.RG900_TxPower_dBm
+        ' The port, antenna and power must be set before Start.
+        _rfidControl.Start()
+
+        _lastPaintStartShiftDateTime = App.Configuration.LastPaintStartShiftDateTime
+        _lastPaintShiftNum = App.Configuration.LastPaintShiftNum
+        _lastPaintShiftCount = App.Configuration.LastPaintShiftCount
+
+        ' The form always opens in the recode tool.
+        InitializeToolMode(Me.btnMenuRecodeTag)
+
+    End Sub
+
+    Protected Overrides Sub OnClosing(e As System.ComponentModel.CancelEventArgs)
+        MyBase.OnClosing(e)
+
+        ''If the application is in any Run Mode then warn the user and keep them from closing the form
+        If Me._runMode <> RunModes.Idle Then
+
+            ' Only TagInitialization shows INITIALIZING; every other active mode shows READING.
+            Dim tneo As String = If(Me._runMode = RunModes.TagInitialization, "INITIALIZING", "READING")
+
+            MessageBox.Show(String.Format("TAGS ARE STILL BEING {0}!", tneo), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
+            ' Re-selects the tool for the mode that is running, so the user is returned to the
+            ' active operation.
+            Select Case Me._runMode
+                Case RunModes.TagInitialization
+                    InitializeToolMode(Me.btnMenuInitTag)
+                Case RunModes.ReadTags
+                    InitializeToolMode(Me.btnMenuReadTag)
+                Case RunModes.RecodeTags
+                    InitializeToolMode(Me.btnMenuRecodeTag)
+                Case RunModes.KillTags
+                    InitializeToolMode(Me.btnMenuKillTag)
+                Case RunModes.RepairFinishTags
+                    InitializeToolMode(Me.btnMenuRepairTag)
+                Case RunModes.PaintRecodeTag
+                    InitializeToolMode(Me.btnMenuPaintedRecode)
+                Case RunModes.Idle
+
+            End Select
+
+            'Cancel the close, setting e.Cancel to true
+            e.Cancel = True
+
+            'exit the function
+            Exit Sub
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' The core client reports the station status as False before it is shut down.
+    ''' </summary>
+    Protected Overrides Sub OnClosed(e As System.EventArgs)
+        MyBase.OnClosed(e)
+
+        'Shutdown the Badge Reader
+        ShutdownBadgeReader()
+
+        'Stop the RFID Control
+        If _rfidControl IsNot Nothing Then _rfidControl.Shutdown()
+
+        'Stop Core Client 
+        If _coreClient IsNot Nothing Then
+
+            _coreClient.SetStationStatus(False, False, False)
+
+            ' The observation handlers are detached before the shutdown wait, so no observation
+            ' events reach the form while it closes. The connection-status and duplicate-tag
+            ' handlers stay attached until the wait ends.
+            RemoveHandler _coreClient.TagObservationSent, AddressOf _coreClient_TagObservationSent
+            RemoveHandler _coreClient.TagObservationStored, AddressOf _coreClient_TagObservationStored
+            _coreClient.ShutdownWithWait(1000)
+            RemoveHandler _coreClient.ConnectionStatusChanged, AddressOf _coreClient_ConnectionStatusChanged
+            RemoveHandler _coreClient.DuplicateTagProduced, AddressOf _coreClient_DuplicateTagProduced
+        End If
+
+        ' The window state is saved only after all devices are stopped.
+        SaveWindowState()
+
+    End Sub
+
+#End Region
+
+#Region " Mode Events "
+
+    Private Sub tbcModes_Selected(sender As Object, e As TabControlEventArgs) Handles tbcModes.Selected
+        ' Selecting the initialization tab always clears its item number, description and
+        ' quantity.
+        If e.TabPage Is tbpTagInitializing Then
+            txtItemNumber.Text = Nothing
+            lblInitItemNumDescription.Text = Nothing
+            txtQuantity.Text = Nothing
+            Return
+        End If
+
+        If e.TabPage Is tbpEmployeeTag Then
+            lblEmployeeInfo.Text = String.Format("", _badgeReader.CurrentUser.BadgeNumber, _badgeReader.CurrentUser.EmployeeName)
+        End If
+    End Sub
+
+#Region " Recode Tag Tab "
+
+    Private Sub txtRecodeNewItemNumber_Leave(sender As Object, e As System.EventArgs) Handles txtRecodeNewItemNumber.Leave
+        If _recodeNewItemBase IsNot Nothing Then
+            CheckItemWarning(_recodeNewItemBase)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The button toggles the recode run. A click in any other run mode, or with the reader
+    ''' disconnected, does nothing.
+    ''' </summary>
+    Private Sub btnRecodeStartStop_Click(sender As Object, e As System.EventArgs) Handles btnRecodeStartStop.Click
+        If AllowReadWrite Then
+            Select Case _runMode
+                Case RunModes.Idle
+                    StartRecode()
+                Case RunModes.RecodeTags
+                    StopRecode(False)
+            End Select
+        End If
+    End Sub
+
+    Private Sub btnRecodeRead_Click(sender As Object, e As System.EventArgs) Handles btnRecodeRead.Click
+        If AllowReadWrite Then
+            Select Case _runMode
+                Case RunModes.Idle
+                    StartReadTagForItemNumber()
+                Case RunModes.ReadTagForItemNumber
+                    StopReadTagForItemNumber()
+            End Select
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The description is cleared first, so a failed validation leaves it blank.
+    ''' </summary>
+    Protected Function ValidateRecodeFromItemNum(Ctrl As Control) As Boolean
+        lblRecodeCurrentItemNumDescription.Text = Nothing
+
+        If String.IsNullOrEmpty(Ctrl.Text) Then
+            Return False
+        End If
+
+        Dim itemNumber As String = Ctrl.Text.Trim()
+        Dim itemBase As RFIDItemBaseRecord = Nothing
+
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+            itemNumber = itemNumber.Substring(2)
+            Ctrl.Text = itemNumber
+            DirectCast(Ctrl, TextBox).SelectionStart = Ctrl.Text.Length
+        End If
+
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+            If _coreClient.LookupItemBase(itemNumber, itemBase, False, Date.MinValue) Then
+                lblRecodeCurrentItemNumDescription.Text = itemBase.Description
+                ' The new item number's check depends on the current item number, so it is
+                ' validated again whenever the current one changes.
+                _recodeValidator.ReValidateControl(txtRecodeNewItemNumber)
+                Return True
+            Else
+                Return False
+            End If
+        Else
+            Return False
+        End If
+    End Function
+
+    Protected Function ValidateRecodeItemNum(Ctrl As Control) As Boolean
+        ' Static, so the flag lives across calls. Writing Ctrl.Text below can start this
+        ' validation again; while a validation is running, the nested call returns False at once.
+        Static isValidating As Boolean = False
+
+        lblRecodeNewItemNumDescription.Text = Nothing
+
+        If String.IsNullOrEmpty(Ctrl.Text) Then
+            Return False
+        End If
+
+        Dim result As Boolean = False
+
+        'Keep the validation from running again while it is already running
+        If isValidating Then
+            Return result
+        End If
+
+        isValidating = True
+        ' Cleared on every pass, so txtRecodeNewItemNumber_Leave raises the item warning only for
+        ' an item base found by the latest validation.
+        _recodeNewItemBase = Nothing
+
+        Dim itemNumber As String = Ctrl.Text.Trim()
+        Ctrl.Text = itemNumber
+
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+            itemNumber = itemNumber.Substring(2)
+            Ctrl.Text = itemNumber
+            DirectCast(Ctrl, TextBox).SelectionStart = Ctrl.Text.Length
+        End If
+
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+            If _coreClient.LookupItemBase(itemNumber, _recodeNewItemBase, False, Date.MinValue) Then
+                lblRecodeNewItemNumDescription.Text = _recodeNewItemBase.Description
+
+                Dim paintedItem As PaintedItemRecord = Nothing
+                ' The new item number is valid only if a painted-item record exists for this pair
+                ' of current and new item numbers.
+                If _coreClient.LookupPaintedItemRecord(txtRecodeCurrentItemNumber.Text, itemNumber, paintedItem, False, Date.MinValue) Then
+                    result = True
+                Else
+                    result = False
+                End If
+            Else
+                result = False
+            End If
+        Else
+            result = False
+        End If
+
+        isValidating = False
+        Return result
+    End Function
+
+    Protected Sub mRecodeValidator_ControlValidated(ctrl As Control, IsValid As Boolean)
+        ' Recoding can start only while the reader is connected and every recode field is valid.
+        btnRecodeStartStop.Enabled = AllowReadWrite AndAlso _recodeValidator.AllControlsAreValid()
+    End Sub
+
+#End Region
+
+#End Region
+
+#Region " Methods "
+
+    ''' <summary>
+    ''' Any running reader is shut down first, so the handlers are never attached twice. A blank
+    ''' port setting leaves the badge reader off.
+    ''' </summary>
+    Private Sub InitializeBadgeReader()
+
+        'Make sure that the badge reader is shut down
+        If _badgeReader IsNot Nothing Then
+            ShutdownBadgeReader()
+        End If
+
+        'Make sure we have a valid badge reader com port setup
+        'before trying to start it
+        If Not _
+            String.IsNullOrWhiteSpace _
+                (App.Configuration.BadgeReaderComPort) Then
+            If _
+                App.Configuration.BadgeReaderIsUSB Then
+                ' A USB reader set to "AUTO" gets only the inactivity timeout. Any other USB
+                ' setting is converted with CUInt, which throws for non-numeric text.
+                If _
+                    App.Configuration.BadgeReaderComPort =
+                        "AUTO" _
+                Then _badgeReader = _
+                        New _
+                        BadgeControl _
+                        (App.Configuration _
+                    .InactivityTimeout) _
+                Else _badgeReader = _
+                        New _
+                        BadgeControl _
+                        (CUInt _
+                    (App.Configuration _
+                         .BadgeReaderComPort),
+                         App.Configuration _
+                             .InactivityTimeout)
+            Else : _badgeReader = _
+                    New BadgeControl _
+                    (App.Configuration _
+                 .BadgeReaderComPort,
+                     App.Configuration _
+                         .InactivityTimeout)
+            End If
+
+            AddHandler _
+                _badgeReader.RxBarcode,
+                       AddressOf _
+                       badgeReader_RxBarcode
+            AddHandler _
+                _badgeReader.Inactivity,
+                       AddressOf _
+                       badgeReader_Inactivity
+            _badgeReader.Start()
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Setting the field to Nothing makes a second call a no-op, as happens when
+    ''' InitializeBadgeReader runs again or the form closes.
+    ''' </summary>
+    Private _
+        Sub ShutdownBadgeReader(
+        )
+        If _badgeReader IsNot _
+            Nothing Then
+            ' Waits up to 5000 before detaching the handlers.
+            _badgeReader.ShutdownWithWait(
+                5000)
+            RemoveHandler _
+                _badgeReader.RxBarcode,
+                          AddressOf _
+                          badgeReader_RxBarcode
+            RemoveHandler _
+                _badgeReader.Inactivity,
+                          AddressOf _
+                          badgeReader_Inactivity
+            _badgeReader = _
+                Nothing
+        End If
+    End Sub
+
+#Region " Dual Run Mode Methods "
+
+    ''' <summary>
+    ''' Reason-code controls are removed first, so calling this again never registers them twice.
+    ''' They are required only when RecodeReasonRequired is set.
+    ''' </summary>
+    Private Sub InitializeReasonCodeUI()
+
+        _initValidator.RemoveControl(Me.cbInitReasonCode)
+        _recodeValidator.RemoveControl(Me.cbRecodeReasonCode)
+        _paintRecodeValidator.RemoveControl(Me.cbPaintReasonCode)
+        _repairRecodeValidator.RemoveControl(Me.cbRepairReasonCode)
+        _killValidator.RemoveControl(Me.cbKillReasonCode)
+        If App.Configuration.RecodeReasonRequired Then
+            _initValidator.AddNotBlank(Me.cbInitReasonCode, Nothing)
+            _recodeValidator.AddNotBlank(Me.cbRecodeReasonCode, Nothing)
+            _paintRecodeValidator.AddNotBlank(Me.cbPaintReasonCode, Nothing)
+            _repairRecodeValidator.AddNotBlank(Me.cbRepairReasonCode, Nothing)
+            _killValidator.AddNotBlank(Me.cbKillReasonCode, Nothing)
+        End If
+    End Sub
+#End Region
+
+#Region " Recode Tag Methods "
+
+    ''' <summary>
+    ''' Each enabled criterion compares one item-base field to its configured value, ignoring case.
+    ''' The result is then checked against the criterion's Logic flag: True requires the values to
+    ''' be equal and False requires them to differ. For example, with only ProductGroup enabled,
+    ''' criteria "X" and Logic False, an item whose group is "Y" raises the warning.
+    ''' </summary>
+    Private Sub CheckItemWarning(itemBase As RFIDItemBaseRecord)
+        Dim isMatch As Boolean = True
+        Dim criteriaCount As Integer = 0
+
+        If App.Configuration.CW_InsertCharacteristicEnabled Then
+            criteriaCount += 1
+            If (itemBase.InsertCharacteristic.ToUpper() = App.Configuration.CW_InsertCharacteristicCriteria.ToUpper()) = App.Configuration.CW_InsertCharacteristicLogic Then
+                isMatch = isMatch And True
+            Else
+                isMatch = isMatch And False
+            End If
+        End If
+
+        If App.Configuration.CW_SubType1Enabled Then
+            criteriaCount += 1
+            If (itemBase.SubType1.ToUpper() = App.Configuration.CW_SubType1Criteria.ToUpper()) = App.Configuration.CW_SubType1Logic Then
+                isMatch = isMatch And True
+            Else
+                isMatch = isMatch And False
+            End If
+        End If
+
+        If App.Configuration.CW_SubType2Enabled Then
+            criteriaCount += 1
+            If (itemBase.SubType2.ToUpper() = App.Configuration.CW_SubType2Criteria.ToUpper()) = App.Configuration.CW_SubType2Logic Then
+                isMatch = isMatch And True
+            Else
+                isMatch = isMatch And False
+            End If
+        End If
+
+        If App.Configuration.CW_ProductGroupEnabled Then
+            criteriaCount += 1
+            If (itemBase.ProductGroup.ToUpper() = App.Configuration.CW_ProductGroupCriteria.ToUpper()) = App.Configuration.CW_ProductGroupLogic Then
+                isMatch = isMatch And True
+            Else
+                isMatch = isMatch And False
+            End If
+        End If
+
+        ' isMatch starts True, so without the count check the warning would show even when no
+        ' criterion is enabled.
+        If isMatch AndAlso criteriaCount > 0 Then
+            BigMessageBox.Show(App.Configuration.CW_WarningMessage, "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, Nothing)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Only from Idle. The current item fields are cleared so that the tag read can fill them.
+    ''' </summary>
+    Private Sub StartReadTagForItemNumber()
+        If _runMode = RunModes.Idle Then
+            txtRecodeCurrentItemNumber.Text = Nothing
+            lblRecodeCurrentItemNumDescription.Text = Nothing
+            SetRunMode(RunModes.ReadTagForItemNumber)
+            _rfidControl.ReadTag(1000)
+        End If
+    End Sub
+
+    Private Sub StopReadTagForItemNumber()
+        If _runMode = RunModes.ReadTagForItemNumber Then
+            SetRunMode(RunModes.Idle)
+        End If
+    End Sub
+
+    Private Sub StartRecode()
+        Dim processCode As Byte
+
+        If _runMode = RunModes.Idle Then
+            ' If the new item's process code lookup fails, the method returns before the run mode
+            ' changes.
+            If Not _coreClient.LookupProcessCodeFromItemBase(txtRecodeNewItemNumber.Text, processCode, False, Date.MinValue) Then
+                lblRecodeMessage.Text = ""
+                Return
+            End If
+
+            ' RecodeNextTag takes the item number and process code from the tag returned by
+            ' PeekNextTag, so both are set on the tag manager before that call.
+            _tagManager.ItemNumber = txtRecodeNewItemNumber.Text
+            _tagManager.ProcessCode = processCode
+
+            If Not Integer.TryParse(txtRecodeQty.Text.Trim(), _recodeQuantity) Then
+                lblRecodeMessage.Text = ""
+                Return
+            End If
+
+            ' A quantity below 1 returns silently, leaving the mode Idle.
+            If _recodeQuantity >= 1 Then
+                _recodeCount = 0
+
+                ' With no reason code selected, _reasonCode is Nothing.
+                If cbRecodeReasonCode.SelectedIndex > -1 Then
+                    _reasonCode = DirectCast(cbRecodeReasonCode.SelectedItem, Globals.CodeInfo).Code
+                Else
+                    _reasonCode = Nothing
+                End If
+
+                ' The config panel stays locked for the whole run and is re-enabled only in
+                ' StopRecode.
+                pnlRecodeConfig.Enabled = False
+                SetRunMode(RunModes.RecodeTags)
+                ResetCountStatus(lblRecodeCountStatus)
+                lblRecodeMessage.Text = Nothing
+                lsvRecodeRecords.Items.Clear()
+
+                RecodeNextTag(txtRecodeCurrentItemNumber.Text, _tagManager.PeekNextTag())
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Acts only during RecodeTags. It waits up to 1500 for the write to stop before returning to
+    ''' Idle.
+    ''' </summary>
+    Private Sub StopRecode(clearFields As Boolean)
+        If _runMode = RunModes.RecodeTags Then
+            pnlRecodeConfig.Enabled = True
+            _rfidControl.StopWriteTagWithWait(1500)
+            SetRunMode(RunModes.Idle)
+
+            If clearFields Then
+                txtRecodeCurrentItemNumber.Text = Nothing
+                lblRecodeCurrentItemNumDescription.Text = Nothing
+                txtRecodeNewItemNumber.Text = Nothing
+                lblRecodeNewItemNumDescription.Text = Nothing
+                txtRecodeQty.Text = ""
+            End If
+
+            txtRecodeCurrentItemNumber.Focus()
+        End If
+    End Sub
+
+    Private Sub RecodeNextTag(currentItemNumber As String, tag As IAWCTag)
+        SetWriteInProgress(True)
+        ' The tag being written is kept in _currentTag before the recode starts.
+        _currentTag = tag
+        _rfidControl.StartRecodeTag(currentItemNumber, tag.ItemNumber, tag.ProcCode, _recodeQuantity)
+    End Sub
+
+#End Region
+
+#Region " Dual Run Mode Properties"
+
+    ''' <summary>
+    ''' False whenever the RFID control has not been created.
+    ''' </summary>
+    Private _
+         ReadOnly _
+        Property _
+        AllowReadWrite(
+        ) As _
+        Boolean
+        Get
+            Return _
+                If(_rfidControl Is Nothing, False, _rfidControl.IsConnected)
+        End Get
+    End Property
+
+
+#End Region
+
+#End Region
+End Class
