@@ -1,0 +1,3 @@
+' Stand-in for the FTDI USB serial driver library (see README).
+Namespace Placeholder
+End Namespace
