@@ -67,7 +67,7 @@ Public Class DBManager
 
         ' The query runs on its own connection to the configured catalog, which this Using
         ' closes. The base connection only gates entry.
-        Using mCabineTRACKSQLConn As New SqlConnection(Globals.GetConnectionString(App.Configuration.SQLCabineTRACKInitialCatalog))
+        Using mCabineTRACKSQLConn As New SqlConnection(Globals.GetSQLConnectionString(App.Configuration.SQLCabineTRACKInitialCatalog))
             If TestSqlClientConnection(mCabineTRACKSQLConn) Then
 
                 Try

@@ -29,7 +29,12 @@ Partial Public Class frmMain
         RewriteTags
         ReadTagForRewrite
     End Enum
-    Dim M3T2Imm8F7 As RenleTro.Windows.Forms.FormValidator
+    Private Property M3T2Imm8F7 As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator6
+        Get
+            Return m_formValidator6 : End Get
+        Set(value As RenleTro.Windows.Forms.FormValidator)
+            m_formValidator6 = value : End Set
+    End Property
     Dim gNYWMwahKw As System.Windows.Forms.Button
 #End Region
 
@@ -49,7 +54,7 @@ Partial Public Class frmMain
             If btnEnableMultiKill.BackColor = Color.LightGreen Then
                 btnKillTag.Enabled = False
             End If
-            FiXjfSfLrc(False, True)
+            SetMultiKillMode(False, True)
         End If
 
         If Not selectedButton Is Nothing Then
@@ -67,15 +72,15 @@ Partial Public Class frmMain
                     Case "PaintRecode"
                         itwM7hQGBQ(cbPaintReasonCode, "PaintRecode")
                         tbcModes.SelectedIndex = 5
-                        d2pjub1n1v()
-                        jCBMLn76AX(False)
+                        GetColorCodesFromMasterTable()
+                        LogPaintTag(False)
                     Case "Kill"
                         itwM7hQGBQ(cbKillReasonCode, "Kill")
 
                         ' Kill is gated on the second installed resource code. On refusal the
                         ' previous mode is only repainted, because the recursive call sees the
                         ' same button and skips its Select Case.
-                        If Not vy1MKQBx21(App.Configuration.InstalledResourceCode2) Then
+                        If Not CheckPassword(App.Configuration.InstalledResourceCode2) Then
                             ' Falling back to Recode keeps the refused Kill button from staying
                             ' highlighted as the current mode.
                             If CStr(gNYWMwahKw.Tag) = "Kill" Then gNYWMwahKw = btnMenuRecodeTag
@@ -93,7 +98,7 @@ Partial Public Class frmMain
                         itwM7hQGBQ(cbRepairReasonCode, "RepairTag")
                         tbcModes.SelectedIndex = 3
                     Case "RewriteTag"
-                        If Not vy1MKQBx21(App.Configuration.InstalledResourceCode2) Then
+                        If Not CheckPassword(App.Configuration.InstalledResourceCode2) Then
                             If CStr(gNYWMwahKw.Tag) = "RewriteTag" Then gNYWMwahKw = btnMenuRecodeTag
                             SetRunMode(gNYWMwahKw)
                             Exit Sub
@@ -104,7 +109,7 @@ Partial Public Class frmMain
                         If App.Configuration.InDuplicateTagDisableState Then
                             ' Clearing the duplicate-disable state needs the first resource code,
                             ' and the cleared flag is written back to the configuration.
-                            If vy1MKQBx21(App.Configuration.InstalledResourceCode) Then
+                            If CheckPassword(App.Configuration.InstalledResourceCode) Then
                                 App.Configuration.InDuplicateTagDisableState = False
                                 App.Configuration.Write()
                                 lblTagInitDisabled.Visible = App.Configuration.InDuplicateTagDisableState
@@ -149,7 +154,7 @@ Partial Public Class frmMain
 
     Private Sub UpdateBayWriteTagButton(ByVal ctrl As System.Windows.Forms.Control, ByVal valid As Boolean)
         ' The result is recomputed from the whole form, so ctrl and valid do not affect it.
-        btnBayWriteTag.Enabled = rF0MJnxb03() AndAlso M3T2Imm8F7.AllControlsAreValid()
+        btnBayWriteTag.Enabled = AllowReadWrite() AndAlso M3T2Imm8F7.AllControlsAreValid()
     End Sub
 
     Private Sub llbHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles llbHelp.Click
@@ -177,5 +182,20 @@ Public Class CALVENEXBay
     Public Bay As Byte
     Public Shelf As Byte
     Public Slot As UInt16
+
+    ''' <summary>
+    ''' Reads a bay number typed as the pattern allows: warehouse (1 character), aisle (2), bay (2
+    ''' digits), then in the long form shelf (2 digits) and slot (3 digits).
+    ''' </summary>
+    Public Sub New(ByVal bayNumber As String)
+        If Not System.Text.RegularExpressions.Regex.IsMatch(bayNumber, CALVENEXBayTagPattern) Then Throw New ArgumentException("Not a bay number: " & bayNumber)
+        Warehouse = bayNumber.Substring(0, 1)
+        Aisle = bayNumber.Substring(1, 2)
+        Bay = CByte(bayNumber.Substring(3, 2))
+        If bayNumber.Length = 10 Then
+            Shelf = CByte(bayNumber.Substring(5, 2))
+            Slot = CUShort(bayNumber.Substring(7, 3))
+        End If
+    End Sub
 
 End Class

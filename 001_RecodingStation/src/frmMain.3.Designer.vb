@@ -32,6 +32,7 @@ Partial Class frmMain
     Friend WithEvents LogInToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem1 As ToolStripSeparator
     Friend WithEvents mnuExit As ToolStripMenuItem
+    Friend WithEvents mnuInstalledResource As ToolStripMenuItem
     Friend WithEvents tbpPaintedRecode As TabPage
     Friend WithEvents lblFIColor As Label
     Friend WithEvents btnFIStopProduction As Button

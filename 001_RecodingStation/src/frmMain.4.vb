@@ -40,7 +40,7 @@ Partial Public Class frmMain
         'Build the Validators
         'Tag Initialization Tab
         _initValidator = New FormValidator
-        AddHandler _initValidator.ControlValidated, AddressOf initValidator_ControlValidated
+        AddHandler _initValidator.ControlValidated, AddressOf InitFields_OnControlValidating
         _initValidator.AddCustom(Me.txtItemNumber, Nothing, AddressOf ValidateItemNum, True)
         _initValidator.AddCustomRegEx(Me.txtComment, Nothing, "[a-zA-Z0-9_-]*[\s]*\S+[a-zA-Z0-9_-]+", False)
         _initValidator.AddInteger(Me.txtQuantity, 0, 1, 9999, False, False)
@@ -53,26 +53,26 @@ Partial Public Class frmMain
         _recodeValidator.AddInteger(Me.txtRecodeQty, 0, 1, 9999, False, False)
         'Paint Recode Tab
         _paintRecodeValidator = New FormValidator
-        AddHandler _paintRecodeValidator.ControlValidated, AddressOf _paintRecodeValidator_Control_Validated
+        AddHandler _paintRecodeValidator.ControlValidated, AddressOf UpdateStartProductionEnabled
 
         _paintRecodeValidator.AddNotBlank(Me.cmbPaintColorCode, Nothing)
         _paintRecodeValidator.AddInteger(Me.txtPaintQty, 0, 1, 9999, False, False)
 
         'Repair Recode Tab
         _repairRecodeValidator = New FormValidator
-        AddHandler _repairRecodeValidator.ControlValidated, AddressOf _repairRecodeValidator_Control_Validated
+        AddHandler _repairRecodeValidator.ControlValidated, AddressOf RFTestValidator_ControlValidatedChanged
 
         _killValidator = New FormValidator
-        AddHandler _killValidator.ControlValidated, AddressOf _killValidator_ControlValidated
+        AddHandler _killValidator.ControlValidated, AddressOf KillValidator_ControlValidatedChanged
         'Rewrite Validation tab Construction
         _rewriteValidator = New FormValidator
 
-        AddHandler _rewriteValidator.ControlValidated, AddressOf _rewriteValidator_ControlValidated
+        AddHandler _rewriteValidator.ControlValidated, AddressOf UpdateBayWriteTagButton
         _rewriteValidator.AddCustomRegEx(Me.txtBayNumber, Nothing, "[0-9]", False)
 
 
         _rewriteRecodeValidator = New FormValidator
-        AddHandler _rewriteRecodeValidator.ControlValidated, AddressOf _rewriteRecodeValidator_Control_Validated
+        AddHandler _rewriteRecodeValidator.ControlValidated, AddressOf RewriteTagValidator_OnControlValidating
         _rewriteRecodeValidator.AddCustom(Me.txtRWCurrentItemNumber, Nothing, AddressOf ValidateRewriteFromItemNum, True)
         _rewriteRecodeValidator.AddCustom(Me.txtRWItemNumber, Nothing, AddressOf ValidateRewriteItemNum, True)
         _rewriteRecodeValidator.AddInteger(Me.txtRWQuantity, 1, 1, 9999, False, False)
@@ -111,9 +111,9 @@ Partial Public Class frmMain
         Me.lblBayResult.Text = Nothing
 #End Region
 
-        SetupRequiredFields()
-        LoadReasonCodes()
-        LoadPaintColorCodes()
+        InitializeReasonCodeUI()
+        PopulateRecodeReasonCodes(cbRecodeReasonCode, "Recode")
+        GetColorCodesFromMasterTable()
 
         'Initialize the Run Mode
         _runMode = RunModes.Idle
@@ -122,29 +122,29 @@ Partial Public Class frmMain
         _shiftManager = New ShiftManager(App.Configuration.Shift1StartTime, App.Configuration.Shift2StartTime, App.Configuration.Shift3StartTime)
         ' The tag manager below is built with this shift manager, so the shift manager is created
         ' first.
-        AddHandler _shiftManager.OnShiftChange, AddressOf _shiftManager_OnShiftChange
+        AddHandler _shiftManager.OnShiftChange, AddressOf HandleShiftChangeEvent
 
         'Initialize the Tag Manager
         _tagManager = New TagManager(_shiftManager)
 
         'Start the INV Color update Timer
-        InitializeInventoryColorUpdateTimer()
+        tmrInventoryColorUpdate.Enabled = False
         tmrInventoryColorUpdate.Interval = 1000
 
         'Initialize the Badge Reader
         InitializeBadgeReader()
 
         'Initialize the Database Manager
-        _dbManager = New DBManager(Globals.GetConnectionString(App.Configuration.SQLCabineTRACKInitialCatalog))
+        _dbManager = New DBManager(Globals.GetSQLConnectionString(App.Configuration.SQLCabineTRACKInitialCatalog))
 
         'Initialize the Core Client Control
-        _coreClient = New CoreClientControl(App.Configuration.HostIPAdrs, App.Configuration.HostPort, Globals.GetConnectionString(App.Configuration.SQLSnapshotInitialCatalog))
+        _coreClient = New CoreClientControl(App.Configuration.HostIPAdrs, App.Configuration.HostPort, Globals.GetSQLConnectionString(App.Configuration.SQLSnapshotInitialCatalog))
         ' Handlers are attached before Start, so events raised while the client starts up are not
         ' lost.
-        AddHandler _coreClient.ConnectionStatusChanged, AddressOf _coreClient_ConnectionStatusChanged
-        AddHandler _coreClient.TagObservationSent, AddressOf _coreClient_TagObservationSent
-        AddHandler _coreClient.TagObservationStored, AddressOf _coreClient_TagObservationStored
-        AddHandler _coreClient.DuplicateTagProduced, AddressOf _coreClient_DuplicateTagProduced
+        AddHandler _coreClient.ConnectionStatusChanged, AddressOf HandleConnectionStatusChanged
+        AddHandler _coreClient.TagObservationSent, AddressOf client_TagObservationSent
+        AddHandler _coreClient.TagObservationStored, AddressOf client_TagObservationStored
+        AddHandler _coreClient.DuplicateTagProduced, AddressOf HandleDuplicateTagProduced
         _coreClient.Start()
         ' The station reports False for all three status flags until later code changes them.
         _coreClient.SetStationStatus(False, False, False)
@@ -152,18 +152,18 @@ Partial Public Class frmMain
         'Initialize the RFID Control
 
         _rfidControl = New M5eControl
-        AddHandler _rfidControl.ConnectionStatusChanged, AddressOf _rfidControl_ConnectionStatusChanged
-        AddHandler _rfidControl.ReaderInformationChange, AddressOf _rfidControl_ReaderInformationChange
-        AddHandler _rfidControl.StatusChange, AddressOf _rfidControl_StatusChange
-        AddHandler _rfidControl.RFIDProcessTimeout, AddressOf _rfidControl_RFIDProcessTimeout
-        AddHandler _rfidControl.RFIDTagsRead, AddressOf _rfidControl_RFIDTagsRead
-        AddHandler _rfidControl.TagWriteResponse, AddressOf _rfidControl_TagWriteResponse
-        AddHandler _rfidControl.KillTagResponse, AddressOf _rfidControl_KillTagResponse
+        AddHandler _rfidControl.ConnectionStatusChanged, AddressOf M5ETagReader_ConnectionStatusChanged
+        AddHandler _rfidControl.ReaderInformationChange, AddressOf M5ETagReader_ReaderInformationChange
+        AddHandler _rfidControl.StatusChange, AddressOf M5ETagReader_CtrlStateChanged
+        AddHandler _rfidControl.RFIDProcessTimeout, AddressOf M5ETagReader_RFIDProcessTimeout
+        AddHandler _rfidControl.RFIDTagsRead, AddressOf M5ETagReader_RFIDTagsRead
+        AddHandler _rfidControl.TagWriteResponse, AddressOf M5ETagReader_TagWriteResponse
+        AddHandler _rfidControl.KillTagResponse, AddressOf M5ETagReader_KillTagResponse
         AddHandler Me.dgvTags.DataError, AddressOf dgvTags_DataError
-        AddHandler _rfidControl.RecodeResponse, AddressOf _rfidControl_RecodeResponse
-        AddHandler _rfidControl.RewriteResponse, AddressOf _rfidControl_RewriteResponse
-        AddHandler _rfidControl.RFIDTagRead, AddressOf _rfidControl_RFIDTagRead
-        AddHandler _rfidControl.FinishAction, AddressOf _rfidControl_FinishAction
+        AddHandler _rfidControl.RecodeResponse, AddressOf M5ETagReader_RecodeResponse
+        AddHandler _rfidControl.RewriteResponse, AddressOf M5ETagReader_RewriteResponse
+        AddHandler _rfidControl.RFIDTagRead, AddressOf M5ETagReader_RFIDTagRead
+        AddHandler _rfidControl.FinishAction, AddressOf M5ETagReader_FinishActivity
 
         ' IsMatch is not anchored, so any value containing "COM" and a digit, such as "COM3", is
         ' used as a port name. Any other value is passed to the reader as a serial number.
@@ -178,9 +178,9 @@ Partial Public Class frmMain
         ' The port, antenna and power must be set before Start.
         _rfidControl.Start()
 
-        _lastPaintStartShiftDateTime = App.Configuration.LastPaintStartShiftDateTime
-        _lastPaintShiftNum = App.Configuration.LastPaintShiftNum
-        _lastPaintShiftCount = App.Configuration.LastPaintShiftCount
+        dtPaintDate = App.Configuration.LastPaintStartShiftDateTime
+        shiftDate = App.Configuration.LastPaintShiftNum
+        shiftPaintCount = App.Configuration.LastPaintShiftCount
 
         ' The form always opens in the recode tool.
         InitializeToolMode(Me.btnMenuRecodeTag)
@@ -246,11 +246,11 @@ Partial Public Class frmMain
             ' The observation handlers are detached before the shutdown wait, so no observation
             ' events reach the form while it closes. The connection-status and duplicate-tag
             ' handlers stay attached until the wait ends.
-            RemoveHandler _coreClient.TagObservationSent, AddressOf _coreClient_TagObservationSent
-            RemoveHandler _coreClient.TagObservationStored, AddressOf _coreClient_TagObservationStored
+            RemoveHandler _coreClient.TagObservationSent, AddressOf client_TagObservationSent
+            RemoveHandler _coreClient.TagObservationStored, AddressOf client_TagObservationStored
             _coreClient.ShutdownWithWait(1000)
-            RemoveHandler _coreClient.ConnectionStatusChanged, AddressOf _coreClient_ConnectionStatusChanged
-            RemoveHandler _coreClient.DuplicateTagProduced, AddressOf _coreClient_DuplicateTagProduced
+            RemoveHandler _coreClient.ConnectionStatusChanged, AddressOf HandleConnectionStatusChanged
+            RemoveHandler _coreClient.DuplicateTagProduced, AddressOf HandleDuplicateTagProduced
         End If
 
         ' The window state is saved only after all devices are stopped.
@@ -458,11 +458,11 @@ Partial Public Class frmMain
             AddHandler _
                 _badgeReader.RxBarcode,
                        AddressOf _
-                       badgeReader_RxBarcode
+                       m_badgecontrol_RxBarcode_ScannedCode
             AddHandler _
                 _badgeReader.Inactivity,
                        AddressOf _
-                       badgeReader_Inactivity
+                       HandleCodeChange
             _badgeReader.Start()
 
         End If
@@ -484,11 +484,11 @@ Partial Public Class frmMain
             RemoveHandler _
                 _badgeReader.RxBarcode,
                           AddressOf _
-                          badgeReader_RxBarcode
+                          m_badgecontrol_RxBarcode_ScannedCode
             RemoveHandler _
                 _badgeReader.Inactivity,
                           AddressOf _
-                          badgeReader_Inactivity
+                          HandleCodeChange
             _badgeReader = _
                 Nothing
         End If
@@ -585,7 +585,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub StopReadTagForItemNumber()
-        If _runMode = RunModes.ReadTagForItemNumber Then
+        If _runMode = RunModes.ReadTagForItemNumber OrElse _runMode = RunModes.ReadTagForRewrite Then
             SetRunMode(RunModes.Idle)
         End If
     End Sub
@@ -626,7 +626,7 @@ Partial Public Class frmMain
                 ' StopRecode.
                 pnlRecodeConfig.Enabled = False
                 SetRunMode(RunModes.RecodeTags)
-                ResetCountStatus(lblRecodeCountStatus)
+                UpdateCountStatusLbl(lblRecodeCountStatus)
                 lblRecodeMessage.Text = Nothing
                 lsvRecodeRecords.Items.Clear()
 
@@ -658,7 +658,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub RecodeNextTag(currentItemNumber As String, tag As IAWCTag)
-        SetWriteInProgress(True)
+        SetEnableWriteTag(True)
         ' The tag being written is kept in _currentTag before the recode starts.
         _currentTag = tag
         _rfidControl.StartRecodeTag(currentItemNumber, tag.ItemNumber, tag.ProcCode, _recodeQuantity)

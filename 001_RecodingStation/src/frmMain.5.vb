@@ -12,21 +12,56 @@ Partial Public Class frmMain
 #Region "Form Data"
 
     ' Run Mode
-    Private ddTWLgE2hd As RunModes
+    Private Property ddTWLgE2hd As RunModes ' another name of m_runMode
+        Get
+            Return m_runMode : End Get
+        Set(value As RunModes)
+            m_runMode = value : End Set
+    End Property
 
     ' Form Validators
-    Private OiP25K86rT As FormValidator
-    Private fuh2xFPhrP As FormValidator
+    Private Property OiP25K86rT As FormValidator ' another name of m_formValidator1
+        Get
+            Return m_formValidator1 : End Get
+        Set(value As FormValidator)
+            m_formValidator1 = value : End Set
+    End Property
+    Private Property fuh2xFPhrP As FormValidator ' another name of m_formValidator7
+        Get
+            Return m_formValidator7 : End Get
+        Set(value As FormValidator)
+            m_formValidator7 = value : End Set
+    End Property
 
     ' RFID Controls
-    Private oQT2kJBYKP As M5eControl
-    Private Ni02nZXkE8 As CoreClientControl
+    Private Property oQT2kJBYKP As M5eControl ' another name of m5eNetwork
+        Get
+            Return m5eNetwork : End Get
+        Set(value As M5eControl)
+            m5eNetwork = value : End Set
+    End Property
+    Private Property Ni02nZXkE8 As CoreClientControl ' another name of m_calvenexClient
+        Get
+            Return m_calvenexClient : End Get
+        Set(value As CoreClientControl)
+            m_calvenexClient = value : End Set
+    End Property
 
     ' Log On
-    Private vgZWXlJyLy As StationLogOnReply
+    Private Property vgZWXlJyLy As StationLogOnReply ' another name of m_stationAccess
+        Get
+            Return m_stationAccess : End Get
+        Set(value As StationLogOnReply)
+            m_stationAccess = value : End Set
+    End Property
 
     ' Config
-    Private UtrWjZM3Zr As Boolean
+    Private Property UtrWjZM3Zr As Boolean ' another name of _EnableWriteTag
+        Get
+            Return _EnableWriteTag : End Get
+        Set(value As Boolean)
+            _EnableWriteTag = value : End Set
+    End Property
 
     ' Counters
     Private DPSW2eUcRf As Integer
@@ -42,8 +77,18 @@ Partial Public Class frmMain
 
 
     ' Tag Management
-    Private NpkWYsmqdT As IAWCTag
-    Private l1hWlQubRL As TagManager
+    Private Property NpkWYsmqdT As IAWCTag ' another name of m_currentTag
+        Get
+            Return m_currentTag : End Get
+        Set(value As IAWCTag)
+            m_currentTag = value : End Set
+    End Property
+    Private Property l1hWlQubRL As TagManager ' another name of m_tagManager
+        Get
+            Return m_tagManager : End Get
+        Set(value As TagManager)
+            m_tagManager = value : End Set
+    End Property
 
 
 #End Region
@@ -90,7 +135,7 @@ Partial Public Class frmMain
 
             ' Check for completion
             If DPSW2eUcRf > 0 And zJKWWsKxus >= DPSW2eUcRf Then
-                StopRecoding(True)
+                StopRecode(True)
             End If
 
         End If
@@ -155,13 +200,13 @@ Partial Public Class frmMain
 
         ' Check for completion
         If DPSW2eUcRf > 0 And zJKWWsKxus >= DPSW2eUcRf Then
-            StopRecoding(True)
+            StopRecode(True)
         End If
     End Sub
 
 
     Private Sub RefreshReadMode(ByVal Tags As List(Of RenleTro.RFID.ThingMagic.C1G2.RFIDTag))
-        SetReadMode()
+        StopReadTagForItemNumber()
         ' More than one tag in the field shows the multi-tag message instead of an item number.
         If Tags.Count > 1 Then
             txtRecodeCurrentItemNumber.Text = MULTI_TAG_MESSAGE
@@ -186,7 +231,7 @@ Partial Public Class frmMain
     Private Sub txtItemNumber_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles txtItemNumber.Leave
         If V2RWDZl1IN IsNot Nothing Then
             ' now look up the reason code for the item number record
-            LookupInitReasonCode(V2RWDZl1IN)
+            CheckItemWarning(V2RWDZl1IN)
         End If
     End Sub
 
@@ -448,12 +493,6 @@ Partial Public Class frmMain
 
         SetRunMode(RunModes.ReadTagForRewrite)
         oQT2kJBYKP.ReadTag(1000)
-    End Sub
-
-    Private Sub StopReadTagForItemNumber()
-        If ddTWLgE2hd = RunModes.ReadTagForRewrite Then
-            SetRunMode(RunModes.Idle)
-        End If
     End Sub
 
     Private Sub StartItemNumberInitialization()

@@ -9,15 +9,50 @@ Partial Public Class frmMain
 
 #Region "Module-Level Variables"
 
-    Private Shared s_RecodeReasons As SortedList(Of String, Globals.CodeInfo)
-    Private m_KillReasonCode As String
-    Private m_RFTestValidator As FormValidator
-    Private m_KillValidator As FormValidator
-    Private m_Reader As M5eControl
-    Private m_TotalKillsExpected As Integer
-    Private m_TotalKillsCompleted As Integer
+    Private Shared Property s_RecodeReasons As SortedList(Of String, Globals.CodeInfo) ' another name of m_recodeReasonCodes
+        Get
+            Return m_recodeReasonCodes : End Get
+        Set(value As SortedList(Of String, Globals.CodeInfo))
+            m_recodeReasonCodes = value : End Set
+    End Property
+    Private Property m_KillReasonCode As String ' another name of hOC2cPBKjU
+        Get
+            Return hOC2cPBKjU : End Get
+        Set(value As String)
+            hOC2cPBKjU = value : End Set
+    End Property
+    Private Property m_RFTestValidator As FormValidator ' another name of m_formValidator4
+        Get
+            Return m_formValidator4 : End Get
+        Set(value As FormValidator)
+            m_formValidator4 = value : End Set
+    End Property
+    Private Property m_KillValidator As FormValidator ' another name of m_formValidator5
+        Get
+            Return m_formValidator5 : End Get
+        Set(value As FormValidator)
+            m_formValidator5 = value : End Set
+    End Property
+    Private Property m_Reader As M5eControl ' another name of m5eNetwork
+        Get
+            Return m5eNetwork : End Get
+        Set(value As M5eControl)
+            m5eNetwork = value : End Set
+    End Property
+    Private Property m_TotalKillsExpected As Integer ' another name of DPSW2eUcRf
+        Get
+            Return DPSW2eUcRf : End Get
+        Set(value As Integer)
+            DPSW2eUcRf = value : End Set
+    End Property
+    Private Property m_TotalKillsCompleted As Integer ' another name of zJKWWsKxus
+        Get
+            Return zJKWWsKxus : End Get
+        Set(value As Integer)
+            zJKWWsKxus = value : End Set
+    End Property
     Private m_ContinueToKill As RFIDTag
-    Private m_ContinueKillList As List(Of RFIDTag)
+    Private m_ContinueKillList As New List(Of RFIDTag)
     Private m_ContinueKillRow As DataGridViewRow
     Private m_ContinueKillTag As IAWCTag
 #End Region
@@ -54,9 +89,9 @@ Partial Public Class frmMain
                 lvm.BackColor = Color.LightGreen
                 lvm.SubItems(1).Text = record.NewTag.GetEncodingString
                 lvm.SubItems(2).Text = "SUCCESS"
-                ScrollToItem(Me.lsvRWRecords, lvm)
+                MoveToTopOfList(Me.lsvRWRecords, lvm)
                 ' The original tag must implement IAWCTag here, because CType throws otherwise.
-                AddRecodeObservation(CType(record.OriginalTag, IAWCTag).ItemNumber, record.NewTag, TagObservation.ObservationType.ReadWrite)
+                SendTagObservation(CType(record.OriginalTag, IAWCTag).ItemNumber, record.NewTag, TagObservation.ObservationType.ReadWrite)
                 Me.m_TotalKillsCompleted += 1
                 UpdateCountStatus(Me.lblRWCountStatus)
             Else
@@ -68,7 +103,7 @@ Partial Public Class frmMain
             ' An expected count of 0 means there is no target, and the session never finishes
             ' automatically.
             If Me.m_TotalKillsExpected > 0 And Me.m_TotalKillsCompleted >= Me.m_TotalKillsExpected Then
-                Call FinishReadWrite(True)
+                Call StopReWrite(True)
             End If
         End If
     End Sub
@@ -92,7 +127,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub m_Reader_ReadTagCompleted(ByVal tags As List(Of RFIDTag)) 'single read complete...(there should only be one item in list.)
-        Call CompleteReadTag()
+        Call StopReadTagForItemNumber()
         If tags.Count > 1 Then
             Me.txtRWCurrentItemNumber.Text = ""
             Me.lblRWCurrentItemNumDescription.Text = "(More than one tag read)"
@@ -340,7 +375,7 @@ Partial Public Class frmMain
                 Me.lblKillTagId.Text = "(NA - No record)"
             Else
                 If Me.colCode.DataSource Is Nothing Then
-                    LoadCodeList(Me.cbKillReasonCode, "RecodeReasons")
+                    PopulateRecodeReasonCodes(Me.cbKillReasonCode, "RecodeReasons")
                 End If
                 'show how many were added and their corresponding tags...
                 For Each rft As RFIDTag In tags
@@ -486,7 +521,7 @@ Partial Public Class frmMain
 
     Private Sub SetMultiKillMode(ByVal enable As Boolean, ByVal clearGrid As Boolean)
         'load kill reason codes...
-        LoadCodeList(Me.cbKillReasonCode, "RecodeReasons")
+        PopulateRecodeReasonCodes(Me.cbKillReasonCode, "RecodeReasons")
 
         If enable Then
             App.Configuration.MultiTagScanning = True
@@ -580,11 +615,11 @@ Partial Public Class frmMain
         If Me.ReaderIsReady Then
             Select Case Me.m_RunMode
                 Case RunModes.Idle
-                    Call StartRFTScan()
+                    Call DoStartReadTagForRepairFinish()
                 ' The same button starts the RF test scan and later finishes it, depending on the
                 ' run mode.
                 Case RunModes.ReadTagForRepairFinish
-                    Call FinishRFTScan()
+                    Call DoExitReadTagForRepairFinish()
             End Select
         End If
     End Sub

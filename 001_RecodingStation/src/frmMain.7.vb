@@ -18,33 +18,83 @@ Partial Public Class frmMain
     ''' Shared by all instances and kept sorted by color code. Its values fill the paint color
     ''' dropdown.
     ''' </summary>
-    Private Shared md_colorInfos As SortedList(Of String, Globals.CodeInfo)
+    Private Shared md_colorInfos As New SortedList(Of String, Globals.CodeInfo)
 
-    Private ms_finishReasonCode As String   ' The finish tag's reason (normally grounds)
+    Private Property ms_finishReasonCode As String ' The finish tag's reason (normally grounds); another name of hOC2cPBKjU
+        Get
+            Return hOC2cPBKjU : End Get
+        Set(value As String)
+            hOC2cPBKjU = value : End Set
+    End Property
 
-    Private mo_formValidator As FormValidator
+    Private Property mo_formValidator As FormValidator ' another name of m_formValidator3
+        Get
+            Return m_formValidator3 : End Get
+        Set(value As FormValidator)
+            m_formValidator3 = value : End Set
+    End Property
 
-    Private mo_M5eControl As M5eControl 'The class to interact with the M5e
+    Private Property mo_M5eControl As M5eControl 'The class to interact with the M5e; another name of m5eNetwork
+        Get
+            Return m5eNetwork : End Get
+        Set(value As M5eControl)
+            m5eNetwork = value : End Set
+    End Property
 
-    Private mo_CabineTRACKComp As CoreClientControl
+    Private Property mo_CabineTRACKComp As CoreClientControl ' another name of m_calvenexClient
+        Get
+            Return m_calvenexClient : End Get
+        Set(value As CoreClientControl)
+            m_calvenexClient = value : End Set
+    End Property
 
-    Private mo_BadgeControl As BadgeControl
+    Private Property mo_BadgeControl As BadgeControl ' another name of m_badgeReader
+        Get
+            Return m_badgeReader : End Get
+        Set(value As BadgeControl)
+            m_badgeReader = value : End Set
+    End Property
 
-    Private mo_DBManager As DBManager
+    Private Property mo_DBManager As DBManager ' another name of m_dbManager
+        Get
+            Return m_dbManager : End Get
+        Set(value As DBManager)
+            m_dbManager = value : End Set
+    End Property
 
-    Private me_RunMode As RunModes   'The group of buttons to enable or disable.
+    Private Property me_RunMode As RunModes   'The group of buttons to enable or disable; another name of m_runMode
+        Get
+            Return m_runMode : End Get
+        Set(value As RunModes)
+            m_runMode = value : End Set
+    End Property
 
     Private mo_RepairFinishItem As Globals.FinishTagRepair
 
     Private ms_FIColorCode As String
 
-    Private mi_FIPaintLimit As Integer
+    Private Property mi_FIPaintLimit As Integer ' another name of DPSW2eUcRf
+        Get
+            Return DPSW2eUcRf : End Get
+        Set(value As Integer)
+            DPSW2eUcRf = value : End Set
+    End Property
 
-    Private mi_FIPaintCount As Integer
+    Private Property mi_FIPaintCount As Integer ' another name of zJKWWsKxus
+        Get
+            Return zJKWWsKxus : End Get
+        Set(value As Integer)
+            zJKWWsKxus = value : End Set
+    End Property
 
     Private mi_totalTags As Integer
 
-    Private mo_ShiftManager As ShiftManager
+    Private Property mo_ShiftManager As ShiftManager ' another name of m_daManager
+        Get
+            Return m_daManager : End Get
+        Set(value As ShiftManager)
+            m_daManager = value : End Set
+    End Property
 
     Private Const MAX_FI_GRID_SIZE As Integer = 50
 
@@ -272,7 +322,7 @@ Partial Public Class frmMain
 
                 ' The new tag is recorded as a FinishRepair observation before the screen shows
                 ' it.
-                UpdateCoreWithTagObs(lo_newFinishTag, TagObservation.ObservationType.FinishRepair)
+                SendTagObservation(lo_newFinishTag, TagObservation.ObservationType.FinishRepair)
 
                 lblRFTTagId.BackColor = Color.PaleGreen
                 lblRFTTagId.Text = lo_newFinishTag.ToString()
@@ -369,7 +419,7 @@ Partial Public Class frmMain
     Private Sub tmrInventoryColorUpdate_Tick(sender As Object, e As EventArgs) Handles tmrInventoryColorUpdate.Tick
 
         ' This will be for all the tags
-        UpdateAllTagObs()
+        FadeInventoryItems()
 
     End Sub
 
@@ -445,7 +495,7 @@ Partial Public Class frmMain
                     pnlPaintConfig.Enabled = False
                     DoChangeToRunMode(RunModes.PaintRecodeTag)
 
-                    FlagInitialization(lblPaintCountStatus)
+                    UpdateCountStatusLbl(lblPaintCountStatus)
 
                     lsvFITagList.Items.Clear()
                     btnFIStopProduction.Visible = True
@@ -521,7 +571,7 @@ Partial Public Class frmMain
 
         If e.IsWrite Then
 
-            SaveTagObservation(e.TagObs)
+            SendTagObservation(e.TagObs)
 
         End If
 
@@ -567,7 +617,7 @@ Partial Public Class frmMain
             Case TagObservation.ObservationType.FinishRepair
                 mi_FIPaintCount += 1
                 Beep1_Tick(True)
-                FlagInitialization(lblPaintCountStatus)
+                UpdateCountStatusLbl(lblPaintCountStatus)
 
         End Select
 

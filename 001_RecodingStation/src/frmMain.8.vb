@@ -14,7 +14,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub mnuOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOptions.Click
 
-        If Not ValidateInstalledResource(App.Configuration.InstalledResourceCode) Then
+        If Not CheckPassword(App.Configuration.InstalledResourceCode) Then
             Return
         End If
 
@@ -47,7 +47,7 @@ Partial Public Class frmMain
 
             If (App.Configuration.HostIPAdrs <> oldHostIPAdrs) Then
                 m_coreClient.Restart(App.Configuration.HostIPAdrs, App.Configuration.HostPort,
-                                     Globals.ResolveInitialCatalog(App.Configuration.SQLSnapshotInitialCatalog))
+                                     Globals.GetSQLConnectionString(App.Configuration.SQLSnapshotInitialCatalog))
             End If
 
             If App.Configuration.Shift1StartTime <> currentShift1StartTime OrElse
@@ -79,7 +79,7 @@ Partial Public Class frmMain
             End If
 
             m_rfidControl.TxPower = App.Configuration.RG900_TxPower_dBm
-            UpdateRGStatsLabels()
+            UpdateReaderStatus()
 
             m_userSession.LogInUser(loggedInUser)
             PopupWarningIfRequired()
@@ -246,7 +246,7 @@ Partial Public Class frmMain
             Else
                 UpdateShiftDisplay()
                 LogPaintTag(False)
-                If g_frmMain.IsControlValid(txtItemNumber) Then UpdateUI()
+                If _initValidator.IsControlValid(txtItemNumber) Then UpdateUI()
             End If
         Catch ex As Exception
 
@@ -305,25 +305,25 @@ Partial Public Class frmMain
 
         Select Case m_runMode
             Case RunModes.RecodeTags
-                InitRecodeMode(False)
+                StopRecode(False)
             Case RunModes.TagInitialization
-                InitTagInitMode(False)
+                StopTagInitialization(False)
             Case RunModes.ReadTags
-                InitReadTagMode()
+                DoStopReadTags()
             Case RunModes.KillTags
-                InitTagKillMode(False)
+                EndKillTags(False)
             Case RunModes.ReadTagForItemNumber
-                HandleReadTagForItemNumberMode()
+                StopReadTagForItemNumber()
             Case RunModes.ReadTagForKill
-                HandleReadTagForKillMode()
+                EndReadTagForKill()
             Case RunModes.EmployeeTagInit
-                HandleEmployeeInitMode(True)
+                DoExitInitializeEmployeeTag(True)
             Case RunModes.BayTagInit
-                HandleBayInitMode(True)
+                DoExitInitializeBayTag(True)
             Case RunModes.ReadTagForRewrite
-                HandleReadTagForRewriteMode()
+                StopReadTagForItemNumber()
             Case RunModes.RewriteTags
-                InitTagRewriteMode(False)
+                StopReWrite(False)
             Case RunModes.Idle
                 ' nothing to restore.
             Case RunModes.RepairFinishTags
@@ -495,7 +495,7 @@ Partial Public Class frmMain
                                                          App.Configuration.CALVENEX96_PlantCode,
                                                          App.Configuration.CALVENEX96_StationId)
                 End If
-                UpdateStatusLabels()
+                UpdateHostStatus()
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "Exception in HandleConnectionStatusChanged: {0}", ex)
@@ -518,7 +518,7 @@ Partial Public Class frmMain
                                            "Duplicate Tag", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ' Disable station - and tag ops
                     RestoreLastRunMode()
-                    ManualRunModeItemClicked(btnMenuReadTag)
+                    SetRunMode(btnMenuReadTag)
                 Else
                     BigMessageBox.Show("Duplicate Tag Produced: " + obs.ToString,
                                            "Duplicate Tag", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -10,14 +10,49 @@ Imports RenleTro.CabineTRACK.CALVENEX
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private validTagInit As RenleTro.Windows.Forms.FormValidator
-    Private validRecodeClass As RenleTro.Windows.Forms.FormValidator
-    Private validRW As RenleTro.Windows.Forms.FormValidator
-    Private M5ETagReader As M5eControl
-    Private client As CoreClientControl
-    Private badger As BadgeControl
+    Private Property validTagInit As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator1
+        Get
+            Return m_formValidator1 : End Get
+        Set(value As RenleTro.Windows.Forms.FormValidator)
+            m_formValidator1 = value : End Set
+    End Property
+    Private Property validRecodeClass As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator2
+        Get
+            Return m_formValidator2 : End Get
+        Set(value As RenleTro.Windows.Forms.FormValidator)
+            m_formValidator2 = value : End Set
+    End Property
+    Private Property validRW As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator7
+        Get
+            Return m_formValidator7 : End Get
+        Set(value As RenleTro.Windows.Forms.FormValidator)
+            m_formValidator7 = value : End Set
+    End Property
+    Private Property M5ETagReader As M5eControl ' another name of m5eNetwork
+        Get
+            Return m5eNetwork : End Get
+        Set(value As M5eControl)
+            m5eNetwork = value : End Set
+    End Property
+    Private Property client As CoreClientControl ' another name of m_calvenexClient
+        Get
+            Return m_calvenexClient : End Get
+        Set(value As CoreClientControl)
+            m_calvenexClient = value : End Set
+    End Property
+    Private Property badger As BadgeControl ' another name of m_badgeReader
+        Get
+            Return m_badgeReader : End Get
+        Set(value As BadgeControl)
+            m_badgeReader = value : End Set
+    End Property
 
-    Private mode As RunModes
+    Private Property mode As RunModes ' another name of m_runMode
+        Get
+            Return m_runMode : End Get
+        Set(value As RunModes)
+            m_runMode = value : End Set
+    End Property
     Private _EnableWriteTag As Boolean
     Private _ActiveTagCount As Integer
     Private _LastActionedTag As RFIDTag
@@ -81,7 +116,7 @@ Partial Public Class frmMain
                 Me.BeginInvoke(New M5eControl.StatusChangeDelegate(AddressOf M5ETagReader_CtrlStateChanged), New Object() {sender, state})
             Else
                 If _EnableWriteTag And state <> M5eControl.CtrlState.WritingTag Then
-                    FinishWriteTag(New WriteTagRecord("", WriteTagRecord.TagError.None))
+                    WriteTagHandler(New WriteTagRecord("", WriteTagRecord.TagError.None))
                 End If
                 UpdateControllerState()
             End If
@@ -125,13 +160,13 @@ Partial Public Class frmMain
                     Case RunModes.ReadTags
                         AddTagsToList(tags)
                     Case RunModes.ReadTagForItemNumber
-                        ProcessTagForItemNumber(tags)
+                        RefreshReadMode(tags)
                     Case RunModes.ReadTagForKill
-                        ProcessTagForKill(tags)
+                        m_Reader_KillTagCompleted(tags)
                     Case RunModes.ReadTagForRepairFinish
-                        ProcessTagForRepairFinish(tags)
+                        DoReadTagForRepairFinish(tags)
                     Case RunModes.ReadTagForRewrite
-                        ProcessTagsForRewrite(tags)
+                        m_Reader_ReadTagCompleted(tags)
                 End Select
             End If
         Catch ex As Exception
@@ -154,14 +189,14 @@ Partial Public Class frmMain
                 Select Case mode
                     Case RunModes.ReadTagForRepairFinish, RunModes.PaintRecodeTag
                     Case RunModes.RepairFinishTags
-                        DisplayTagRepairFinishResult(record)
+                        DoWriteCompleted(record)
                     Case RunModes.EmployeeTagInit
-                        DisplayTagEmployeeWriteResult(record)
+                        DoWriteEmpCompleted(record)
                     Case RunModes.BayTagInit
-                        DisplayTagBayWriteResult(record)
+                        DoWriteBayCompleted(record)
                     Case RunModes.TagInitialization
                         If _EnableWriteTag Then
-                            FinishWriteTag(record)
+                            WriteTagHandler(record)
                         End If
                 End Select
             End If
@@ -204,7 +239,7 @@ Partial Public Class frmMain
                     ' Let's process this success/failure clearing the list for success.
                     Select Case mode
                         Case RunModes.KillTags
-                            ProcessKillResult(epc, success, errorMessage)
+                            m_Reader_KillTagProgress(epc, success, errorMessage)
                     End Select
                 Else
                     If success Then
@@ -215,7 +250,7 @@ Partial Public Class frmMain
                     End If
                     Select Case mode
                         Case RunModes.KillTags
-                            ProcessKillResult(epc, success, errorMessage)
+                            m_Reader_KillTagProgress(epc, success, errorMessage)
                     End Select
                 End If
             End If
@@ -243,9 +278,9 @@ Partial Public Class frmMain
         Select Case mode
             'Process success/failure clear list.
             Case RunModes.RecodeTags
-                ProcessTagsForRecode(success, record, errorMessage)
+                WriteTagHandler(success, record, errorMessage)
             Case RunModes.RewriteTags
-                ProcessTagsForRewrite(success, record, errorMessage)
+                m_Reader_ReadWriteTagProgress(success, record, errorMessage)
         End Select
 
     End Sub
@@ -283,9 +318,9 @@ Partial Public Class frmMain
         'Now if are in some form of Read Mode, then process the tags
         Select Case mode
             Case RunModes.RecodeTags
-                RecodeGetTagData(tag)
+                AddReadTagRecord(tag)
             Case RunModes.RewriteTags
-                ProcessTagForRewrite(tag)
+                m_Reader_KnownTagFound(tag)
         End Select
 
     End Sub
@@ -297,7 +332,7 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        CompleteActivity(activity)
+        OnFinishRecodeTagComplete(activity)
 
     End Sub
 
@@ -313,11 +348,11 @@ Partial Public Class frmMain
             Case RunModes.Idle
                 'Ignore the timeout
             Case RunModes.ReadTagForItemNumber
-                LookupItemNumberFailed()
+                RefreshReadMode(New List(Of RFIDTag))
             Case RunModes.BayTagInit
-                DisplayTagBayWriteResult(New WriteTagRecord("", WriteTagRecord.TagError.None))
+                DoWriteBayCompleted(New WriteTagRecord("", WriteTagRecord.TagError.None))
             Case RunModes.EmployeeTagInit
-                DisplayTagEmployeeWriteResult(New WriteTagRecord("", WriteTagRecord.TagError.None))
+                DoWriteEmpCompleted(New WriteTagRecord("", WriteTagRecord.TagError.None))
         End Select
 
     End Sub
@@ -445,7 +480,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub SetMode(ByVal newMode As RunModes)
+    Private Sub SetRunMode(ByVal newMode As RunModes)
 
         mode = newMode
         SetButtonStatus()
@@ -574,14 +609,14 @@ Partial Public Class frmMain
 
         If mode = RunModes.Idle Then
             Dim button As Button = TryCast(sender, Button)
-            ShowMenuPage(button)
+            SetRunMode(button)
         End If
 
     End Sub
 
     Private Sub btnLogOut_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnLogOut.Click
 
-        LogOut()
+        HandleLogOut()
 
     End Sub
 

@@ -185,6 +185,7 @@ Partial Class frmMain
         Me.LogInToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuExit = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuInstalledResource = New System.Windows.Forms.ToolStripMenuItem()
         Me.lblTagInitDisabled = New System.Windows.Forms.Label()
         Me.btnMenu = New System.Windows.Forms.Button()
         Me.StatusStrip.SuspendLayout()

@@ -34,7 +34,7 @@ Partial Public Class frmOptions
         Next
 
         mFocusedControl = Nothing
-        HighlightButton(btnGeneral)
+        UpdateOptionTabsAndMenu(btnGeneral)
         BoldButton(btnGeneral)
 
         ' Populate the RG900 serial number list
@@ -149,13 +149,13 @@ Partial Public Class frmOptions
     Private Sub btnSnapshotTestSqlConnectionString_Click(ByVal o As Object, ByVal e As System.EventArgs) Handles btnSnapshotTestSqlConnectionString.Click
 
         btnSnapshotTestSqlConnectionString.Enabled = False
-        OpenSQLDatabaseWithErrorHandling(BuildSqlConnectionString())
+        ValidateConnection(WriteSqlBuilderIntoStructuredConnectionStringBuilder())
         btnSnapshotTestSqlConnectionString.Enabled = True
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         If ValidateInput() Then
-            SaveSettings()
+            WriteOptions()
             Me.DialogResult = DialogResult.OK
         End If
     End Sub
@@ -167,7 +167,7 @@ Partial Public Class frmOptions
 
     Public Sub mValidator_MovingFocusToControl(ByVal Ctrl As Control)
 
-        Me.tbcOptions_SelectedIndexChanged(TryCast(Ctrl.Parent, TabPage), Nothing)
+        Me.UpdateTabsAndMenu(TryCast(Ctrl.Parent, TabPage), Nothing)
     End Sub
 
     Private Sub InitializeForm()
@@ -227,7 +227,7 @@ Partial Public Class frmOptions
         mValidator.AddNotBlank(txtSnapShotSQLDataSource, App.Configuration.SQLDataSource)
         mValidator.AddNotBlank(txtSnapshotInitialCatalog, App.Configuration.SQLSnapshotInitialCatalog)
         cbSnapshotUseSQLLogin.Checked = Not App.Configuration.SQLIntegratedSecurity
-        mLastSQLConnectionString = BuildSqlConnectionString()
+        verifiedConnectionString = WriteSqlBuilderIntoStructuredConnectionStringBuilder()
     End Sub
 
     Private Function ValidateInput() As Boolean
@@ -255,7 +255,7 @@ Partial Public Class frmOptions
             If BigMessageBox.Show("The help screen link as specified is not a valid web address. " &
                                    "Without this address, you will not be able to view context-sensitive help." & vbCrLf & vbCrLf &
                                    "Are you sure that you want to leave this address blank?", "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1) <> DialogResult.Yes Then
-                HighlightButton(btnGeneral)
+                UpdateOptionTabsAndMenu(btnGeneral)
                 txtHelpLink.Select()
                 Return False
             End If
@@ -320,36 +320,36 @@ Partial Public Class frmOptions
            MessageBox.Show("The database server as specified does not appear to be a valid Sql Server. " &
                            "Without this address, you will not be able to guarantee that inventory information is properly maintained." & vbCrLf & vbCrLf &
                            "Are you sure that you want to leave this address blank?", "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> DialogResult.Yes Then
-            HighlightButton(btnDatabase)
+            UpdateOptionTabsAndMenu(btnDatabase)
             txtSnapShotSQLDataSource.Select()
             Return False
         ElseIf Not mValidator.IsControlValid(txtSnapshotInitialCatalog) AndAlso
                MessageBox.Show("The database name as specified does not appear to be a valid Sql Server database. " &
                                "Without this address, you will not be able to guarantee that inventory information is properly maintained." & vbCrLf & vbCrLf &
                                "Are you sure that you want to leave this address blank?", "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> DialogResult.Yes Then
-            HighlightButton(btnDatabase)
+            UpdateOptionTabsAndMenu(btnDatabase)
             txtSnapshotInitialCatalog.Select()
             Return False
         Else
             If cbSnapshotUseSQLLogin.Checked Then
                 If Not mValidator.IsControlValid(txtSnapshotSQLUser) Then
                     MessageBox.Show("The SQL user name must be specified if SQL authentication will be used." & vbCrLf & vbCrLf & "Please correct the problem.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    HighlightButton(btnDatabase)
+                    UpdateOptionTabsAndMenu(btnDatabase)
                     txtSnapshotSQLUser.Select()
                     Return False
                 End If
                 If Not mValidator.IsControlValid(txtSnapshotSQLPassword) Then
                     MessageBox.Show("The SQL user password must be specified if SQL authentication will be used. " & vbCrLf & vbCrLf & "Please correct the problem.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    HighlightButton(btnDatabase)
+                    UpdateOptionTabsAndMenu(btnDatabase)
                     txtSnapshotSQLPassword.Select()
                     Return False
                 End If
             End If
-            If mLastSQLConnectionString <> BuildSqlConnectionString() Then
+            If verifiedConnectionString <> WriteSqlBuilderIntoStructuredConnectionStringBuilder() Then
                 If BigMessageBox.Show("You have changed the way the system connects to the SQL database. " &
                                       "However, you have not opened the connection using the new information." & vbCrLf & vbCrLf &
                                       "Are you sure that you want to leave this unchecked?", "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1) <> DialogResult.Yes Then
-                    HighlightButton(btnDatabase)
+                    UpdateOptionTabsAndMenu(btnDatabase)
                     txtSnapShotSQLDataSource.Select()
                     Return False
                 End If

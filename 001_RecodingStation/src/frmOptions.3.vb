@@ -15,7 +15,21 @@ Partial Public Class frmOptions
     ''' </summary>
     Private actingCurrentTab As TabPage
 
-    Private formValidator As RenleTro.Windows.Forms.FormValidator
+    Private Property formValidator As RenleTro.Windows.Forms.FormValidator ' another name of validator
+        Get
+            Return validator : End Get
+        Set(value As RenleTro.Windows.Forms.FormValidator)
+            validator = value : End Set
+    End Property
+    Private Property mValidator As RenleTro.Windows.Forms.FormValidator ' another name of validator
+        Get
+            Return validator : End Get
+        Set(value As RenleTro.Windows.Forms.FormValidator)
+            validator = value : End Set
+    End Property
+
+    Private mReadOnlyMode As Boolean       ' view only: every page disabled
+    Private mFocusedControl As Control
 
     ''' <summary>
     ''' Holds the last connection string that opened successfully.
@@ -201,6 +215,10 @@ Partial Public Class frmOptions
         UpdateOptionTabsAndMenu(clickedButton)
 
 
+    End Sub
+
+    Private Sub BoldButton(ByVal clickedButton As Button)
+        clickedButton.Font = New Font(clickedButton.Font, FontStyle.Bold)
     End Sub
 
     Private Sub UpdateOptionTabsAndMenu(ByVal clickedButton As Button)
