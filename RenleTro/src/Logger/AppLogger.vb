@@ -103,7 +103,7 @@ Namespace Logger
             For Each l In targets
                 Try
                     l.Write(Level, msg)
-                Catch ex As IOException
+                Catch ex As Exception
                     ' A log file that cannot be written must not stop the program.
                 End Try
             Next
