@@ -82,9 +82,9 @@ Public Class DataTests
         For Each c In {src, dst}
             c.Open()
             Dim cmd = c.CreateCommand()
-            cmd.CommandText = "CREATE TABLE T ( [Code] [nchar](10) NOT NULL, [N] [int] NOT NULL )"
+            cmd.CommandText = "CREATE TABLE T ( [Code] [nchar](10) NOT NULL, [N] [int] NOT NULL, [Extra] nvarchar(5) NULL )"
             cmd.ExecuteNonQuery()
-            cmd.CommandText = If(c Is src, "INSERT INTO T VALUES ('a', 1), ('b', 2), ('c', 3)", "INSERT INTO T VALUES ('old', 9)")
+            cmd.CommandText = If(c Is src, "INSERT INTO T VALUES ('a', 1, NULL), ('b', 2, NULL), ('c', 3, NULL)", "INSERT INTO T VALUES ('old', 9, NULL)")
             cmd.ExecuteNonQuery()
             c.Close()
         Next
@@ -96,8 +96,10 @@ Public Class DataTests
                                              dst.Close()
                                              Return n
                                          End Function
-        Assert.False(Misc.BulkCopyTable(src, "SELECT Code, N FROM Missing", dst, "T", 60, 1000))
+        ' A row that cannot be written rolls back the delete too.
+        Assert.False(Misc.BulkCopyTable(src, "SELECT Code, NULL AS N FROM T", dst, "T", 60, 1000))
         Assert.Equal(9, count())
+        ' The select may leave out a column of the table.
         Assert.True(Misc.BulkCopyTable(src, "SELECT Code, N FROM T", dst, "T", 60, 2))
         Assert.Equal(6, count())
     End Sub

@@ -12,7 +12,7 @@ Namespace Data
         End Function
 
         ''' <summary>Replaces the rows of DestTable with the rows that SelectSql reads from Source, in one
-        ''' transaction on Dest, so a failed copy leaves the table as it was. Columns go by position; the
+        ''' transaction on Dest, so a failed copy leaves the table as it was. Columns go by name; the
         ''' commands time out after TimeoutSeconds; BatchSize rows are written per progress log line.
         ''' False, logged, on failure.</summary>
         Public Shared Function BulkCopyTable(ByVal Source As IDbConnection, ByVal SelectSql As String, ByVal Dest As IDbConnection,
@@ -32,7 +32,8 @@ Namespace Data
                         Dim names = Enumerable.Range(0, reader.FieldCount).Select(Function(i) "@p" & i).ToArray()
                         ins.Transaction = tx
                         ins.CommandTimeout = TimeoutSeconds
-                        ins.CommandText = "INSERT INTO [" & DestTable & "] VALUES (" & String.Join(", ", names) & ")"
+                        Dim columns = Enumerable.Range(0, reader.FieldCount).Select(Function(i) "[" & reader.GetName(i) & "]")
+                        ins.CommandText = "INSERT INTO [" & DestTable & "] (" & String.Join(", ", columns) & ") VALUES (" & String.Join(", ", names) & ")"
                         For Each n In names
                             Dim p = ins.CreateParameter()
                             p.ParameterName = n
