@@ -22,7 +22,7 @@ Namespace Windows.Forms
         ''' <summary>Raised just before the focus is sent back to a control that was left invalid.</summary>
         Public Event MovingFocusToControl As MovingFocusToControlEventHandler
 
-        Public Shared InvalidBackColor As Color = Color.MistyRose
+        Public Shared ReadOnly InvalidBackColor As Color = Color.MistyRose
 
         Private Class Entry
             Public Rule As CustomValidator
