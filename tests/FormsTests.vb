@@ -69,6 +69,26 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub WrongEntryGetsTheFocusBack()
+        Dim v As New FormValidator, moved As Control = Nothing
+        Using f As New Form, a As New TextBox, b As New TextBox With {.Top = 40}
+            f.Controls.AddRange({a, b})
+            f.Show()
+            v.AddInteger(a, Nothing, 1, 9, False, False)
+            AddHandler v.MovingFocusToControl, Sub(c) moved = c
+            a.Focus()
+            b.Focus()
+            Assert.Null(moved)
+            a.Focus()
+            a.Text = "12"
+            b.Focus()
+            Application.DoEvents()
+            Assert.Same(a, moved)
+            Assert.True(a.Focused)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BigMessageBoxReturnsTheDefaultButtonsResult()
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
