@@ -59,6 +59,14 @@ Public Class CommunicationsTests
     End Sub
 
     <Fact>
+    Public Sub SerialPortThatCannotOpenStaysDisconnected()
+        Using io As New SerialConnection("/dev/ttyNoSuchPort", 9600, System.IO.Ports.Parity.None, 8, System.IO.Ports.StopBits.One)
+            Assert.ThrowsAny(Of Exception)(Sub() io.Connect())
+            Assert.False(io.IsConnected)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PortSorterOrdersNumbersAsNumbers()
         Dim ports = {"COM10", "COM2", "com1", "/dev/ttyS10", "/dev/ttyS2", "COM3"}
         Array.Sort(ports, New PortSorter())
