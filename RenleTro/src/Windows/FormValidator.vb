@@ -10,6 +10,8 @@ Namespace Windows.Forms
     ''' a coloured background, and ControlValidated tells the form, which then enables or disables
     ''' its buttons (AllControlsAreValid). A control left with a wrong (non-blank) entry gets the
     ''' focus back; MovingFocusToControl comes first, so the form can show the page that holds it.
+    ''' With SelectAllOnEnter a text box's text is selected when it is entered, so that a new scan or
+    ''' entry replaces it. InitialValue, when not Nothing, is written into the control.
     ''' </summary>
     Public Class FormValidator
 
