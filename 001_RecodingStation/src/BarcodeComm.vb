@@ -94,11 +94,11 @@ Public Class BarcodeComm
         mCom.Send(BARCODE_ENABLE)
         ' The waits of 500, 750 and 500 ms (about 1.75 s in all) give the reader time to answer.
         ' Replies are only collected after the last wait, so a late reply is not checked.
-        Threading.Thread.Sleep(500)
+        System.Threading.Thread.Sleep(500)
         mCom.Send(BARCODE_VERIFY_PRODUCT_ID)
-        Threading.Thread.Sleep(750)
+        System.Threading.Thread.Sleep(750)
         mCom.Send(BARCODE_SET_DEFAULT)
-        Threading.Thread.Sleep(500)
+        System.Threading.Thread.Sleep(500)
         Dim m As String = ""
         ' Takes only lines already queued and joins them with no separator.
         While mLineQueue.Count > 0

@@ -104,13 +104,13 @@ Public Class BarcodeControl
 
       m_SerialPort.Open()
       m_SerialPort.Write(BARCODE_ENABLE)
-      Threading.Thread.Sleep(500)
+      System.Threading.Thread.Sleep(500)
       m_SerialPort.Write(BARCODE_VERIFY_PRODUCT_ID)
-      Threading.Thread.Sleep(750)
+      System.Threading.Thread.Sleep(750)
       m_SerialPort.Write(BARCODE_SET_DEFAULT)
       ' Only bytes that arrived during the waits are read. The port is read only when at least one
       ' byte is waiting.
-      Threading.Thread.Sleep(500)
+      System.Threading.Thread.Sleep(500)
       Dim datalen As Integer
       datalen = m_SerialPort.BytesToRead
       If datalen > 0 Then
@@ -157,11 +157,11 @@ Public Class BarcodeControl
             ft.Connect(dv.LocId)
             ft.GetCOMPort(ComPort)
             ft.Write(BARCODE_ENABLE)
-            Threading.Thread.Sleep(500)
+            System.Threading.Thread.Sleep(500)
             ft.Write(BARCODE_VERIFY_PRODUCT_ID)
-            Threading.Thread.Sleep(750)
+            System.Threading.Thread.Sleep(750)
             ft.Write(BARCODE_SET_DEFAULT)
-            Threading.Thread.Sleep(500)
+            System.Threading.Thread.Sleep(500)
             Dim datalen As Integer
             datalen = ft.BytesToRead
             If datalen > 0 Then

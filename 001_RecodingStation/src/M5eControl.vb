@@ -162,6 +162,8 @@ Public Class M5eControl
         End Set
     End Property
 
+    Private Const MODULE_NAME As String = "M5eControl"
+
     Public Overrides ReadOnly Property Name As String
         Get
             Return MODULE_NAME
