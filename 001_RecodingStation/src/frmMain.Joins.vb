@@ -188,7 +188,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Constants "
-    Private Const CORE_CLIENT_RECODE_REASON_CODE_TABLE As String = "RCDRSN" ' master table record type of the reason codes
+    Private Const CORE_CLIENT_RECODE_REASON_CODE_TABLE As String = "RECODE" ' master table record type of the reason codes
     Private Const MULTI_TAG_MESSAGE As String = "(More than one tag read)"
     Private Const NO_TAG_MESSAGE As String = "(NA - No record)"
     Private Const ITEMNUMBER_REGEX As String = conCALVENEXCodeType1
