@@ -1867,7 +1867,7 @@ Partial Class frmMain
         Me.btnMenuRecodeTag.Name = "btnMenuRecodeTag"
         Me.btnMenuRecodeTag.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuRecodeTag.TabIndex = 0
-        Me.btnMenuRecodeTag.Tag = "tbpRecodeTags"
+        Me.btnMenuRecodeTag.Tag = "Recode"
         Me.btnMenuRecodeTag.Text = "Recode Tag"
         Me.btnMenuRecodeTag.UseVisualStyleBackColor = True
         '
@@ -1908,7 +1908,7 @@ Partial Class frmMain
         Me.btnMenuRewrite.Name = "btnMenuRewrite"
         Me.btnMenuRewrite.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuRewrite.TabIndex = 2
-        Me.btnMenuRewrite.Tag = "tbpRewrite"
+        Me.btnMenuRewrite.Tag = "RewriteTag"
         Me.btnMenuRewrite.Text = "Rewrite"
         Me.btnMenuRewrite.UseVisualStyleBackColor = True
         '
@@ -1921,7 +1921,7 @@ Partial Class frmMain
         Me.btnMenuBayTag.Name = "btnMenuBayTag"
         Me.btnMenuBayTag.Size = New System.Drawing.Size(147, 43)
         Me.btnMenuBayTag.TabIndex = 8
-        Me.btnMenuBayTag.Tag = "tbpAisle"
+        Me.btnMenuBayTag.Tag = "BayTagInit"
         Me.btnMenuBayTag.Text = "Bay Tag"
         Me.btnMenuBayTag.UseVisualStyleBackColor = True
         '
@@ -1934,7 +1934,7 @@ Partial Class frmMain
         Me.btnMenuEmployeeTag.Name = "btnMenuEmployeeTag"
         Me.btnMenuEmployeeTag.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuEmployeeTag.TabIndex = 7
-        Me.btnMenuEmployeeTag.Tag = "tbpEmployeeTag"
+        Me.btnMenuEmployeeTag.Tag = "EmployeeTagInit"
         Me.btnMenuEmployeeTag.Text = "Employee Tag"
         Me.btnMenuEmployeeTag.UseVisualStyleBackColor = True
         '
@@ -1947,7 +1947,7 @@ Partial Class frmMain
         Me.btnMenuPaintedRecode.Name = "btnMenuPaintedRecode"
         Me.btnMenuPaintedRecode.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuPaintedRecode.TabIndex = 6
-        Me.btnMenuPaintedRecode.Tag = "tbpPaintedRecode"
+        Me.btnMenuPaintedRecode.Tag = "PaintRecode"
         Me.btnMenuPaintedRecode.Text = "Painted Recode"
         Me.btnMenuPaintedRecode.UseVisualStyleBackColor = True
         '
@@ -1960,7 +1960,7 @@ Partial Class frmMain
         Me.btnMenuReadTag.Name = "btnMenuReadTag"
         Me.btnMenuReadTag.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuReadTag.TabIndex = 3
-        Me.btnMenuReadTag.Tag = "tbpReadTags"
+        Me.btnMenuReadTag.Tag = "ReadTag"
         Me.btnMenuReadTag.Text = "Read"
         Me.btnMenuReadTag.UseVisualStyleBackColor = True
         '
@@ -1973,7 +1973,7 @@ Partial Class frmMain
         Me.btnMenuRepairTag.Name = "btnMenuRepairTag"
         Me.btnMenuRepairTag.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuRepairTag.TabIndex = 4
-        Me.btnMenuRepairTag.Tag = "tbpRepairTags"
+        Me.btnMenuRepairTag.Tag = "RepairTag"
         Me.btnMenuRepairTag.Text = "Repair Tag"
         Me.btnMenuRepairTag.UseVisualStyleBackColor = True
         '
@@ -1986,7 +1986,7 @@ Partial Class frmMain
         Me.btnMenuInitTag.Name = "btnMenuInitTag"
         Me.btnMenuInitTag.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuInitTag.TabIndex = 1
-        Me.btnMenuInitTag.Tag = "tbpTagInitializing"
+        Me.btnMenuInitTag.Tag = "InitializeTag"
         Me.btnMenuInitTag.Text = "Initialize Tag"
         Me.btnMenuInitTag.UseVisualStyleBackColor = True
         '
@@ -1999,7 +1999,7 @@ Partial Class frmMain
         Me.btnMenuKillTag.Name = "btnMenuKillTag"
         Me.btnMenuKillTag.Size = New System.Drawing.Size(147, 42)
         Me.btnMenuKillTag.TabIndex = 5
-        Me.btnMenuKillTag.Tag = "tbpKillTags"
+        Me.btnMenuKillTag.Tag = "Kill"
         Me.btnMenuKillTag.Text = "Kill Tag"
         Me.btnMenuKillTag.UseVisualStyleBackColor = True
         '
