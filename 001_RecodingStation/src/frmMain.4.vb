@@ -112,8 +112,8 @@ Partial Public Class frmMain
 #End Region
 
         InitializeReasonCodeUI()
-        PopulateRecodeReasonCodes(cbRecodeReasonCode, "Recode")
-        GetColorCodesFromMasterTable()
+        LoadReasonCodes()
+        LoadPaintColorCodes()
 
         'Initialize the Run Mode
         _runMode = RunModes.Idle

@@ -250,6 +250,20 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Methods called but written nowhere "
+    ''' <summary>Fills the reason boxes from the shared lists (empty until a mode loads them from the host).</summary>
+    Private Sub LoadReasonCodes()
+        cbRecodeReasonCode.Items.Clear()
+        For Each c As Globals.CodeInfo In m_recodeReasonCodes.Values : cbRecodeReasonCode.Items.Add(c) : Next
+        cbInitReasonCode.Items.Clear()
+        For Each c As Globals.CodeInfo In m_initializeReasonCodes.Values : cbInitReasonCode.Items.Add(c) : Next
+    End Sub
+
+    ''' <summary>Fills the colour box from the shared colour list (loaded from the host when Paint is chosen).</summary>
+    Private Sub LoadPaintColorCodes()
+        cmbPaintColorCode.Items.Clear()
+        For Each c As Globals.CodeInfo In md_colorInfos.Values : cmbPaintColorCode.Items.Add(c) : Next
+    End Sub
+
     Private Sub ShowKillInProgress()
         lblKillMessage.Text = "Killing tag..."
         lblKillMessage.ForeColor = Color.Black
