@@ -54,9 +54,24 @@ Partial Public Class frmMain
             m_runMode = value : End Set
     End Property
     Private _EnableWriteTag As Boolean
-    Private _ActiveTagCount As Integer
-    Private _LastActionedTag As RFIDTag
-    Private _PreviouslyActionedTag As IAWCTag
+    Private Property _ActiveTagCount As Integer ' another name of mi_totalTags
+        Get
+            Return mi_totalTags : End Get
+        Set(value As Integer)
+            mi_totalTags = value : End Set
+    End Property
+    Private Property _LastActionedTag As RFIDTag ' another name of m_ContinueToKill
+        Get
+            Return m_ContinueToKill : End Get
+        Set(value As RFIDTag)
+            m_ContinueToKill = value : End Set
+    End Property
+    Private Property _PreviouslyActionedTag As IAWCTag ' another name of m_ContinueKillTag
+        Get
+            Return m_ContinueKillTag : End Get
+        Set(value As IAWCTag)
+            m_ContinueKillTag = value : End Set
+    End Property
 
 #Region " Alternative Host Event Handlers "
 
