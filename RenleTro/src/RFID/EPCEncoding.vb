@@ -17,17 +17,18 @@ Namespace RFID.EPCglobal.TDS
     ''' significant bit of word 0 (the first bit of the 8-bit header).
     ''' </summary>
     Public MustInherit Class EPCMemory
-        Protected ReadOnly mWords As UShort()
+        Protected mWords As UShort()
 
         Protected Sub New(ByVal Words As UShort())
             mWords = CType(Words.Clone(), UShort())
         End Sub
 
-        Friend ReadOnly Property Words As UShort()
-            Get
-                Return mWords
-            End Get
-        End Property
+        ''' <summary>An object of the same class with its own copy of the words.</summary>
+        Friend Function Copy() As EPCMemory
+            Dim Result As EPCMemory = DirectCast(MemberwiseClone(), EPCMemory)
+            Result.mWords = CType(mWords.Clone(), UShort())
+            Return Result
+        End Function
 
         ''' <summary>
         ''' The PC word (EPC length in words in bits 15-11, the other PC bits 0) followed by the EPC
@@ -228,11 +229,11 @@ Namespace RFID.EPCglobal.TDS
 
         ''' <summary>
         ''' A new encoding of the same class and bits as Tag (a copy that shares nothing with it), or
-        ''' Nothing for Nothing or an unregistered header.
+        ''' Nothing for Nothing.
         ''' </summary>
         Public Shared Function Create(ByVal Tag As EPCMemory) As EPCEncoding
             If Tag Is Nothing Then Return Nothing
-            Return Make(Tag.Words)
+            Return DirectCast(Tag.Copy(), EPCEncoding)
         End Function
 
         ''' <summary>
