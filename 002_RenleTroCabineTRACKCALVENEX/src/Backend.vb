@@ -75,6 +75,11 @@ Public Enum ErrorCode As Integer
     NoResponse
 
     ''' <summary>
+    ''' The first transmission error: IsTxError counts it and every code after it.
+    ''' </summary>
+    ServerTimeoutError
+
+    ''' <summary>
     ''' The explicit 255 stays fixed whatever is added above it.
     ''' </summary>
     Unknown = 255

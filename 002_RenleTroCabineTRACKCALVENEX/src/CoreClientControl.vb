@@ -4,6 +4,7 @@ Imports System.Threading
 Imports RenleTro.Logger
 Imports RenleTro.Utility
 Imports RenleTro.Threading
+Imports CoreClient = RenleTro.CabineTRACK.CALVENEX.CabineTRACKDataClient
 
 
 #Region "CoreClientControl class"
@@ -344,8 +345,8 @@ Public Class CoreClientControl : Inherits ThreadManager
     '
     Public Function LookupItemBase(ByVal ItemBase As String, _
                                      ByRef RFIDItemBase As RFIDItemBaseRecord, _
-                                     ByRef RetrievedFromHost As Boolean, _
-                                     ByRef LocalCopyTimestamp As DateTime) As Boolean
+                                     Optional ByRef RetrievedFromHost As Boolean = False, _
+                                     Optional ByRef LocalCopyTimestamp As DateTime = Nothing) As Boolean
         If (Me.m_PaintedItemLookup IsNot Nothing) Then
             Return Me.m_PaintedItemLookup.LookupRFIDItemBase(ItemBase, RFIDItemBase, RetrievedFromHost, LocalCopyTimestamp)
         End If
@@ -398,8 +399,8 @@ Public Class CoreClientControl : Inherits ThreadManager
     '
     Public Function LookupProcessCodeFromItemBase(ByVal ItemBase As String, _
                                                   ByRef ProcessCode As Byte, _
-                                                  ByRef RetrievedFromHost As Boolean, _
-                                                  ByRef LocalCopyTimestamp As DateTime) As Boolean
+                                                  Optional ByRef RetrievedFromHost As Boolean = False, _
+                                                  Optional ByRef LocalCopyTimestamp As DateTime = Nothing) As Boolean
         If (Me.m_PaintedItemLookup IsNot Nothing) Then
             Return Me.m_PaintedItemLookup.LookupProcessCodeFromItemBase(ItemBase, ProcessCode, RetrievedFromHost, LocalCopyTimestamp)
         End If
@@ -447,8 +448,8 @@ Public Class CoreClientControl : Inherits ThreadManager
     '
     Public Function GetByParentItemColor(ByVal ParentItemColor As String, _
                                     ByRef PaintedItemList As List(Of PaintedItemRecord), _
-                                    ByRef RetrievedFromHost As Boolean, _
-                                    ByRef LocalCopyTimestamp As DateTime) As Boolean
+                                    Optional ByRef RetrievedFromHost As Boolean = False, _
+                                    Optional ByRef LocalCopyTimestamp As DateTime = Nothing) As Boolean
         If (Me.m_PaintedItemLookup IsNot Nothing) Then
             Return Me.m_PaintedItemLookup.GetPaintedItems(ParentItemColor, PaintedItemList, RetrievedFromHost, LocalCopyTimestamp)
         End If
@@ -480,8 +481,8 @@ Public Class CoreClientControl : Inherits ThreadManager
 
     Public Function GetPaintedItemByComponentItemAndParentItemColor(ByVal ComponentItemBase As String, ByVal ParentItemColor As String, _
                                     ByRef PaintedItem As PaintedItemRecord, _
-                                    ByRef RetrievedFromHost As Boolean, _
-                                    ByRef LocalCopyTimestamp As DateTime) As Boolean
+                                    Optional ByRef RetrievedFromHost As Boolean = False, _
+                                    Optional ByRef LocalCopyTimestamp As DateTime = Nothing) As Boolean
 
         If (Me.m_PaintedItemLookup IsNot Nothing) Then
             Return Me.m_PaintedItemLookup.GetPaintedItemByComponentItemAndParentItemColor(ComponentItemBase, ParentItemColor, _

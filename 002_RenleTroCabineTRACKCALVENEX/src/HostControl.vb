@@ -309,7 +309,7 @@ Partial Public Class HostControl
         Dim nCount As Integer = -1
         ' One client per call. Close on success and Abort on failure, since Close on a faulted
         ' WCF channel throws. Any failure returns -1.
-        Dim Client As New CabineTRACKDataClient("NetTcpBinding_CabineTRACKData", mHostURI.ToString)
+        Dim Client As New CabineTRACKDataClient(HostComm.BindingEndpointName, mHostURI.ToString)
         Try
             nCount = Client.GetTagRepairCount(TagUniqueId)
             Client.Close()
@@ -325,7 +325,7 @@ Partial Public Class HostControl
 
     Public Function GetGlazePalletByPalletID(ByVal PalletID As String, ByRef reply As GlazePalletListResponse) As Boolean
         reply = Nothing
-        Dim Client As New CabineTRACKDataClient("NetTcpBinding_CabineTRACKData", mHostURI.ToString)
+        Dim Client As New CabineTRACKDataClient(HostComm.BindingEndpointName, mHostURI.ToString)
         Try
             reply = Client.GetGlazePalletByPalletID(PalletID)
             Client.Close()
@@ -394,7 +394,7 @@ Partial Public Class HostControl
                     mHostComm.SetEndpointUri(mHostURI)
                     ' The new lookup gets its table copy only when dtNextColorListRefresh next
                     ' comes due.
-                    mItemLookup = New PaintedItemLookup(mHostDBConnectionString, mDBCipherPassword)
+                    mItemLookup = New PaintedItemLookup(mHostDBConnectionString, mDataDirectory)
                     blnLogOn = True
                 End If
 

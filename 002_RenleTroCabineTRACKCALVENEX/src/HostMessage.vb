@@ -1,6 +1,7 @@
 Imports RenleTro.Utility
 Imports System.IO
 Imports System.Runtime.Serialization
+Imports Message99918 = RenleTro.CabineTRACK.CALVENEX.TagObservation
 
 <Serializable(), DataContract(), DebuggerDisplay("{ToString(),nq}")> _
 Public MustInherit Class HostMessage

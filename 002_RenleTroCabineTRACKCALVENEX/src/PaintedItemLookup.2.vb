@@ -5,8 +5,6 @@ Imports RenleTro.Data
 Imports RenleTro.Logger
 
 Partial Public Class PaintedItemLookup
-    Private m_cnszDevice As String
-    Private m_dtLastMasterTableSync As DateTime
 
 #Region " Public API"
     ''' <summary>

@@ -196,7 +196,7 @@ Partial Public Class PaintedItemLookup
     ''' <param name="parent_item_base">The parent item base.</param>
     ''' <param name="rec">A PaintedItemRecord for the given item bases.</param>
     ''' <returns>True if the load was successful.</returns>
-    Private Function LoadPainedItem(ByVal s As System.Data.IDbConnection, ByVal component_item_base As String, ByVal parent_item_base As String, ByRef rec As PaintedItemRecord) As Boolean
+    Private Function LoadPaintedItemByParent(ByVal s As System.Data.IDbConnection, ByVal component_item_base As String, ByVal parent_item_base As String, ByRef rec As PaintedItemRecord) As Boolean
 
         'Setup our query.
         rec = Nothing

@@ -12,11 +12,6 @@ Partial Public Class PaintedItemLookup
     '== section ============================================================================================
     '== name ==
     ' Glaze Line Topic
-    ''' <summary>
-    ''' CreateMissingTables reads this field. CreateDatabaseFile takes its own ConnectionString
-    ''' parameter, which hides this field inside that method.
-    ''' </summary>
-    Private ConnectionString As String
 
     '== procedure ==========================================================================================
     '== name ==

@@ -46,14 +46,6 @@ Partial Public Class PaintedItemLookup
 
 
     ''' <summary>
-    ''' Pairs a cache table name with the SELECT that reads its rows from the host.
-    ''' </summary>
-    Private Class SQLTableInfo
-        Friend TableName As String
-        Friend SelectStatement As String
-    End Class
-
-    ''' <summary>
     ''' Shared by all instances. SortedList keeps entries in key order, so CopyHostTable copies
     ''' tables in that order, not in the order they were added. Adding a duplicate key throws.
     ''' </summary>

@@ -1,0 +1,105 @@
+Imports System.IO
+
+Partial Public Class PaintedItemLookup
+
+    ''' <summary>
+    ''' Column names the loaders read; the queries in My.Resources name their columns so.
+    ''' </summary>
+    Private Const MI_ITEM_BASE As String = "ComponentItemBase"
+    Private Const MI_ITEM_DESCRIPTION As String = "ComponentItemDescription"
+    Private Const MI_PROCESS_CODE As String = "ComponentItemProcessCode"
+    Private Const MI_ITEM_LENGTH As String = "Length"
+    Private Const MI_ITEM_WIDTH As String = "Width"
+    Private Const AI_ITEM_COLOR As String = "ParentItemColor"
+    Private Const AI_ITEM_BASE As String = "ParentItemBase"
+    Private Const AI_ITEM_TITLE As String = "ParentItemDescription"
+    Private Const AI_PROCESS_CODE As String = "ParentItemProcessCode"
+    Private Const MI_TYPE As String = "TYPE"
+    Private Const MI_LOCATIONID As String = "LocationID"
+    Private Const MI_CODE As String = "Code"
+    Private Const MI_CODE_DATA As String = "CodeData"
+    Private Const MI_CODE_DATA2 As String = "CodeData2"
+
+    Private NotInheritable Class IIChar
+        Public Const II_PRODLN As String = "Style"
+    End Class
+    Private NotInheritable Class MIChar
+        Public Const MI_GRUP2_1 As String = "ProductGroup"
+    End Class
+    Private NotInheritable Class OTChar
+        Public Const OT_DETAIL_CHARACTERISTICS As String = "ModularDetailCharacteristics"
+    End Class
+
+    ''' <summary>
+    ''' WHERE fragments for GetListOfMasterItemsFromDB, one per master table record type.
+    ''' </summary>
+    Private Const cszRecordType_COLOR As String = "WHERE RTRIM([TYPE]) = 'COLOR'"
+    Private Const cszRecordType_GLZCLR As String = "WHERE RTRIM([TYPE]) = 'GLZCLR'"
+    Private Const cszRecordType_WW2GLZ As String = "WHERE RTRIM([TYPE]) = 'WW2GLZ'"
+    Private Const cszRecordType_SPCCHRCLR As String = "WHERE RTRIM([TYPE]) = 'SPCCHR'"
+    Private Const cszRecordType_ANTCFG As String = "WHERE RTRIM([TYPE]) = 'ANTCFG'"
+
+    ''' <summary>Every item base record, as the cache copies them.</summary>
+    Private Const strBulkSQL As String = RFIDItemBaseSelect
+
+    ''' <summary>
+    ''' One item base record and, as ParentItemNR, the process code of its product group and
+    ''' finishing characteristic. {0} is the item base as a SQL literal.
+    ''' </summary>
+    Private Const sqlLookForPaintedItemData As String =
+        "SELECT i.*, pc.ProcessCode AS ParentItemNR FROM RFIDItemBase i LEFT JOIN RFIDProcessCode pc " &
+        "ON RTRIM(pc.ProductGroup) = RTRIM(i.ProductGroup) AND RTRIM(pc.FinishingCharacteristic) = RTRIM(i.FinishingCharacteristic) " &
+        "WHERE RTRIM(i.ItemBase) = {0}"
+
+    ''' <summary>
+    ''' The registry of cache tables, each with its CREATE and its host SELECT.
+    ''' </summary>
+    Shared Sub New()
+        TableRegistry = New SortedList(Of String, SQLTableInfo)
+        For Each Info As SQLTableInfo In {
+            New SQLTableInfo("MasterTable", MasterTableSchema, MasterTableSelect),
+            New SQLTableInfo("MasterTableXRef", MasterTableXRefSchema, MasterTableXRefSelect),
+            New SQLTableInfo("PaintedItemStructure", PaintedItemStructureSchema, PaintedItemStructureSelect),
+            New SQLTableInfo("RFIDItemBase", RFIDItemBaseSchema, RFIDItemBaseSelect),
+            New SQLTableInfo("RFIDProcessCode", RFIDProcessCodeSchema, RFIDProcessCodeSelect),
+            New SQLTableInfo("RFIDKronosBadgeNo", RFIDKronosBadgeNoSchema, RFIDKronosBadgeNoSelect),
+            New SQLTableInfo("RFIDBadgeNoRights", RFIDBadgeNoRightsSchema, RFIDBadgeNoRightsSelect),
+            New SQLTableInfo("RFIDReadLocation", RFIDReadLocationSchema, RFIDReadLocationSelect)}
+            TableRegistry.Add(Info.TableName, Info)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Host connection string, and the folder of the local cache (HostCache.sdf and its version
+    ''' file). A cache of another schema version is set aside here.
+    ''' </summary>
+    Public Sub New(ByVal DBConnectString As String, ByVal DataDirectory As String)
+        Me.CoreSqlConnectString = DBConnectString
+        _localDbPath = Path.Combine(DataDirectory, HostCacheFileName)
+        _versionFilePath = Path.Combine(DataDirectory, HostCacheVersionKey & ".txt")
+        _localHostDbConnectString = "Data Source=" & _localDbPath
+        CheckCacheVersion()
+    End Sub
+
+    ' The other parts read the cache's connection string and copy time under these names.
+    Private ReadOnly Property m_cnszDevice As String
+        Get
+            Return _localHostDbConnectString
+        End Get
+    End Property
+    ''' <summary>
+    ''' CreateMissingTables reads this field. CreateDatabaseFile takes its own ConnectionString
+    ''' parameter, which hides this field inside that method.
+    ''' </summary>
+    Private ReadOnly Property ConnectionString As String
+        Get
+            Return _localHostDbConnectString
+        End Get
+    End Property
+    Private ReadOnly Property m_dtLastMasterTableSync As DateTime
+        Get
+            Return _bulkCopyTimeStamp
+        End Get
+    End Property
+
+End Class
