@@ -44,6 +44,14 @@ Public Sub New(ByVal binding As System.ServiceModel.Channels.Binding, ByVal remo
   MyBase.New(binding, remoteAddress)
 End Sub
 
+''' <summary>
+''' Ends the client at once. Mono's ClientBase.Abort connects again after a failed connect and
+''' throws from there; the factory's Abort ends the client and its channel without connecting.
+''' </summary>
+Public Shadows Sub Abort()
+  MyBase.ChannelFactory.Abort()
+End Sub
+
 Public Function GetVersion() As String Implements RenleTro.CabineTRACK.CALVENEX.ICabineTRACKData.GetVersion
   Return MyBase.Channel.GetVersion
 End Function
