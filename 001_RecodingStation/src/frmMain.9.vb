@@ -241,14 +241,14 @@ Partial Public Class frmMain
                     End If
                     If epc IsNot Nothing Then
                         If TypeOf epc Is IAWCTag Then
-                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.EPCHexString & _
+                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.FullEPCHexString & _
                                               " - Status: " & CStr(success) & " - Error Message: " & errorMessage)
                         Else
-                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.EPCHexString)
+                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.FullEPCHexString)
                         End If
 
                     Else
-                        AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.EPCHexString)
+                        AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.FullEPCHexString)
                     End If
 
                     ' Let's process this success/failure clearing the list for success.
