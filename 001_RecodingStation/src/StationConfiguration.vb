@@ -203,7 +203,7 @@ Public Class StationConfiguration
         config.EncryptionKey = "ENCRYPTION_KEY_PLACEHOLDER"
         ' Pipe-separated property names; only names that match a property exactly are encrypted,
         ' so renaming SQLPassword without updating this list writes it to the file as plain text.
-        config.PropertiesToEncrypt = "CabinePassword|SQLPassword|CALVENEX96_LegacyMode"
+        config.PropertiesToEncrypt = String.Join(",", "CabinePassword|SQLPassword|CALVENEX96_LegacyMode".Split("|"c).Where(Function(n) GetType(StationConfiguration).GetProperty(n) IsNot Nothing))
 
         Return config
     End Function
