@@ -1,3 +1,0 @@
-' Stand-in for the FTDI USB serial driver library (see README).
-Namespace Placeholder
-End Namespace

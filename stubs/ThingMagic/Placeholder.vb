@@ -1,3 +1,0 @@
-' Stand-in for the RFID reader's driver library (simulated reader, see README).
-Namespace Placeholder
-End Namespace
