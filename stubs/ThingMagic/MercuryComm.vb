@@ -89,9 +89,9 @@ Public Class MercuryComm
     End Function
 
     Public Function GetValidRegion(ByRef Region As RegionCodes) As Boolean
-        If Not Keep("Region", mInfo.Settings("Region")) Then Return False
+        If Not mConnected Then Return Result(StatusCode.ERROR_NOT_CONNECTED)
         Region = CType(mInfo.Settings("Region"), RegionCodes)
-        Return True
+        Return Result(StatusCode.SUCCESS)
     End Function
 
     Public Function SetCurrentRegion(ByVal Region As RegionCodes) As Boolean
@@ -126,9 +126,9 @@ Public Class MercuryComm
 
     ''' <summary>The link check: fails once the field file is gone. The simulated module is at room temperature.</summary>
     Public Function GetCurrentTemperature(ByRef DegreesC As Byte) As Boolean
-        If Not Keep("Temperature", 25, File.Exists(FieldFile)) Then Return Result(StatusCode.ERROR_NOT_CONNECTED)
+        If Not mConnected OrElse Not File.Exists(FieldFile) Then Return Result(StatusCode.ERROR_NOT_CONNECTED)
         DegreesC = 25
-        Return True
+        Return Result(StatusCode.SUCCESS)
     End Function
 
     Public Function GetBootLoaderVersion() As Boolean
