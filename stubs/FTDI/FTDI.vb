@@ -10,9 +10,6 @@ Public Class FTDI
 
     Public Enum StatusCode
         FT_OK = 0
-        FT_DEVICE_NOT_FOUND = 2
-        FT_DEVICE_NOT_OPENED = 3
-        FT_IO_ERROR = 4
     End Enum
 
     Public Enum Data_Bits As Byte

@@ -49,15 +49,12 @@ Public Class FTDIUSBPort
         Return False
     End Function
 
+    ''' <summary>Writes the text, one byte a character.</summary>
     Public Function Write(ByVal Data As String) As Boolean
-        Dim Bytes() As Byte = Text.Encoding.GetEncoding(28591).GetBytes(Data)
-        Return Write(Bytes, Bytes.Length)
-    End Function
-
-    Public Function Write(ByVal Data() As Byte, ByVal Count As Integer) As Boolean
         If mStream Is Nothing Then Return False
         Try
-            mStream.Write(Data, 0, Count)
+            Dim Bytes() As Byte = Text.Encoding.GetEncoding(28591).GetBytes(Data)
+            mStream.Write(Bytes, 0, Bytes.Length)
             Return True
         Catch ex As Exception
             Return False
