@@ -35,8 +35,10 @@ Public Class MercuryComm
         mInfo.Settings("WriteTxPower") = 3000
     End Sub
 
-    Public ReadOnly Property MinTxPower_dBm As Double = 5
-    Public ReadOnly Property MaxTxPower_dBm As Double = 30
+    ' The model's power limits, the same for every reader: frmMain sets TxPower (clamped to them)
+    ' before M5eControl has made its MercuryComm.
+    Public Shared ReadOnly Property MinTxPower_dBm As Double = 5
+    Public Shared ReadOnly Property MaxTxPower_dBm As Double = 30
 
     Public ReadOnly Property IsConnected As Boolean
         Get
