@@ -48,11 +48,12 @@ INSERT INTO Station (StationId, Name, Description, IPAddress, StationAlias, Plan
 CREATE TABLE TagObservation (RecordId INTEGER PRIMARY KEY, TagUniqueId nvarchar(20) COLLATE CI, Timestamp datetime NOT NULL, EPCData nvarchar(64), AreaName nvarchar(30), ReaderId int, Antenna int, ObservationType nvarchar(20) COLLATE CI, GroupId nvarchar(40), Location nvarchar(30), UserId nvarchar(30), LocationCode nvarchar(30), DefectCode nvarchar(30), Comment nvarchar(255), RecodeDeterminesScrapStatus bit, Code3 nvarchar(30), Code4 nvarchar(30));
 CREATE TABLE TagObservationSubCode (RecordId int NOT NULL, Code1 nvarchar(30), Code2 nvarchar(30), Flag1 bit);
 
--- Stored procedures: parameters in call order, body in T-SQL as the host translates it
+-- Stored procedures: parameters in call order, body in T-SQL as the host translates it. The
+-- observation type arrives cut to its first 6 characters (the callers' parameter size).
 CREATE TABLE HostProcedure (Name nvarchar(128) PRIMARY KEY COLLATE CI, Params nvarchar(200), Body nvarchar(2000));
 INSERT INTO HostProcedure VALUES
  ('SP_CALVENEX_GetTagHistory', '@TagUniqueId', 'SELECT Timestamp, EPCData, AreaName, ReaderId, Antenna, ObservationType, Location, UserId, LocationCode, DefectCode, Comment, RecodeDeterminesScrapStatus, GroupId FROM TagObservation WHERE TagUniqueId = @TagUniqueId ORDER BY Timestamp, RecordId'),
- ('SP_CALVENEX_GetTagHistoryByObservationType', '@TagUniqueId,@ObservationType', 'SELECT Timestamp, EPCData, AreaName, ReaderId, Antenna, ObservationType, Location, UserId, LocationCode, DefectCode, Comment, RecodeDeterminesScrapStatus, GroupId FROM TagObservation WHERE TagUniqueId = @TagUniqueId AND ObservationType = @ObservationType ORDER BY Timestamp, RecordId');
+ ('SP_CALVENEX_GetTagHistoryByObservationType', '@TagUniqueId,@ObservationType', 'SELECT Timestamp, EPCData, AreaName, ReaderId, Antenna, ObservationType, Location, UserId, LocationCode, DefectCode, Comment, RecodeDeterminesScrapStatus, GroupId FROM TagObservation WHERE TagUniqueId = @TagUniqueId AND substr(ObservationType, 1, 6) = @ObservationType ORDER BY Timestamp, RecordId');
 
 CREATE TABLE HostInfo (Name nvarchar(30) PRIMARY KEY, Value nvarchar(100));
 INSERT INTO HostInfo VALUES ('Version', '1.0.0 (stand-in)');
