@@ -37,7 +37,7 @@ Public Module HostDb
         s = Regex.Replace(s, "(\[?\w+\]?\.)?\[?dbo\]?\.", "", IC)
         s = Regex.Replace(s, "\bSET\s+\w+\s+(ON|OFF)\b;?", "", IC)
         Dim m As Match = Regex.Match(s, "\bSELECT\s+TOP\s*\(?\s*(\d+)\s*\)?", IC)
-        If m.Success Then s = s.Remove(m.Index, m.Length).Insert(m.Index, "SELECT").TrimEnd(" "c, ";"c, vbCr, vbLf) & " LIMIT " & m.Groups(1).Value
+        If m.Success Then s = s.Remove(m.Index, m.Length).Insert(m.Index, "SELECT ").TrimEnd(" "c, ";"c, vbCr, vbLf) & " LIMIT " & m.Groups(1).Value
         Return s
     End Function
 
