@@ -12,14 +12,23 @@ Public Class CabineTRACKService
 
     Private Const ItemColumns As String = "SELECT * FROM RFIDItemBase"
 
-    ''' <summary>Serves the contract at both addresses the station uses (HostControl and CoreClientControl).</summary>
+    ''' <summary>
+    ''' Serves the contract at both addresses the station uses (HostControl and CoreClientControl);
+    ''' the station's tag encodings are registered so that an observation gives its tag's unique id.
+    ''' </summary>
     Public Shared Function Open(ByVal Address As String, ByVal Port As Integer) As ServiceHost
+        CALVENEX128Factory.Register() : CALVENEX96Factory.Register() : CALVENEXPlacardFactory.Register()
+        CALVENEXEmployeeFactory.Register() : CALVENEXBayTagFactory.Register()
         Dim Host As New ServiceHost(New CabineTRACKService())
         Dim Binding As New NetTcpBinding(SecurityMode.None) With {.MaxReceivedMessageSize = 16 * 1024 * 1024}
         For Each Path As String In {"CabineTRACKData", "CabineTRACK/CabineTRACKData"}
             Host.AddServiceEndpoint(GetType(ICabineTRACKData), Binding, String.Format("net.tcp://{0}:{1}/{2}", Address, Port, Path))
         Next
-        Host.Open()
+        ' Mono's ServiceHost.Open leaves an ambient transaction on its thread, which SqlClient
+        ' connections there would enlist in; so it opens on a thread of its own.
+        Dim Opener As New Threading.Thread(AddressOf Host.Open)
+        Opener.Start()
+        Opener.Join()
         Return Host
     End Function
 

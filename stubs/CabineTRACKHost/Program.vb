@@ -22,6 +22,8 @@ Module Program
         HostDb.Open(Opt("--db"), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed.sql"))
         Dim Sql As New TdsServer(IPAddress.Parse(Opt("--address")), CInt(Opt("--sql-port")))
         Sql.Start()
+        CabineTRACKService.Open(Opt("--address"), CInt(Opt("--wcf-port")))
+        Console.WriteLine("CabineTRACK data service on net.tcp://{0}:{1}/CabineTRACKData and /CabineTRACK/CabineTRACKData", Opt("--address"), Opt("--wcf-port"))
         Console.WriteLine("SQL Server (TDS) on {0},{1}; database {2}", Opt("--address"), Opt("--sql-port"), Opt("--db"))
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
         Return 0
