@@ -24,7 +24,10 @@ CREATE TABLE MasterTable (TYPE nchar(6) NOT NULL COLLATE CI, LocationID nchar(2)
 INSERT INTO MasterTable VALUES
  ('COLOR', '01', 'CH', 'Cherry', ''), ('COLOR', '01', 'NT', 'Natural', ''), ('COLOR', '01', 'ES', 'Espresso', ''),
  ('GLZCLR', '01', 'BG', 'Brown glaze', ''), ('WW2GLZ', '01', 'WB', 'White base glaze', ''), ('SPCCHR', '01', 'DS', 'Distressed', ''),
- ('RECODE', '01', 'DMG', 'Damaged part', 'RECODE'), ('RECODE', '01', 'MIS', 'Mislabeled', 'RECODE'), ('RECODE', '01', 'INI', 'New tag', 'INITIALIZE');
+ ('RECODE', '01', 'DMG', 'Damaged part', 'Inventory Control'), ('RECODE', '01', 'MIS', 'Mislabeled', 'Inventory Control'),
+ ('RECODE', '01', 'KDM', 'Tag damaged', 'Kill Tag'), ('RECODE', '01', 'KSC', 'Part scrapped', 'Kill Tag'), ('RECODE', '01', 'NEW', 'New part', 'Initialize Tags'),
+ ('RECODE', '01', 'RTG', 'Tag lost', 'Initialize Tags'), ('RECODE', '01', 'RPF', 'Finish repaired', 'Repair Finish'), ('RECODE', '01', 'PNT', 'Painted', 'Paint Recode'),
+ ('RECODE', '01', 'RRS', 'Recode', 'RecodeReasons');
 CREATE TABLE MasterTableXRef (GroupingType nchar(12) NOT NULL COLLATE CI, LocationID nchar(2) NOT NULL, Code1 nchar(10) NOT NULL COLLATE CI, Code2 nchar(10) NOT NULL);
 INSERT INTO MasterTableXRef VALUES ('COLORGLAZE', '01', 'CH', 'BG');
 CREATE TABLE moItm (ItemBase nchar(12) NOT NULL COLLATE CI, ProductGroup nchar(10) NOT NULL COLLATE CI, Code nchar(10) NOT NULL, CodeData nchar(50) NOT NULL);
