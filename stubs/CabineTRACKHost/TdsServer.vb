@@ -54,6 +54,7 @@ Public Class TdsServer
                         Case &H10 : LoginAck(w)
                         Case &H1, &H3 : Request(Type, Msg, w)
                         Case &H6 : Done(w, &HFD, &H20, 0, 0)
+                        Case &HE : Transaction(Msg, w)
                         Case Else : Done(w, &HFD, 0, 0, 0)
                     End Select
                     Send(s, o.ToArray())
@@ -118,6 +119,24 @@ Public Class TdsServer
     End Sub
 
     ''' <summary>
+    ''' Transaction requests are acknowledged (ENVCHANGE begin, commit or rollback) while every
+    ''' statement commits as it runs: the callers begin none, but SqlClient enlists in the ambient
+    ''' transaction that Mono's WCF client leaves on its thread.
+    ''' </summary>
+    Private Shared Sub Transaction(ByVal Msg() As Byte, ByVal w As BinaryWriter)
+        Dim Request As Integer = BitConverter.ToUInt16(Msg, BitConverter.ToInt32(Msg, 0))
+        If Request = 5 OrElse Request = 7 OrElse Request = 8 Then
+            w.Write(CByte(&HE3)) : w.Write(CUShort(11)) : w.Write(CByte(If(Request = 5, 8, Request + 2)))
+            If Request <> 5 Then w.Write(CByte(0))
+            w.Write(CByte(8)) : w.Write(1L)
+            If Request = 5 Then w.Write(CByte(0))
+            Done(w, &HFD, 0, 0, 0)
+        Else
+            ErrorReply(w, "Distributed transactions are not supported.")
+        End If
+    End Sub
+
+    ''' <summary>
     ''' A SQL batch (text; "procname args" calls a stored procedure) or an RPC (a stored procedure
     ''' by name, or sp_executesql with the statement, its declarations and the parameters).
     ''' </summary>
@@ -158,14 +177,17 @@ Public Class TdsServer
                 Results(w, HostDb.CallProcedure(Proc, Params), True)
             End If
         Catch ex As Exception
-            ' ERROR token (class 16), then DONE with the error bit: a SqlException for the caller.
-            Dim Text As String = ex.Message
-            w.Write(CByte(&HAA)) : w.Write(CUShort(4 + 1 + 1 + 2 + 2 * Text.Length + 1 + 2 * 15 + 1 + 4))
-            w.Write(50000) : w.Write(CByte(1)) : w.Write(CByte(16))
-            w.Write(CUShort(Text.Length)) : w.Write(Encoding.Unicode.GetBytes(Text))
-            BVarChar(w, "CabineTRACKHost") : BVarChar(w, "") : w.Write(0)
-            Done(w, &HFD, 2, 0, 0)
+            ErrorReply(w, ex.Message)
         End Try
+    End Sub
+
+    ''' <summary>ERROR token (class 16), then DONE with the error bit: a SqlException for the caller.</summary>
+    Private Shared Sub ErrorReply(ByVal w As BinaryWriter, ByVal Text As String)
+        w.Write(CByte(&HAA)) : w.Write(CUShort(4 + 1 + 1 + 2 + 2 * Text.Length + 1 + 2 * 15 + 1 + 4))
+        w.Write(50000) : w.Write(CByte(1)) : w.Write(CByte(16))
+        w.Write(CUShort(Text.Length)) : w.Write(Encoding.Unicode.GetBytes(Text))
+        BVarChar(w, "CabineTRACKHost") : BVarChar(w, "") : w.Write(0)
+        Done(w, &HFD, 2, 0, 0)
     End Sub
 
     ''' <summary>Reads one RPC parameter value (TYPE_INFO then data) of the types the client sends.</summary>
