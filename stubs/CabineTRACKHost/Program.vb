@@ -11,14 +11,13 @@ Module Program
     Function Main(ByVal Args() As String) As Integer
         Dim Opt As New Dictionary(Of String, String) From {{"--address", "127.0.0.1"}, {"--wcf-port", "14230"}, {"--sql-port", "14330"},
             {"--db", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CabineTRACKHost.db")}}
-        For i As Integer = 0 To Args.Length - 2 Step 2
-            If Not Opt.ContainsKey(Args(i)) Then Exit For
+        For i As Integer = 0 To Args.Length - 1 Step 2
+            If i + 1 >= Args.Length OrElse Not Opt.ContainsKey(Args(i)) Then
+                Console.Error.WriteLine("usage: CabineTRACKHost.exe [--address IP] [--wcf-port N] [--sql-port N] [--db FILE]")
+                Return 2
+            End If
             Opt(Args(i)) = Args(i + 1)
         Next
-        If Args.Length Mod 2 <> 0 OrElse Args.Where(Function(a, i) i Mod 2 = 0 AndAlso Not Opt.ContainsKey(a)).Any() Then
-            Console.Error.WriteLine("usage: CabineTRACKHost.exe [--address IP] [--wcf-port N] [--sql-port N] [--db FILE]")
-            Return 2
-        End If
         HostDb.Open(Opt("--db"), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed.sql"))
         Dim Sql As New TdsServer(IPAddress.Parse(Opt("--address")), CInt(Opt("--sql-port")))
         Sql.Start()
