@@ -28,7 +28,7 @@ Partial Public Class frmMain
             Dim currentShift3StartTime = App.Configuration.Shift3StartTime
             Dim currentVerboseLoggingEnabled As Boolean = App.Configuration.VerboseLoggingEnabled
 
-            Dim loggedInUser As CALVENEXUser = m_userSession.CurrentUser
+            Dim loggedInUser As CALVENEXUser = If(m_userSession Is Nothing, Nothing, m_userSession.CurrentUser) ' no badge reader until Options sets one
             Dim oldHostIPAdrs As String = App.Configuration.HostIPAdrs
 
             LogIfShiftStaffingSet()
@@ -81,7 +81,8 @@ Partial Public Class frmMain
             m_rfidControl.TxPower = App.Configuration.RG900_TxPower_dBm
             UpdateReaderStatus()
 
-            m_userSession.LogInUser(loggedInUser)
+            InitializeBadgeReader() ' the badge reader chosen in Options; the user stays logged in on it
+            If m_userSession IsNot Nothing Then m_userSession.LogInUser(loggedInUser)
             PopupWarningIfRequired()
 
         End Using
