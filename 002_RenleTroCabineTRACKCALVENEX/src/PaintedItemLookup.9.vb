@@ -64,7 +64,9 @@ Partial Public Class PaintedItemLookup
             New SQLTableInfo("RFIDProcessCode", RFIDProcessCodeSchema, RFIDProcessCodeSelect),
             New SQLTableInfo("RFIDKronosBadgeNo", RFIDKronosBadgeNoSchema, RFIDKronosBadgeNoSelect),
             New SQLTableInfo("RFIDBadgeNoRights", RFIDBadgeNoRightsSchema, RFIDBadgeNoRightsSelect),
-            New SQLTableInfo("RFIDReadLocation", RFIDReadLocationSchema, RFIDReadLocationSelect)}
+            New SQLTableInfo("RFIDReadLocation", RFIDReadLocationSchema, RFIDReadLocationSelect),
+            New SQLTableInfo("tblCALVENEXUser", "CREATE TABLE [tblCALVENEXUser] ( [badgenumber] nchar(10) NOT NULL, [employeename] nchar(30) NOT NULL, [readlocation] nchar(10) NULL, [fullreadlocation] nchar(10) NOT NULL )",
+                             "SELECT [badgenumber],[employeename],[readlocation],[fullreadlocation] FROM [tblCALVENEXUser]")} ' the user lookup reads it from the cache too
             TableRegistry.Add(Info.TableName, Info)
         Next
     End Sub
