@@ -1,13 +1,17 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.ServiceModel
 Imports CabineTRACKHost
+Imports Recoding_Station
 Imports RenleTro.CabineTRACK.CALVENEX
+Imports RenleTro.RFID.EPCglobal.TDS
+Imports RenleTro.RFID.EPCglobal.TDS.SGTIN
 Imports Xunit
 
 ''' <summary>
-''' The station's own host code (PaintedItemLookup, DBManager) against the plant host stand-in,
-''' started once for these tests on free ports over a new database.
+''' The station's own host code (PaintedItemLookup, DBManager, CoreClientControl) against the
+''' plant host stand-in, started once for these tests on free ports over a new database.
 ''' </summary>
 Public Class HostTests
     Private Shared ReadOnly SqlPort As Integer = FreePort()
@@ -55,5 +59,58 @@ Public Class HostTests
         Assert.True(Lookup.LookupRFIDItemBase("DF0630OAK", Item, FromHost, Stamp))
         Assert.False(FromHost)
         Assert.Equal("Drawer front 6x30 oak", Item.Description)
+    End Sub
+
+    <Fact>
+    Public Sub TagHistoryComesByStoredProcedureAfterTheObservationsAreLogged()
+        App.Configuration.SQLDataSource = "127.0.0.1," & SqlPort
+        App.Configuration.SQLIntegratedSecurity = False
+        Dim Tag As EPCEncoding = New CALVENEX128(FilterValues.Component, ProcessCodes.NoMark, "DR1530MPL", 1, 1, 1, #1/2/2026#, 1, 77)
+        ' Mono's WCF client leaves an ambient transaction on its thread, which SqlClient there would
+        ' enlist in (and fail); so the observations are logged from a thread of their own.
+        Dim Replies As New List(Of StationReply_v2)
+        Dim Sender As New Threading.Thread(
+            Sub()
+                Dim Client As New CabineTRACKDataClient(New NetTcpBinding(SecurityMode.None), New EndpointAddress(String.Format("net.tcp://127.0.0.1:{0}/CabineTRACKData", WcfPort)))
+                For Each Type As TagObservation.ObservationType In {TagObservation.ObservationType.PreFinishIn, TagObservation.ObservationType.Repair}
+                    Replies.Add(Client.LogTagObservation_v2(New TagObservation(#1/2/2026 3:04:05 AM#, Tag, "RECODE01", 1, 2, Type) With {.GroupId = "G", .Location = "L", .Comment = "CH"}))
+                Next
+                Client.Close()
+            End Sub)
+        Sender.Start()
+        Sender.Join()
+        Assert.Equal(2, Replies.Where(Function(r) Not r.IsError).Count())
+
+        Dim History As List(Of TagObservation) = Nothing
+        Dim Db As New DBManager(SqlConnectString(SqlPort))
+        Assert.True(Db.GetTagHistoryByObservationType(Tag.UniqueId, TagObservation.ObservationType.FinishGenerated, History))
+        Assert.Equal("CH", Assert.Single(History).Comment)
+        Assert.True(Db.GetTagHistory(Tag.UniqueId, History))
+        Assert.Equal(New TagObservation.ObservationType() {TagObservation.ObservationType.PreFinishIn, TagObservation.ObservationType.Repair}, History.Select(Function(o) o.ObsType).ToArray())
+        Assert.Equal("RECODE01", History(1).StationName)
+        Assert.False(New DBManager(SqlConnectString(FreePort())).GetTagHistory(Tag.UniqueId, History))
+        Assert.Null(History)
+    End Sub
+
+    <Fact>
+    Public Sub HostLinkLogsOnAndReportsASecondInitializeOfATagAsDuplicate()
+        Dim Link As New CoreClientControl("127.0.0.1", WcfPort, SqlConnectString(SqlPort))
+        Dim LogOn As New Concurrent.BlockingCollection(Of StationLogOnReply), Duplicates As New Concurrent.BlockingCollection(Of TagObservation)
+        AddHandler Link.ConnectionStatusChanged, Sub(s, Connected, Reply) If Connected Then LogOn.Add(Reply)
+        AddHandler Link.DuplicateTagProduced, Sub(Obs, Buffered) Duplicates.Add(Obs)
+        Link.Start()
+        Try
+            Dim Reply As StationLogOnReply = Nothing, Duplicate As TagObservation = Nothing
+            Assert.True(LogOn.TryTake(Reply, 20000))
+            Assert.Equal("RECODE01", Reply.Name)
+            Dim Tag As EPCEncoding = New CALVENEX128(FilterValues.Component, ProcessCodes.NoMark, "DR1530MPL", 1, 1, 1, #1/2/2026#, 1, 78)
+            For i As Integer = 1 To 2
+                Link.LogTagObservation(New TagObservation(Date.Now, Tag, "RECODE01", 1, 1, TagObservation.ObservationType.Initialize) With {.GroupId = "G", .Location = "L"})
+            Next
+            Assert.True(Duplicates.TryTake(Duplicate, 20000))
+            Assert.Equal(Tag.UniqueId, Duplicate.TagId.UniqueId)
+        Finally
+            Link.ShutdownWithWait(5000)
+        End Try
     End Sub
 End Class
