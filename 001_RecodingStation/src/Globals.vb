@@ -31,6 +31,8 @@ Public Module Globals
         Builder.ConnectTimeout = 5   'seconds
         Builder.DataSource = App.Configuration.SQLDataSource
         Builder.InitialCatalog = InitialCatalog   'Database
+        ' Under Mono a WCF client leaves an ambient transaction on its thread; SQL must not join it.
+        Builder.Enlist = False
         ' The user ID and password are used only when integrated security is off.
         If App.Configuration.SQLIntegratedSecurity = True Then
             Builder.IntegratedSecurity = True
