@@ -324,13 +324,13 @@ Partial Public Class frmMain
         Dim itemNumber As String = Ctrl.Text.Trim()
         Dim itemBase As RFIDItemBaseRecord = Nothing
 
-        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, ITEMNUMBER_CALVENEX_REGEX) Then
             itemNumber = itemNumber.Substring(2)
             Ctrl.Text = itemNumber
             DirectCast(Ctrl, TextBox).SelectionStart = Ctrl.Text.Length
         End If
 
-        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, ITEMNUMBER_REGEX) Then
             If _coreClient.LookupItemBase(itemNumber, itemBase, False, Date.MinValue) Then
                 lblRecodeCurrentItemNumDescription.Text = itemBase.Description
                 ' The new item number's check depends on the current item number, so it is
@@ -371,13 +371,13 @@ Partial Public Class frmMain
         Dim itemNumber As String = Ctrl.Text.Trim()
         Ctrl.Text = itemNumber
 
-        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, ITEMNUMBER_CALVENEX_REGEX) Then
             itemNumber = itemNumber.Substring(2)
             Ctrl.Text = itemNumber
             DirectCast(Ctrl, TextBox).SelectionStart = Ctrl.Text.Length
         End If
 
-        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, "") Then
+        If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, ITEMNUMBER_REGEX) Then
             If _coreClient.LookupItemBase(itemNumber, _recodeNewItemBase, False, Date.MinValue) Then
                 lblRecodeNewItemNumDescription.Text = _recodeNewItemBase.Description
 

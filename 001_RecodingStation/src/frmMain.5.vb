@@ -142,13 +142,11 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' The item is replaced by a clone, not moved. Afterward the caller's reference points to the
-    ''' removed item, so any further change to the row must be made before this call.
+    ''' The item itself is moved: Mono's ListView paints no sub-item text of a cloned item.
     ''' </summary>
     Private Sub MoveToTopOfList(ByVal List As ListView, ByVal Item As ListViewItem)
-        Dim newLvi As ListViewItem = CType(Item.Clone, ListViewItem)
         List.Items.Item(Item.Index).Remove()
-        List.Items.Insert(0, newLvi)
+        List.Items.Insert(0, Item)
     End Sub
 
     Private Sub AddReadTagRecord(ByVal Tag As IAWCTag)

@@ -420,7 +420,7 @@ Partial Class frmMain
         Me.txtComment.Name = "txtComment"
         Me.txtComment.Size = New System.Drawing.Size(307, 22)
         Me.txtComment.TabIndex = 3
-        Me.txtComment.Visible = False
+        Me.txtComment.Visible = True
         '
         'lblComment
         '
@@ -431,7 +431,7 @@ Partial Class frmMain
         Me.lblComment.Size = New System.Drawing.Size(67, 16)
         Me.lblComment.TabIndex = 2
         Me.lblComment.Text = "Comment"
-        Me.lblComment.Visible = False
+        Me.lblComment.Visible = True
         '
         'txtQuantity
         '
