@@ -67,15 +67,15 @@ Partial Public Class frmMain
                 ' selected.
                 Select Case CStr(selectedButton.Tag)
                     Case "Recode"
-                        itwM7hQGBQ(cbRecodeReasonCode, "Recode")
+                        LoadModeReasonCodes(cbRecodeReasonCode, "Recode")
                         tbcModes.SelectedIndex = 0
                     Case "PaintRecode"
-                        itwM7hQGBQ(cbPaintReasonCode, "PaintRecode")
+                        LoadModeReasonCodes(cbPaintReasonCode, "PaintRecode")
                         tbcModes.SelectedIndex = 5
                         GetColorCodesFromMasterTable()
                         LogPaintTag(False)
                     Case "Kill"
-                        itwM7hQGBQ(cbKillReasonCode, "Kill")
+                        LoadModeReasonCodes(cbKillReasonCode, "Kill")
 
                         ' Kill is gated on the second installed resource code. On refusal the
                         ' previous mode is only repainted, because the recursive call sees the
@@ -95,7 +95,7 @@ Partial Public Class frmMain
 
                         RenleTro.Windows.Forms.BigMessageBox.Show("Killed tags can no longer be read. Please make sure all requirements for killing tags are met before continuing.", "Kill Tags", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
                     Case "RepairTag"
-                        itwM7hQGBQ(cbRepairReasonCode, "RepairTag")
+                        LoadModeReasonCodes(cbRepairReasonCode, "RepairTag")
                         tbcModes.SelectedIndex = 3
                     Case "RewriteTag"
                         If Not CheckPassword(App.Configuration.InstalledResourceCode2) Then
@@ -125,7 +125,7 @@ Partial Public Class frmMain
                         ElseIf gNYWMwahKw Is selectedButton Then
                             Exit Sub
                         Else
-                            itwM7hQGBQ(cbInitReasonCode, "Initialize")
+                            LoadModeReasonCodes(cbInitReasonCode, "Initialize")
 
                             ' Initializing tags is refused until a station log-on reply exists.
                             If vgZWXlJyLy Is Nothing Then

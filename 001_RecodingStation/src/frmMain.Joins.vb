@@ -214,9 +214,6 @@ Partial Public Class frmMain
     Private Sub InitializeToolMode(ByVal selectedButton As Button)
         SetRunMode(selectedButton)
     End Sub
-    Private Sub itwM7hQGBQ(ByVal cbox As ComboBox, ByVal resource As String)
-        PopulateRecodeReasonCodes(cbox, resource)
-    End Sub
     Private Function InitialChecks() As Boolean
         Return AllowReadWrite
     End Function
@@ -250,6 +247,21 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Methods called but written nowhere "
+    ''' <summary>
+    ''' Loads a mode's reason codes. The master table groups them under the names HandleLogOut
+    ''' reloads them by, so the mode's group is kept on mnuInstalledResource for that.
+    ''' </summary>
+    Private Sub LoadModeReasonCodes(ByVal cbox As ComboBox, ByVal mode As String)
+        Select Case mode
+            Case "Recode" : mnuInstalledResource.Tag = "Inventory Control"
+            Case "Kill" : mnuInstalledResource.Tag = "Kill Tag"
+            Case "Initialize" : mnuInstalledResource.Tag = "Initialize Tags"
+            Case "RepairTag" : mnuInstalledResource.Tag = "Repair Finish"
+            Case "PaintRecode" : mnuInstalledResource.Tag = "Paint Recode"
+        End Select
+        PopulateRecodeReasonCodes(cbox, CStr(mnuInstalledResource.Tag))
+    End Sub
+
     ''' <summary>Fills the reason boxes from the shared lists (empty until a mode loads them from the host).</summary>
     Private Sub LoadReasonCodes()
         cbRecodeReasonCode.Items.Clear()
