@@ -191,8 +191,8 @@ Partial Public Class frmMain
     Private Const CORE_CLIENT_RECODE_REASON_CODE_TABLE As String = "RECODE" ' master table record type of the reason codes
     Private Const MULTI_TAG_MESSAGE As String = "(More than one tag read)"
     Private Const NO_TAG_MESSAGE As String = "(NA - No record)"
-    Private Const ITEMNUMBER_REGEX As String = conCALVENEXCodeType1
-    Private Const ITEMNUMBER_CALVENEX_REGEX As String = conCALVENEXCodeType2 ' two digits before the item number
+    Private Const ITEMNUMBER_REGEX As String = "^[A-Z0-9][A-Z0-9-]{0,12}$" ' an item base: 1-13 upper-case letters, digits, dashes
+    Private Const ITEMNUMBER_CALVENEX_REGEX As String = "^[0-9]{2}[A-Z][A-Z0-9-]{0,12}$" ' a label's two digits before an item base
     Private Const FILLER_ITEM_NUMBER As String = "FILLER"
     ' Substitution reason codes, numbered as DoCheckSubstitutionCode numbers its cases.
     Private Const CHK_SUB_CODE_EQUIPMENTAL_SUBSTITUTE As String = "0"
