@@ -281,8 +281,10 @@ Partial Public Class frmMain
         lblKillMessage.ForeColor = Color.Black
     End Sub
 
+    ''' <summary>A finish tag was recoded: beeps and adds it to the shift's paint count (LogPaintTag keeps it in the settings).</summary>
     Private Sub Beep1_Tick(ByVal beepNow As Boolean)
         If beepNow Then Beep()
+        LogPaintTag(beepNow)
     End Sub
 
     ''' <summary>Nothing to do here: the display's power settings belong to the desktop (no Windows calls under Mono).</summary>

@@ -22,12 +22,12 @@ INSERT INTO moItemLoc VALUES ('GP000101', 'DR1530MPL', 15, 30, 6, 'MPL', 'RP', '
 -- Master table codes and their cross references
 CREATE TABLE MasterTable (TYPE nchar(6) NOT NULL COLLATE CI, LocationID nchar(2) NOT NULL, Code nchar(10) NOT NULL COLLATE CI, CodeData nchar(50) NOT NULL, CodeData2 nchar(50) NOT NULL COLLATE CI);
 INSERT INTO MasterTable VALUES
- ('COLOR', '01', 'CH', 'Cherry', ''), ('COLOR', '01', 'NT', 'Natural', ''), ('COLOR', '01', 'ES', 'Espresso', ''),
+ ('COLOR', '01', 'CH', 'Cherry', 'CH'), ('COLOR', '01', 'NT', 'Natural', 'NT'), ('COLOR', '01', 'ES', 'Espresso', 'ES'),
  ('GLZCLR', '01', 'BG', 'Brown glaze', ''), ('WW2GLZ', '01', 'WB', 'White base glaze', ''), ('SPCCHR', '01', 'DS', 'Distressed', ''),
  ('RECODE', '01', 'DMG', 'Damaged part', 'Inventory Control'), ('RECODE', '01', 'MIS', 'Mislabeled', 'Inventory Control'),
  ('RECODE', '01', 'KDM', 'Tag damaged', 'Kill Tag'), ('RECODE', '01', 'KSC', 'Part scrapped', 'Kill Tag'), ('RECODE', '01', 'NEW', 'New part', 'Initialize Tags'),
  ('RECODE', '01', 'RTG', 'Tag lost', 'Initialize Tags'), ('RECODE', '01', 'RPF', 'Finish repaired', 'Repair Finish'), ('RECODE', '01', 'PNT', 'Painted', 'Paint Recode'),
- ('RECODE', '01', 'RRS', 'Recode', 'RecodeReasons');
+ ('RECODE', '01', 'RRS', 'Recode', 'RecodeReasons'), ('RECODE', '01', 'RSC', 'Scrapped', 'RecodeReasons');
 CREATE TABLE MasterTableXRef (GroupingType nchar(12) NOT NULL COLLATE CI, LocationID nchar(2) NOT NULL, Code1 nchar(10) NOT NULL COLLATE CI, Code2 nchar(10) NOT NULL);
 INSERT INTO MasterTableXRef VALUES ('COLORGLAZE', '01', 'CH', 'BG');
 CREATE TABLE moItm (ItemBase nchar(12) NOT NULL COLLATE CI, ProductGroup nchar(10) NOT NULL COLLATE CI, Code nchar(10) NOT NULL, CodeData nchar(50) NOT NULL);
@@ -49,6 +49,12 @@ INSERT INTO Station (StationId, Name, Description, IPAddress, StationAlias, Plan
 
 -- Tag observations logged through the data service, with their sub-codes
 CREATE TABLE TagObservation (RecordId INTEGER PRIMARY KEY, TagUniqueId nvarchar(20) COLLATE CI, Timestamp datetime NOT NULL, EPCData nvarchar(64), AreaName nvarchar(30), ReaderId int, Antenna int, ObservationType nvarchar(20) COLLATE CI, GroupId nvarchar(40), Location nvarchar(30), UserId nvarchar(30), LocationCode nvarchar(30), DefectCode nvarchar(30), Comment nvarchar(255), RecodeDeterminesScrapStatus bit, Code3 nvarchar(30), Code4 nvarchar(30));
+-- Pre-finish observations (colour in the comment) of finish tags DR1530MPLC #103 (one), #102 (two), #104 (a colour without a painted item)
+INSERT INTO TagObservation (TagUniqueId, Timestamp, EPCData, AreaName, ReaderId, Antenna, ObservationType, Comment) VALUES
+ ('9306546256019559', '2026-12-14 07:00:00.000', '21E01BECCCCB53CC0000104127AD0067', 'PAINT01', 1, 1, 'Pre-FIN In', 'CH'),
+ ('9306546256019558', '2026-12-14 07:00:00.000', '21E01BECCCCB53CC0000104127AD0066', 'PAINT01', 1, 1, 'Pre-FIN In', 'CH'),
+ ('9306546256019558', '2026-12-14 07:05:00.000', '21E01BECCCCB53CC0000104127AD0066', 'PAINT01', 1, 1, 'Pre-FIN In', 'NT'),
+ ('9306546256019560', '2026-12-14 07:00:00.000', '21E01BECCCCB53CC0000104127AD0068', 'PAINT01', 1, 1, 'Pre-FIN In', 'ES');
 CREATE TABLE TagObservationSubCode (RecordId int NOT NULL, Code1 nvarchar(30), Code2 nvarchar(30), Flag1 bit);
 
 -- Stored procedures: parameters in call order, body in T-SQL as the host translates it. The
