@@ -208,6 +208,11 @@ Public Class JobsKillRepairPaintTests
             S.Click(M.btnRFTScan)
             Assert.True(S.WaitFor(Function() M.lblRFTTagId.Text = c.Value OrElse (M.lblRFTStatus.Text = c.Value AndAlso Not M.btnRFTRepair.Enabled), 10), c.Value)
         Next
+        Dim Source As String = App.Configuration.SQLDataSource
+        App.Configuration.SQLDataSource = "127.0.0.1,1" ' the history's own connection finds no host SQL
+        S.Click(M.btnRFTScan)
+        Assert.True(S.WaitFor(Function() M.lblRFTStatus.Text = "Could Not query the tag history.", 20))
+        App.Configuration.SQLDataSource = Source
 
         File.WriteAllText(S.Field, StationFixture.TagLine(ProcessCodes.Double, "DR1530MPLC", 103))
         S.Click(M.btnRFTScan)
