@@ -46,6 +46,15 @@ Public Class StationFixture
         Dim WcfPort As Integer = FreePort(), SqlPort As Integer = FreePort(), ScanPort As Integer = FreePort()
         Host = Mono("CabineTRACKHost.exe", String.Format("--wcf-port {0} --sql-port {1} --db ""{2}""", WcfPort, SqlPort, Path.Combine(Dir, "host.db")))
         Scanner = Mono("BadgeScanner.exe", ScanPort.ToString())
+        Try
+            Start(WcfPort, SqlPort, ScanPort)
+        Catch
+            Host.Kill() : Scanner.Kill()
+            Throw
+        End Try
+    End Sub
+
+    Private Sub Start(ByVal WcfPort As Integer, ByVal SqlPort As Integer, ByVal ScanPort As Integer)
         Host.StandardOutput.ReadLine()
         Scanner.StandardOutput.ReadLine()
         SqlConnect = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CabineTRACK;User ID=station;Password=pw", SqlPort)
