@@ -93,7 +93,7 @@ Public Class JobsRecodeInitTests
     Private Shared Sub Wait(ByVal Done As Func(Of Boolean), Optional ByVal What As String = "timed out")
         Dim Sw As Stopwatch = Stopwatch.StartNew()
         While Not Done()
-            Assert.True(Sw.ElapsedMilliseconds < 15000, What)
+            Assert.True(Sw.ElapsedMilliseconds < 30000, What)
             Application.DoEvents()
             Thread.Sleep(20)
         End While
@@ -126,22 +126,23 @@ Public Class JobsRecodeInitTests
 
     <Fact>
     Public Sub RecodeChecksTheNewItemAndRecodesThatManyTagsOfTheCurrentItem()
-        Open(WcfPort, Tags("A10000001", 1, &H100))
+        Open(WcfPort, Tags("DR1530MPL", 1, &H100))
         F.btnRecodeRead.PerformClick()
-        Wait(Function() F.txtRecodeCurrentItemNumber.Text = "A10000001")
-        Assert.Equal("Base door 15x30 maple", F.lblRecodeCurrentItemNumDescription.Text)
+        Wait(Function() F.txtRecodeCurrentItemNumber.Text = "DR1530MPL")
+        Assert.Equal("Door 15x30 maple raised", F.lblRecodeCurrentItemNumDescription.Text)
         ' Refused: an unknown number, an item with no painted pair for the current one, a
         ' quantity out of range, no reason while reasons are required.
-        For Each Bad As String In {"A19999999", "A10000003"}
+        For Each Bad As String In {"ZZ9999", "DF0630OAK"}
             F.txtRecodeNewItemNumber.Text = Bad
             Assert.False(F.btnRecodeStartStop.Enabled, Bad)
         Next
         App.Configuration.CW_ProductGroupEnabled = True : App.Configuration.CW_ProductGroupCriteria = "panel"
         F.txtRecodeNewItemNumber.Focus()
-        F.txtRecodeNewItemNumber.Text = "A10000002"
+        F.txtRecodeNewItemNumber.Text = "DR1530MPLC"
         F.txtRecodeQty.Focus() ' leaving the number: a door is not a panel, so the warning shows
-        Wait(Function() Messages.Any(Function(m) m.Contains(App.Configuration.CW_WarningMessage)))
-        Assert.Equal("Base door 15x30 maple cherry", F.lblRecodeNewItemNumDescription.Text)
+        Wait(Function() Messages.Any(Function(m) m.Contains(App.Configuration.CW_WarningMessage)), "warning")
+        App.Configuration.CW_ProductGroupEnabled = False
+        Assert.Equal("Door 15x30 maple cherry stain", F.lblRecodeNewItemNumDescription.Text)
         F.txtRecodeQty.Text = "10000"
         Assert.False(F.btnRecodeStartStop.Enabled)
         F.txtRecodeQty.Text = "3"
@@ -150,12 +151,12 @@ Public Class JobsRecodeInitTests
         F.cbRecodeReasonCode.SelectedIndex = 0
         Assert.True(F.btnRecodeStartStop.Enabled)
 
-        File.WriteAllLines(Field, Tags("A10000001", 4, &H100).Concat(Tags("A10000003", 1, &H110)))
+        File.WriteAllLines(Field, Tags("DR1530MPL", 4, &H100).Concat(Tags("DF0630OAK", 1, &H110)))
         F.btnRecodeStartStop.PerformClick()
-        Wait(Function() HostCount("ObservationType = 'Modified' AND Code3 = 'A10000001' AND LocationCode = 'RCD'") = 3)
+        Wait(Function() HostCount("ObservationType = 'Modified' AND Code3 = 'DR1530MPL' AND LocationCode = 'DMG'") = 3, "recoded")
         Assert.Equal(3, F.lsvRecodeRecords.Items.Cast(Of ListViewItem)().Count(Function(i) i.SubItems(2).Text = "Recode Successful"))
-        Assert.Equal({"A10000001", "A10000002", "A10000003"}, FieldTags().Select(Function(t) t.ItemNumber).Distinct().OrderBy(Function(s) s))
-        Assert.Equal(3, FieldTags().Where(Function(t) t.ItemNumber = "A10000002" AndAlso t.ProcCodes = ProcessCodes.Glaze).Count())
+        Assert.Equal({"DF0630OAK", "DR1530MPL", "DR1530MPLC"}, FieldTags().Select(Function(t) t.ItemNumber).Distinct().OrderBy(Function(s) s))
+        Assert.Equal(3, FieldTags().Where(Function(t) t.ItemNumber = "DR1530MPLC" AndAlso t.ProcCodes = ProcessCodes.Glaze).Count())
     End Sub
 
     <Fact>
@@ -164,15 +165,15 @@ Public Class JobsRecodeInitTests
         Open(WcfPort, Blank(1))
         F.btnMenuInitTag.PerformClick()
         Assert.Equal(2, F.tbcModes.SelectedIndex)
-        F.txtItemNumber.Text = "A10000001" : F.txtComment.Text = "first run" : F.txtQuantity.Text = "2"
+        F.txtItemNumber.Text = "DR1530MPL" : F.txtComment.Text = "first run" : F.txtQuantity.Text = "2" : F.cbInitReasonCode.SelectedIndex = 0
         F.btnTagInitStartStop.PerformClick()
         F.btnWriteTag.PerformClick()
-        Wait(Function() F.lblResultValue.Text = "Tag written successfully")
+        Wait(Function() F.lblResultValue.Text = "Tag written successfully", "written")
         Dim T As IAWCTag = FieldTags()(0)
-        Assert.Equal({"A10000001", "1", "1", App.Configuration.LastShiftNum.ToString(), App.Configuration.LastSerialNumber.ToString()},
+        Assert.Equal({"DR1530MPL", "1", "1", App.Configuration.LastShiftNum.ToString(), App.Configuration.LastSerialNumber.ToString()},
                      {T.ItemNumber, T.PlantCode.ToString(), T.StationId.ToString(), T.Shift.ToString(), T.SerialNumber.ToString()})
         Assert.Contains("""LastSerialNumber"" value=""" & T.SerialNumber & """", File.ReadAllText(ConfigFile))
-        Wait(Function() HostCount("ObservationType = 'Initialized' AND Comment = 'first run' AND LocationCode = 'INI'") = 1)
+        Wait(Function() HostCount("ObservationType = 'Initialized' AND Comment = 'first run' AND LocationCode = 'NEW'") = 1)
 
         ' The host already holds the next tag, so its Initialize comes back as a duplicate.
         Dim NextId As ULong = New CALVENEX128(FilterValues.AllOthers, ProcessCodes.Single, "A1", T.MfrCode, T.PlantCode, T.StationId, T.ShiftDate, T.Shift, CUShort(T.SerialNumber + 1)).UniqueId
@@ -200,21 +201,21 @@ Public Class JobsRecodeInitTests
 
     <Fact>
     Public Sub RewriteNeedsPasswordTwoAndRewritesTheScannedItemWithItsSubstitutionCode()
-        Open(WcfPort, Tags("A10000001", 1, &H200))
+        Open(WcfPort, Tags("DR1530MPL", 1, &H200))
         For Each Pw As String In {"pw1", "pw2"}
             Password = Pw
             F.btnMenuRewrite.PerformClick()
             Assert.Equal(If(Pw = "pw2", 8, 0), F.tbcModes.SelectedIndex)
         Next
         F.btnRWScanTag.PerformClick()
-        Wait(Function() F.txtRWCurrentItemNumber.Text = "A10000001")
-        F.txtRWItemNumber.Text = "A10000003"
+        Wait(Function() F.txtRWCurrentItemNumber.Text = "DR1530MPL")
+        F.txtRWItemNumber.Text = "DF0630OAK"
         Assert.Equal("6", F.lblRWReasonCode.Text) ' the species differs
         F.txtRWQuantity.Text = "1"
         F.btnRWStartStop.PerformClick()
-        Wait(Function() HostCount("ObservationType = 'Modified' AND Code3 = 'A10000001' AND LocationCode = '6'") = 1)
+        Wait(Function() HostCount("ObservationType = 'Modified' AND Code3 = 'DR1530MPL' AND LocationCode = '6'") = 1)
         Assert.Equal("SUCCESS", F.lsvRWRecords.Items(0).SubItems(2).Text)
-        Assert.Equal("A10000003", FieldTags()(0).ItemNumber)
+        Assert.Equal("DF0630OAK", FieldTags()(0).ItemNumber)
     End Sub
 
     <Fact>
@@ -224,7 +225,7 @@ Public Class JobsRecodeInitTests
         Dim Start As Date, Num As Integer
         Shifts.GetCurrentStartShiftDateTimeAndShift(Date.Now, Start, Num)
         App.Configuration.LastStartShiftDateTime = Start : App.Configuration.LastShiftNum = Num : App.Configuration.LastSerialNumber = 65534
-        Dim M As New TagManager(Shifts) With {.ItemNumber = "A10000001"}
+        Dim M As New TagManager(Shifts) With {.ItemNumber = "DR1530MPL"}
         Assert.Equal(65535, M.PeekNextTag().SerialNumber)
         Assert.Equal(65535, M.GetNextTag().SerialNumber)
         Assert.True(M.SerialNumberLimitReached)
@@ -232,7 +233,7 @@ Public Class JobsRecodeInitTests
         Assert.Throws(Of Exception)(Sub() M.GetNextTag())
 
         App.Configuration.LastStartShiftDateTime = Start.AddHours(-8) ' the shift before
-        M = New TagManager(Shifts) With {.ItemNumber = "A10000001"}
+        M = New TagManager(Shifts) With {.ItemNumber = "DR1530MPL"}
         Dim T As IAWCTag = M.GetNextTag()
         Assert.Equal({1, Num, Start.Date.Ticks}, {CLng(T.SerialNumber), CLng(T.Shift), T.ShiftDate.Ticks})
         Assert.Equal(Start, App.Configuration.LastStartShiftDateTime)

@@ -66,12 +66,3 @@ INSERT INTO HostProcedure VALUES
 
 CREATE TABLE HostInfo (Name nvarchar(30) PRIMARY KEY, Value nvarchar(100));
 INSERT INTO HostInfo VALUES ('Version', '1.0.0 (stand-in)');
-
--- Items numbered as the station's item pattern wants (a letter and 7-12 digits), a painted pair
--- that recode accepts, and the reason codes of the Recode and Initialize modes.
-INSERT INTO RFIDItemBase VALUES
- ('A10000001', 'Base door 15x30 maple', 15, 30, 0.75, 'MPL', 'SEL', 'NAT', 'UNF', 'RP', 'FLT', 'NONE', 0, 0, 0, 'DOOR', 'RAISED', 'A-01-03', 'DOORS', '15', '30', '', '', '', '', '', '', '', 'STD', ''),
- ('A10000002', 'Base door 15x30 maple cherry', 15, 30, 0.75, 'MPL', 'SEL', 'CHR', 'FIN', 'RP', 'FLT', 'NONE', 0, 0, 0, 'DOOR', 'RAISED', 'A-01-04', 'FINISH', '15', '30', '', '', '', '', '', '', '', 'STD', ''),
- ('A10000003', 'Base door 15x30 oak', 15, 30, 0.75, 'OAK', 'STD', 'NAT', 'UNF', 'SL', 'FLT', 'NONE', 0, 0, 0, 'DOOR', 'SLAB', 'A-01-05', 'DOORS', '15', '30', '', '', '', '', '', '', '', 'STD', '');
-INSERT INTO PaintedItemStructure VALUES ('A10000001', 'Base door 15x30 maple', 'CH', 'A10000002', 'Base door 15x30 maple cherry');
-INSERT INTO MasterTable VALUES ('RECODE', '01', 'RCD', 'Wrong item', 'Recode'), ('RECODE', '01', 'INI', 'New part', 'Initialize');
