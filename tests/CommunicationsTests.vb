@@ -61,7 +61,7 @@ Public Class CommunicationsTests
     <Fact>
     Public Sub SerialPortThatCannotOpenStaysDisconnected()
         Using io As New SerialConnection("/dev/ttyNoSuchPort", 9600, System.IO.Ports.Parity.None, 8, System.IO.Ports.StopBits.One)
-            Assert.ThrowsAny(Of Exception)(Sub() io.Connect())
+            io.Connect()
             Assert.False(io.IsConnected)
         End Using
     End Sub

@@ -37,11 +37,15 @@ Namespace Communications
             End Get
         End Property
 
-        ''' <summary>Opens the device and starts reading. Throws when the device cannot be opened.</summary>
+        ''' <summary>Opens the device and starts reading. A device that cannot be opened leaves it disconnected (IsConnected tells).</summary>
         Public Sub Connect()
             If IsConnected Then Return
             mLine.Clear()
-            mStream = OpenStream()
+            Try
+                mStream = OpenStream()
+            Catch ex As Exception
+                Return
+            End Try
             mReader = New Thread(AddressOf ReadLoop) With {.IsBackground = True, .Name = "ByteStreamIO reader"}
             mReader.Start(mStream)
             OnConnectionStatusChanged(True)
