@@ -68,7 +68,7 @@ Partial Public Class frmMain
         _rewriteValidator = New FormValidator
 
         AddHandler _rewriteValidator.ControlValidated, AddressOf UpdateBayWriteTagButton
-        _rewriteValidator.AddCustomRegEx(Me.txtBayNumber, Nothing, "[0-9]", False)
+        _rewriteValidator.AddCustomRegEx(Me.txtBayNumber, Nothing, CALVENEXBay.CALVENEXBayTagPattern, False)
 
 
         _rewriteRecodeValidator = New FormValidator
