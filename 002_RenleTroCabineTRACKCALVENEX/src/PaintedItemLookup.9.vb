@@ -51,6 +51,10 @@ Partial Public Class PaintedItemLookup
         "ON RTRIM(pc.ProductGroup) = RTRIM(i.ProductGroup) AND RTRIM(pc.FinishingCharacteristic) = RTRIM(i.FinishingCharacteristic) " &
         "WHERE RTRIM(i.ItemBase) = {0}"
 
+    ' The users as TryLoadCalvenexUser reads them (host or cache), found by full read location.
+    Private Const tblCALVENEXUserSchema As String = "CREATE TABLE [tblCALVENEXUser] ( [badgenumber] [nchar](10) NOT NULL, [employeename] [nchar](30) NOT NULL, [readlocation] [nchar](10) NULL, [fullreadlocation] [nchar](10) NOT NULL )"
+    Private Const tblCALVENEXUserSelect As String = "SELECT [badgenumber],[employeename],[readlocation],[fullreadlocation] FROM [tblCALVENEXUser]"
+
     ''' <summary>
     ''' The registry of cache tables, each with its CREATE and its host SELECT.
     ''' </summary>
@@ -64,7 +68,8 @@ Partial Public Class PaintedItemLookup
             New SQLTableInfo("RFIDProcessCode", RFIDProcessCodeSchema, RFIDProcessCodeSelect),
             New SQLTableInfo("RFIDKronosBadgeNo", RFIDKronosBadgeNoSchema, RFIDKronosBadgeNoSelect),
             New SQLTableInfo("RFIDBadgeNoRights", RFIDBadgeNoRightsSchema, RFIDBadgeNoRightsSelect),
-            New SQLTableInfo("RFIDReadLocation", RFIDReadLocationSchema, RFIDReadLocationSelect)}
+            New SQLTableInfo("RFIDReadLocation", RFIDReadLocationSchema, RFIDReadLocationSelect),
+            New SQLTableInfo("tblCALVENEXUser", tblCALVENEXUserSchema, tblCALVENEXUserSelect)}
             TableRegistry.Add(Info.TableName, Info)
         Next
     End Sub
