@@ -12,7 +12,7 @@ Imports Xunit
 ''' in its own process, on free ports) and the simulated reader; the form and stand-ins are shared
 ''' by the tests of the class.
 ''' </summary>
-Public Class StationFixture
+Public Class BadgeReadStationFixture
     Implements IDisposable
 
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "jobs-" & Guid.NewGuid().ToString("N"))
@@ -94,12 +94,12 @@ Public Class StationFixture
 End Class
 
 Public Class JobsBadgeReadTests
-    Implements IClassFixture(Of StationFixture)
+    Implements IClassFixture(Of BadgeReadStationFixture)
 
-    Private ReadOnly S As StationFixture
+    Private ReadOnly S As BadgeReadStationFixture
     Private ReadOnly Main As frmMain
 
-    Public Sub New(ByVal Fixture As StationFixture)
+    Public Sub New(ByVal Fixture As BadgeReadStationFixture)
         S = Fixture
         Main = Fixture.Main
     End Sub
@@ -141,7 +141,7 @@ Public Class JobsBadgeReadTests
     Public Sub UserIsFoundInTheCopiedCacheWhenHostSqlIsDown()
         Dim Lookup As New PaintedItemLookup(String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=pw", S.SqlPort), Path.Combine(S.Dir, "cache"))
         Assert.True(Lookup.CopyHostTable())
-        Lookup.CoreSqlConnectString = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=pw", StationFixture.FreePort())
+        Lookup.CoreSqlConnectString = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=pw", BadgeReadStationFixture.FreePort())
         Dim User As CALVENEXUser = Nothing, FromHost As Boolean = True, Stamp As Date
         Assert.True(Lookup.LookupUser("1002", User, FromHost, Stamp))
         Assert.False(FromHost)
