@@ -1,4 +1,7 @@
+Imports System.Data.SqlClient
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Threading
 Imports RenleTro.CabineTRACK.CALVENEX
 Imports RenleTro.RFID.EPCglobal.TDS
@@ -6,6 +9,67 @@ Imports RenleTro.RFID.EPCglobal.TDS.SGTIN
 Imports Xunit
 
 Public Class LibraryTests
+
+    ''' <summary>The host stand-in (stubs/CabineTRACKHost) run as its own process on free ports.</summary>
+    Private Class HostStandIn
+        Implements IDisposable
+        Public ReadOnly WcfPort As Integer = FreePort(), SqlPort As Integer = FreePort()
+        Public ReadOnly Db As String = Path.Combine(NewDir(), "host.db")
+        Private Proc As Process
+
+        Public ReadOnly Property SqlConnectionString As String
+            Get
+                Return String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=station", SqlPort)
+            End Get
+        End Property
+
+        Private Shared Function FreePort() As Integer
+            Dim l As New TcpListener(IPAddress.Loopback, 0)
+            l.Start()
+            FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
+            l.Stop()
+        End Function
+
+        Public Sub Start()
+            Dim Exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CabineTRACKHost.exe")
+            Proc = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" --wcf-port {1} --sql-port {2} --db ""{3}""", Exe, WcfPort, SqlPort, Db)) With {
+                                 .UseShellExecute = False, .RedirectStandardOutput = True})
+            Proc.BeginOutputReadLine()
+            For Each Port As Integer In {SqlPort, WcfPort}
+                Dim Up As Boolean = False
+                For i As Integer = 1 To 300
+                    Try
+                        Using c As New TcpClient("127.0.0.1", Port)
+                        End Using
+                        Up = True
+                        Exit For
+                    Catch ex As SocketException
+                        Assert.False(Proc.HasExited, "the host stand-in ended")
+                        Thread.Sleep(100)
+                    End Try
+                Next
+                Assert.True(Up, "the host stand-in does not listen on " & Port)
+            Next
+        End Sub
+
+        Public Sub [Stop]()
+            If Proc Is Nothing OrElse Proc.HasExited Then Return
+            Proc.Kill()
+            Proc.WaitForExit()
+        End Sub
+
+        Public Function Count(ByVal Sql As String, ByVal Value As String) As Integer
+            Using cn As New SqlConnection(SqlConnectionString), cmd As New SqlCommand(Sql, cn)
+                cmd.Parameters.AddWithValue("@v", Value)
+                cn.Open()
+                Return CInt(cmd.ExecuteScalar())
+            End Using
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            [Stop]()
+        End Sub
+    End Class
 
     Private Shared Function NewDir() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "librarytests-" & Guid.NewGuid().ToString("N"))
@@ -81,6 +145,26 @@ Public Class LibraryTests
         Assert.Equal(TagObservation.ObservationType.Initialize, Back.ObsType)
         Assert.Equal("B", Back.SubCodes.Single().Code2)
         Assert.Null(HostMessage.TryXmlDeserialize("<Other />"))
+    End Sub
+
+    <Fact>
+    Public Sub CoreClientStoresObservationsWhileTheHostIsAwayAndForwardsThem()
+        Using Host As New HostStandIn()
+            Dim Client As New CoreClientControl("127.0.0.1", Host.WcfPort, Nothing)
+            Dim Stored As New ManualResetEvent(False), AllSent As New ManualResetEvent(False)
+            AddHandler Client.TagObservationStored, Sub(s, n) Stored.Set()
+            AddHandler Client.TagObservationSent, Sub(s, n) If n = 0 Then AllSent.Set()
+            Client.Start()
+            Dim Marker As String = Guid.NewGuid().ToString("N")
+            Dim Sent As TagObservation = Obs("RC1", TagObservation.ObservationType.Repair)
+            Sent.Comment = Marker
+            Assert.True(Client.LogTagObservation(Sent))
+            Assert.True(Stored.WaitOne(30000), "not stored while the host is away")
+            Host.Start()
+            Assert.True(AllSent.WaitOne(60000), "not forwarded once the host is back")
+            Client.ShutdownWithWait(5000)
+            Assert.Equal(1, Host.Count("SELECT COUNT(*) FROM TagObservation WHERE Comment = @v AND ObservationType = 'Repair'", Marker))
+        End Using
     End Sub
 
     <Theory>
