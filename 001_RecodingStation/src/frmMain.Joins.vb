@@ -191,8 +191,8 @@ Partial Public Class frmMain
     Private Const CORE_CLIENT_RECODE_REASON_CODE_TABLE As String = "RECODE" ' master table record type of the reason codes
     Private Const MULTI_TAG_MESSAGE As String = "(More than one tag read)"
     Private Const NO_TAG_MESSAGE As String = "(NA - No record)"
-    Private Const ITEMNUMBER_REGEX As String = conCALVENEXCodeType1
-    Private Const ITEMNUMBER_CALVENEX_REGEX As String = conCALVENEXCodeType2 ' two digits before the item number
+    Private Const ITEMNUMBER_REGEX As String = "^[A-Z0-9][A-Z0-9-]{0,12}$" ' an item base: 1-13 upper-case letters, digits, dashes
+    Private Const ITEMNUMBER_CALVENEX_REGEX As String = "^[0-9]{2}[A-Z][A-Z0-9-]{0,12}$" ' a label's two digits before an item base
     Private Const FILLER_ITEM_NUMBER As String = "FILLER"
     ' Substitution reason codes, numbered as DoCheckSubstitutionCode numbers its cases.
     Private Const CHK_SUB_CODE_EQUIPMENTAL_SUBSTITUTE As String = "0"
@@ -213,9 +213,6 @@ Partial Public Class frmMain
     End Sub
     Private Sub InitializeToolMode(ByVal selectedButton As Button)
         SetRunMode(selectedButton)
-    End Sub
-    Private Sub itwM7hQGBQ(ByVal cbox As ComboBox, ByVal resource As String)
-        PopulateRecodeReasonCodes(cbox, resource)
     End Sub
     Private Function InitialChecks() As Boolean
         Return AllowReadWrite
@@ -250,6 +247,21 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Methods called but written nowhere "
+    ''' <summary>
+    ''' Loads a mode's reason codes. The master table groups them under the names HandleLogOut
+    ''' reloads them by, so the mode's group is kept on mnuInstalledResource for that.
+    ''' </summary>
+    Private Sub LoadModeReasonCodes(ByVal cbox As ComboBox, ByVal mode As String)
+        Select Case mode
+            Case "Recode" : mnuInstalledResource.Tag = "Inventory Control"
+            Case "Kill" : mnuInstalledResource.Tag = "Kill Tag"
+            Case "Initialize" : mnuInstalledResource.Tag = "Initialize Tags"
+            Case "RepairTag" : mnuInstalledResource.Tag = "Repair Finish"
+            Case "PaintRecode" : mnuInstalledResource.Tag = "Paint Recode"
+        End Select
+        PopulateRecodeReasonCodes(cbox, CStr(mnuInstalledResource.Tag))
+    End Sub
+
     ''' <summary>Fills the reason boxes from the shared lists (empty until a mode loads them from the host).</summary>
     Private Sub LoadReasonCodes()
         cbRecodeReasonCode.Items.Clear()
