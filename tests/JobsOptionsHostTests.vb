@@ -126,7 +126,7 @@ Public Class JobsOptionsHostTests
         Assert.Equal(3, Seen.Count)
         Assert.Equal(TimeSpan.Parse("13:00"), App.Configuration.Shift2StartTime)
         Assert.Equal("4097", App.Configuration.BadgeReaderComPort)
-        Dim Saved As String = File.ReadAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "RenleTro", "Recoding Station", "StationConfig.xml"))
+        Dim Saved As String = File.ReadAllText(DirectCast(App.Configuration.Provider, Westwind.Utilities.Configuration.ConfigurationFileConfigurationProvider(Of StationConfiguration)).ConfigurationFile)
         Assert.Contains("<add key=""Shift2StartTime"" value=""13:00:00"" />", Saved)
         App.Configuration.BadgeReaderComPort = "" : App.Configuration.BadgeReaderIsUSB = False
         App.Configuration.Shift2StartTime = TimeSpan.Parse("14:00") : App.Configuration.Write()
