@@ -12,13 +12,6 @@ Imports Xunit
 ''' </summary>
 Public Class AppTests
 
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
-
     <Fact>
     Public Sub MainFormOpensWithTheReaderAndTheHostConnected()
         Dim Dir As String = Path.Combine(Path.GetTempPath(), "apptests-" & Guid.NewGuid().ToString("N"))

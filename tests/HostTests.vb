@@ -25,13 +25,6 @@ Public Class HostTests
         CabineTRACKService.Open("127.0.0.1", WcfPort)
     End Sub
 
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
-
     Private Shared Function SqlConnectString(ByVal Port As Integer) As String
         Return String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=pw", Port)
     End Function

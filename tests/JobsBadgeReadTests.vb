@@ -23,13 +23,6 @@ Public Class BadgeReadStationFixture
     Private ReadOnly Settings As String = Path.Combine(Globals.GetCommonAppDataPath(), "StationConfig.xml")
     Private ReadOnly Saved As String
 
-    Public Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
-
     Private Shared Function Start(ByVal Exe As String, ByVal Args As String) As Process
         Start = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Exe) & """ " & Args) With
                               {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
@@ -141,7 +134,7 @@ Public Class JobsBadgeReadTests
     Public Sub UserIsFoundInTheCopiedCacheWhenHostSqlIsDown()
         Dim Lookup As New PaintedItemLookup(String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=pw", S.SqlPort), Path.Combine(S.Dir, "cache"))
         Assert.True(Lookup.CopyHostTable())
-        Lookup.CoreSqlConnectString = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=pw", BadgeReadStationFixture.FreePort())
+        Lookup.CoreSqlConnectString = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CALVENEXSnapshot;User ID=station;Password=pw", FreePort())
         Dim User As CALVENEXUser = Nothing, FromHost As Boolean = True, Stamp As Date
         Assert.True(Lookup.LookupUser("1002", User, FromHost, Stamp))
         Assert.False(FromHost)

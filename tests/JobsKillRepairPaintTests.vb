@@ -27,13 +27,6 @@ Public Class StationFixture
     Private ReadOnly Settings As String = Path.Combine(Globals.GetCommonAppDataPath(), "StationConfig.xml")
     Private ReadOnly Saved As String
 
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
-
     Private Shared Function Mono(ByVal Exe As String, ByVal Args As String) As Process
         Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Exe) & """ " & Args) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})

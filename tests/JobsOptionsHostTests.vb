@@ -38,13 +38,6 @@ Public Class JobsOptionsHostTests
         Environment.SetEnvironmentVariable("FTDI_DEVICES", "")
     End Sub
 
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
-
     ''' <summary>Answers each modal box: the password box gets the password, frmOptions goes to OnOptions, any other box is answered No
     ''' (an OK box closes) but for keeping an untested SQL connection.</summary>
     Private Shared Function Answer(ByVal Seen As List(Of String), Optional ByVal OnOptions As Action(Of frmOptions) = Nothing) As Timer
@@ -205,6 +198,7 @@ Public Class JobsOptionsHostTests
 
             ' Options moves the host link to an address with no host and the SQL source to a dead port.
             Invoke(Main, "mnuOptions_Click", Nothing, EventArgs.Empty)
+            Pump(Function() Status.BackColor = Color.Red, 20000) ' the link has left the host before the observation is sent
             Invoke(Main, "SendTagObservation", New TagObservation(Date.Now, Tag, "RECODE01", 1, 1, TagObservation.ObservationType.PreFinishIn) With {.GroupId = "G", .Location = "L"})
             Pump(Function() Link.TagObservationCount = 1 AndAlso Status.BackColor = Color.Red, 20000)
             Assert.Equal(1, Link.TagObservationCount)

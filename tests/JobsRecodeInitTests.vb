@@ -33,13 +33,6 @@ Public Class JobsRecodeInitTests
         CabineTRACKService.Open("127.0.0.1", WcfPort)
     End Sub
 
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
-
     ''' <summary>Default settings in a file of the test's own, pointed at the stand-ins.</summary>
     Private Shared Sub Settings(ByVal HostPort As Integer)
         DirectCast(App.Configuration.Provider, ConfigurationFileConfigurationProvider(Of StationConfiguration)).ConfigurationFile = ConfigFile

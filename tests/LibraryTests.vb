@@ -23,13 +23,6 @@ Public Class LibraryTests
             End Get
         End Property
 
-        Private Shared Function FreePort() As Integer
-            Dim l As New TcpListener(IPAddress.Loopback, 0)
-            l.Start()
-            FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-            l.Stop()
-        End Function
-
         Public Sub Start()
             Dim Exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CabineTRACKHost.exe")
             Proc = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" --wcf-port {1} --sql-port {2} --db ""{3}""", Exe, WcfPort, SqlPort, Db)) With {
