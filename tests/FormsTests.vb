@@ -85,6 +85,14 @@ Public Class FormsTests
             Application.DoEvents()
             Assert.Same(a, moved)
             Assert.True(a.Focused)
+            ' Two invalid fields: the one left gets the focus back once, no endless ping-pong.
+            v.AddInteger(b, Nothing, 1, 9, False, False)
+            b.Text = "0"
+            Dim moves As Integer = 0
+            AddHandler v.MovingFocusToControl, Sub(c) moves += 1
+            b.Focus()
+            For i = 1 To 20 : Application.DoEvents() : Next
+            Assert.True(moves = 1 AndAlso a.Focused, moves.ToString)
         End Using
     End Sub
 

@@ -218,9 +218,11 @@ Public Class JobsKillRepairPaintTests
 
         File.WriteAllText(S.Field, StationFixture.TagLine(ProcessCodes.Double, "DR1530MPLC", 103))
         S.Click(M.btnRFTScan)
-        Assert.True(S.WaitFor(Function() M.btnRFTRepair.Enabled, 10))
+        Assert.True(S.WaitFor(Function() M.btnRFTRepair.Enabled AndAlso M.lblRFTStatus.Text = "Valid tag to repair.", 10))
         S.Click(M.btnRFTRepair)
         Assert.True(S.WaitFor(Function() M.lblRFTStatus.Text = "Tag updated.", 10))
+        S.Click(M.btnRFTScan)
+        Assert.True(S.WaitFor(Function() M.lblRFTStatus.Text = "Tag has already been repaired." AndAlso Not M.btnRFTRepair.Enabled, 10))
         Assert.Equal(StationFixture.TagLine(ProcessCodes.FinalRepair, "DR1530MPLC", 103), File.ReadAllText(S.Field).Trim().Replace(" 0", ""))
         Assert.True(SpinWait.SpinUntil(Function() S.History(StationFixture.Tag(0, "DR1530MPL", 103)).Contains("Repair RPF"), 20000))
     End Sub

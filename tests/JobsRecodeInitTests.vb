@@ -148,6 +148,8 @@ Public Class JobsRecodeInitTests
         F.btnRecodeStartStop.PerformClick()
         Wait(Function() HostCount("ObservationType = 'Modified' AND Code3 = 'DR1530MPL' AND LocationCode = 'DMG'") = 3, "recoded")
         Assert.Equal(3, F.lsvRecodeRecords.Items.Cast(Of ListViewItem)().Count(Function(i) i.SubItems(2).Text = "Recode Successful"))
+        Wait(Function() F.Cursor Is Cursors.Default, "write ended")
+        Assert.DoesNotContain("Error writing tag", F.lblResultValue.Text) ' nothing on the Initialize page
         Assert.Equal({"DF0630OAK", "DR1530MPL", "DR1530MPLC"}, FieldTags().Select(Function(t) t.ItemNumber).Distinct().OrderBy(Function(s) s))
         Assert.Equal(3, FieldTags().Where(Function(t) t.ItemNumber = "DR1530MPLC" AndAlso t.ProcCodes = ProcessCodes.Glaze).Count())
     End Sub
@@ -163,6 +165,7 @@ Public Class JobsRecodeInitTests
         F.btnWriteTag.PerformClick()
         Wait(Function() F.lblResultValue.Text = "Tag written successfully", "written")
         Dim T As IAWCTag = FieldTags()(0)
+        Assert.True(F.lblNextTagId.Text = "Next Tag ID" AndAlso F.lblNextTagIdValue.Text.EndsWith("." & (T.SerialNumber + 1)), F.lblNextTagIdValue.Text)
         Assert.Equal({"DR1530MPL", "1", "1", App.Configuration.LastShiftNum.ToString(), App.Configuration.LastSerialNumber.ToString()},
                      {T.ItemNumber, T.PlantCode.ToString(), T.StationId.ToString(), T.Shift.ToString(), T.SerialNumber.ToString()})
         Assert.Contains("""LastSerialNumber"" value=""" & T.SerialNumber & """", File.ReadAllText(ConfigFile))

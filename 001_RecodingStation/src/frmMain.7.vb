@@ -218,13 +218,13 @@ Partial Public Class frmMain
                     ' Zero means the built tag equals the tag just read.
                     If EPCMemory.Compare(mo_RepairFinishItem.FinishTagId, e) = 0 Then
 
-                        lblRFTTagId.BackColor = Color.PaleGreen
-                        lblRFTStatus.Text = "Valid tag to repair."
+                        lblRFTTagId.BackColor = Color.Yellow
+                        lblRFTStatus.Text = "Tag has already been repaired."
 
                     Else
 
-                        lblRFTTagId.BackColor = Color.Yellow
-                        lblRFTStatus.Text = "Tag has already been repaired."
+                        lblRFTTagId.BackColor = Color.PaleGreen
+                        lblRFTStatus.Text = "Valid tag to repair."
                         btnRFTRepair.Enabled = True ' To allow for finish to get a tag.
 
                     End If

@@ -189,7 +189,7 @@ Partial Public Class frmMain
                 lblMessageDisp = lblRecodeMessage
                 lblCountStatusDisp = lblRecodeCountStatus
             Case RunModes.TagInitialization
-                lblTagDataDisp = lblNextTagId
+                lblTagDataDisp = lblNextTagIdValue
                 lblMessageDisp = lblMessageValue
                 lblCountStatusDisp = lblCountStatus
                 writeTagButton = btnWriteTag

@@ -131,7 +131,11 @@ Partial Public Class frmMain
                 Me.BeginInvoke(New M5eControl.StatusChangeDelegate(AddressOf M5ETagReader_CtrlStateChanged), New Object() {sender, state})
             Else
                 If _EnableWriteTag And state <> M5eControl.CtrlState.WritingTag Then
-                    WriteTagHandler(New WriteTagRecord("", WriteTagRecord.TagError.None))
+                    If mode = RunModes.TagInitialization Then
+                        WriteTagHandler(New WriteTagRecord("", WriteTagRecord.TagError.None))
+                    Else
+                        RefreshReadMode(False)
+                    End If
                 End If
                 UpdateControllerState()
             End If

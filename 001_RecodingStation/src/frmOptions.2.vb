@@ -246,7 +246,7 @@ Partial Public Class frmOptions
         If Not mValidator.IsControlValid(txtHostIPAdrs) Then
             BigMessageBox.Show("The IP address of the host computer (cathedral part) must be specified correctly." & vbCrLf & vbCrLf &
                                 "Please correct the problem.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-            tbcOptions.SelectedTab = tbcOptions.TabPages("tpgGeneral")
+            UpdateOptionTabsAndMenu(btnGeneral)
             txtHostIPAdrs.Select()
             Return False
         End If
@@ -270,7 +270,7 @@ Partial Public Class frmOptions
                 If BigMessageBox.Show("No USB badge reader was detected." + vbNewLine + vbNewLine +
                                        "Would you like to ignore this error and accept the setting?",
                                        "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button1) <> DialogResult.Yes Then
-                    tbcOptions.SelectedTab = tbcOptions.TabPages("tpgGeneral")
+                    UpdateOptionTabsAndMenu(btnGeneral)
                     grpBadgeScanner.Select()
                     Return False
                 End If
@@ -283,7 +283,7 @@ Partial Public Class frmOptions
             If cboBadgeReaderPort.SelectedIndex = -1 Then
                 BigMessageBox.Show("No COM badge reader was selected." + vbNewLine + vbNewLine +
                                     "Please select the appropriate COM port for the badge reader.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-                tbcOptions.SelectedTab = tbcOptions.TabPages("tpgGeneral")
+                UpdateOptionTabsAndMenu(btnGeneral)
                 cboBadgeReaderPort.Select()
                 Return False
             End If
@@ -291,14 +291,14 @@ Partial Public Class frmOptions
             If Not BarcodeControl.DetectReader(cboBadgeReaderPort.Text) Then
                 BigMessageBox.Show("No COM badge reader has been detected on the specified serial port (" + cboBadgeReaderPort.Text + ")." + vbNewLine + vbNewLine +
                                    "Please attach the device and try again.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-                tbcOptions.SelectedTab = tbcOptions.TabPages("tpgGeneral")
+                UpdateOptionTabsAndMenu(btnGeneral)
                 cboBadgeReaderPort.Select()
                 Return False
             End If
         Else
             BigMessageBox.Show("Neither a USB nor a COM-based badge reader has been selected." + vbNewLine + vbNewLine +
                                "Please select a badge reader type.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-            tbcOptions.SelectedTab = tbcOptions.TabPages("tpgGeneral")
+            UpdateOptionTabsAndMenu(btnGeneral)
             grpBadgeScanner.Select()
             Return False
 
@@ -309,7 +309,7 @@ Partial Public Class frmOptions
             If String.IsNullOrWhiteSpace(txtCathedralWarningMessage.Text) Then
                 BigMessageBox.Show("One or more cathredral warnings have been specified, however no warning message was provided." + vbNewLine + vbNewLine +
                                    "Please specify the warning message text that you would like to be displayed in this event.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-                tbcOptions.SelectedTab = tbcOptions.TabPages("tpgCathedralWarnings")
+                UpdateOptionTabsAndMenu(btnCathedral)
                 txtCathedralWarningMessage.Select()
                 Return False
             End If

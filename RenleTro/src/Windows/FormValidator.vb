@@ -34,6 +34,8 @@ Namespace Windows.Forms
         End Class
 
         Private ReadOnly mEntries As New Dictionary(Of Control, Entry)
+        ' The control the focus is being sent back to; no other refocus starts meanwhile.
+        Private mRefocusing As Control
 
         ''' <summary>The text must not be blank.</summary>
         Public Sub AddNotBlank(ByVal Ctrl As Control, ByVal InitialValue As Object)
@@ -140,10 +142,14 @@ Namespace Windows.Forms
 
         Private Sub Control_Leave(ByVal sender As Object, ByVal e As EventArgs)
             Dim c As Control = DirectCast(sender, Control)
-            If Validate(c) OrElse c.Text.Trim() = "" OrElse Not c.IsHandleCreated Then Return
+            If Validate(c) OrElse c.Text.Trim() = "" OrElse Not c.IsHandleCreated OrElse mRefocusing IsNot Nothing Then Return
             RaiseEvent MovingFocusToControl(c)
+            mRefocusing = c
             ' Focus is not moved inside Leave itself (WinForms forbids it); it goes back once the change is done.
-            c.BeginInvoke(New MethodInvoker(Sub() If Not c.IsDisposed Then c.Focus()))
+            c.BeginInvoke(New MethodInvoker(Sub()
+                                                If Not c.IsDisposed Then c.Focus()
+                                                mRefocusing = Nothing
+                                            End Sub))
         End Sub
 
         Private Sub Control_Enter(ByVal sender As Object, ByVal e As EventArgs)
