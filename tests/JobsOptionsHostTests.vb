@@ -99,8 +99,10 @@ Public Class JobsOptionsHostTests
             f.dtpShift2StartTime.Value = Date.Today.AddHours(5)
             f.btnOK.PerformClick()
             f.dtpShift2StartTime.Value = Date.Today.AddHours(13)
+            f.btnShifts.PerformClick()
             f.txtHostIPAdrs.Text = "127.0.0.300"
             f.btnOK.PerformClick()
+            Assert.Same(f.tabGeneral, f.tbcOptions.SelectedTab) ' the refused field's page
             f.txtHostIPAdrs.Text = "127.0.0.1"
             f.btnOK.PerformClick()
             Pump(Function() Seen.Count = 3, 5000)
@@ -128,6 +130,8 @@ Public Class JobsOptionsHostTests
     <Fact>
     Public Sub MainWindowAppliesOptionsFollowsTheShiftAndRefusesExitWhileRunning()
         Dim Seen As New List(Of String)
+        ' Options keeps hours and minutes only: late in a minute the third shift would start before the checks.
+        If Date.Now.Second > 45 Then Threading.Thread.Sleep((61 - Date.Now.Second) * 1000)
         Dim Now As TimeSpan = Date.Now.TimeOfDay
         ' Options: the shifts move so that the third starts a few seconds from now.
         Dim t As Timer = Answer(Seen, Sub(o)
@@ -205,6 +209,8 @@ Public Class JobsOptionsHostTests
             Assert.Equal(Color.Red, Status.BackColor)
             Invoke(Main, "HandleBadgeScan", "1002", False)
             Assert.Equal("Sam Ortiz", Field(Of Label)(Main, "lblUser").Text)
+            Dim ProcessCode As Byte, FromHost As Boolean = True
+            Assert.True(Link.LookupProcessCodeFromItemBase("DR1530MPL", ProcessCode, FromHost) AndAlso Not FromHost)
 
             ' Back on the host: the stored observation is forwarded and lands in the host database.
             HostIp = "127.0.0.1" : SqlSource = App.Configuration.SQLDataSource.Split(","c)(0) & "," & SqlPort
@@ -215,6 +221,7 @@ Public Class JobsOptionsHostTests
             Dim History As List(Of TagObservation) = Nothing
             Assert.True(New DBManager(Globals.GetSQLConnectionString(App.Configuration.SQLSnapshotInitialCatalog)).GetTagHistory(Tag.UniqueId, History))
             Assert.Equal("RECODE01", Assert.Single(History).StationName)
+            Assert.Equal(TagObservation.ObservationType.PreFinishIn, History(0).ObsType) ' "Pre-FIN In": longer than 6 characters
         Finally
             t.Stop()
             Main.Close()

@@ -41,7 +41,7 @@ Partial Public Class PaintedItemLookup
     ''' delete the cache file. Any change to a schema constant above needs a new value here, or an
     ''' existing cache keeps its old tables.
     ''' </summary>
-    Private Const SchemaVersion As String = "1.7"
+    Private Const SchemaVersion As String = "1.8"
     Private Const HostCacheVersionKey As String = "DBVersionHostCache"
 
 

@@ -13,7 +13,7 @@ Public Class TagObservationStore
     ''' on the next Open, so queued observations stay in the old-version copy and do not carry
     ''' over into the new file.
     ''' </summary>
-    Private Const CALVENEX_DBVERSION As String = "1.2"
+    Private Const CALVENEX_DBVERSION As String = "1.3"
     Private Const KEY_DBVERSION As String = "DBVersion"
 
     ''' <summary>
@@ -60,7 +60,7 @@ Public Class TagObservationStore
                                 "StationName nvarchar(20) NOT NULL, " & _
                                 "ReaderId int NOT NULL, " & _
                                 "Antenna int NOT NULL, " & _
-                                "ObsType nchar(6) NOT NULL, " & _
+                                "ObsType nchar(16) NOT NULL, " & _
                                 "Location nvarchar(20), " & _
                                 "UserId nvarchar(25), " & _
                                 "LocationCode nvarchar(10), " & _
@@ -542,7 +542,7 @@ Public Class TagObservationStore
                                   AsValueString(TagObs.StationName, 20, False), _
                                   AsValueString(TagObs.ReaderId), _
                                   AsValueString(TagObs.Antenna), _
-                                  AsValueString(TagObs.ObsTypeAsString, 6, False), _
+                                  AsValueString(TagObs.ObsTypeAsString, 16, False), _
                                   AsValueString(TagObs.Location, 20, True), _
                                   AsValueString(TagObs.UserId, 25, True), _
                                   AsValueString(TagObs.LocationCode, 10, True), _
