@@ -123,7 +123,7 @@ Public Class LibraryTests
         Store.Open()
         Assert.True(Store.IsEmpty)
         Assert.True(File.Exists(Path.Combine(Dir, "TagObservationStoreCALVENEX-1.1.sdf.bak")))
-        Assert.Equal("1.2", File.ReadAllLines(Path.Combine(Dir, "DBVersion.txt"))(0))
+        Assert.Equal("1.3", File.ReadAllLines(Path.Combine(Dir, "DBVersion.txt"))(0))
         Store.Close()
     End Sub
 
