@@ -23,6 +23,7 @@ Public Class HostTests
         HostDb.Open(Path.Combine(Dir, "host.db"), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed.sql"))
         Call New TdsServer(IPAddress.Loopback, SqlPort).Start()
         CabineTRACKService.Open("127.0.0.1", WcfPort)
+        OwnSettings(Path.Combine(Dir, "StationConfig.xml"))
     End Sub
 
     Private Shared Function SqlConnectString(ByVal Port As Integer) As String

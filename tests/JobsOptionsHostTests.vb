@@ -29,6 +29,7 @@ Public Class JobsOptionsHostTests
         HostDb.Open(Path.Combine(Dir, "host.db"), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Seed.sql"))
         Call New TdsServer(IPAddress.Loopback, SqlPort).Start()
         Host = CabineTRACKService.Open("127.0.0.1", WcfPort)
+        OwnSettings(Path.Combine(Dir, "StationConfig.xml")) ' Options and Exit save them
         With App.Configuration
             .HostIPAdrs = "127.0.0.1" : .HostPort = WcfPort : .SQLDataSource = "127.0.0.1," & SqlPort
             .SQLIntegratedSecurity = False : .SQLUser = "station" : .SQLPassword = "pw" : .StationName = "RECODE01"

@@ -8,7 +8,6 @@ Imports Recoding_Station
 Imports RenleTro.CabineTRACK.CALVENEX
 Imports RenleTro.RFID.EPCglobal.TDS
 Imports RenleTro.RFID.EPCglobal.TDS.SGTIN
-Imports Westwind.Utilities.Configuration
 Imports Xunit
 
 ''' <summary>
@@ -35,7 +34,7 @@ Public Class JobsRecodeInitTests
 
     ''' <summary>Default settings in a file of the test's own, pointed at the stand-ins.</summary>
     Private Shared Sub Settings(ByVal HostPort As Integer)
-        DirectCast(App.Configuration.Provider, ConfigurationFileConfigurationProvider(Of StationConfiguration)).ConfigurationFile = ConfigFile
+        OwnSettings(ConfigFile)
         With App.Configuration
             .SetDefaults()
             .HostPort = HostPort : .SQLDataSource = "127.0.0.1," & SqlPort : .RG900_SerialNumber = "RG0001"
