@@ -1,7 +1,5 @@
 Imports System.Drawing
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Recoding_Station
 Imports Xunit

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Threading
 Imports System.Windows.Forms
 Imports CabineTRACKHost

@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports System.IO
-Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
 Imports RenleTro.CabineTRACK.CALVENEX
