@@ -183,6 +183,14 @@ Public Class JobsKillRepairPaintTests
         File.WriteAllLines(S.Field, {202, 203, 204}.Select(Function(n) StationFixture.TagLine(ProcessCodes.Double, "DF0630OAK", CUShort(n))))
         S.Click(M.btnKillScanTag)
         Assert.True(S.WaitFor(Function() M.dgvTags.Rows.Count = 3, 10))
+        ' Shared code: a code set in one row goes to every row, whichever cell is current.
+        Dim Code As String = S.Ui(Function() CType(M.colCode.DataSource, List(Of String)).Last())
+        S.Run(Sub()
+                  CType(M.Controls.Find("chkShareCode", True)(0), CheckBox).Checked = True
+                  M.dgvTags.CurrentCell = M.dgvTags.Rows(0).Cells(0)
+                  M.dgvTags.Rows(2).Cells(2).Value = Code
+              End Sub)
+        Assert.Equal({Code, Code, Code}, S.Ui(Function() M.dgvTags.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(2).Value)).ToArray()))
         S.Run(Sub() CType(M.Controls.Find("chkSelectAll", True)(0), CheckBox).Checked = True)
         S.Run(Sub() M.dgvTags.Rows(1).Cells(0).Value = False)
         S.Click(M.btnKillTag)
@@ -191,6 +199,17 @@ Public Class JobsKillRepairPaintTests
                      File.ReadAllLines(S.Field).Select(Function(l) l.Substring(l.IndexOf(" "c) + 37)))
         Assert.True(SpinWait.SpinUntil(Function() S.History(StationFixture.Tag(0, "DF0630OAK", 204)).Length = 1, 20000))
         Assert.Empty(S.History(StationFixture.Tag(0, "DF0630OAK", 203)))
+
+        ' A listed tag that has left the field while another is there: its kill fails.
+        S.Click(M.btnEnableMultiKill)
+        Assert.True(S.WaitFor(Function() M.btnEnableMultiKill.BackColor = Color.LightGreen AndAlso M.btnKillScanTag.Enabled, 10))
+        File.WriteAllText(S.Field, StationFixture.TagLine(ProcessCodes.Double, "DF0630OAK", 205))
+        S.Click(M.btnKillScanTag)
+        Assert.True(S.WaitFor(Function() M.dgvTags.Rows.Count = 1, 10))
+        S.Run(Sub() M.dgvTags.Rows(0).Cells(0).Value = True)
+        File.WriteAllText(S.Field, StationFixture.TagLine(ProcessCodes.Double, "DF0630OAK", 206))
+        S.Click(M.btnKillTag)
+        Assert.True(S.WaitFor(Function() CStr(M.dgvTags.Rows(0).Cells(3).Value).StartsWith("FAILED") AndAlso M.lblKillMessage.Text = "0 of 1 items completed in this log.", 10))
     End Sub
 
     <Fact>

@@ -145,6 +145,7 @@ Public Class JobsOptionsHostTests
         Dim Main As New frmMain, Scanner As Process = StartScanner()
         Try
             Main.Show()
+            Main.tbcModes.SelectedIndex = 6 ' the employee page, with no badge reader until Options
             Dim Link As CoreClientControl = Field(Of CoreClientControl)(Main, "m_calvenexClient")
             Pump(Function() Link.IsConnected, 40000)
             Assert.True(Link.IsConnected)

@@ -22,6 +22,7 @@ Public Class JobsRecodeInitTests
     Private Shared ReadOnly SqlPort As Integer = FreePort(), WcfPort As Integer = FreePort()
     Private F As frmMain, Scanner As Process, Closer As Windows.Forms.Timer
     Private Password As String
+    Private ReadOnly Passwords As New Queue(Of String) ' answered before Password, one a box
     Private ReadOnly Messages As New List(Of String)
 
     Shared Sub New()
@@ -72,7 +73,7 @@ Public Class JobsRecodeInitTests
         For Each d As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If d Is F OrElse Not d.Visible Then Continue For
             If TypeOf d Is frmEnterPassword Then
-                DirectCast(d, frmEnterPassword).txtPassword.Text = Password
+                DirectCast(d, frmEnterPassword).txtPassword.Text = If(Passwords.Count > 0, Passwords.Dequeue(), Password)
                 DirectCast(d, frmEnterPassword).btnOK.PerformClick()
             Else
                 Messages.Add(String.Join(" ", {d.Text}.Concat(d.Controls.OfType(Of Label)().Select(Function(l) l.Text))))
@@ -183,6 +184,12 @@ Public Class JobsRecodeInitTests
             Assert.Equal(Pw = "wrong", App.Configuration.InDuplicateTagDisableState)
         Next
         Assert.False(F.lblTagInitDisabled.Visible)
+        ' Disabled again while Init is the mode: a wrong password is asked for once and Init is left.
+        App.Configuration.InDuplicateTagDisableState = True
+        Passwords.Enqueue("wrong")
+        F.btnMenuInitTag.PerformClick()
+        Assert.True(App.Configuration.InDuplicateTagDisableState)
+        Assert.Equal(Drawing.Color.LightGreen, F.btnMenuRecodeTag.BackColor)
     End Sub
 
     <Fact>
@@ -190,6 +197,11 @@ Public Class JobsRecodeInitTests
         Open(FreePort())
         F.btnMenuInitTag.PerformClick()
         Assert.Contains(Messages, Function(m) m.Contains("A station log on is required to initialize tags."))
+        Assert.Equal(0, F.tbcModes.SelectedIndex)
+        ' The password clears a duplicate's disable state; the log-on is still missing, so Init stays refused.
+        App.Configuration.InDuplicateTagDisableState = True : Password = "pw1"
+        F.btnMenuInitTag.PerformClick()
+        Assert.False(App.Configuration.InDuplicateTagDisableState)
         Assert.Equal(0, F.tbcModes.SelectedIndex)
     End Sub
 
@@ -204,12 +216,16 @@ Public Class JobsRecodeInitTests
         F.btnRWScanTag.PerformClick()
         Wait(Function() F.txtRWCurrentItemNumber.Text = "DR1530MPL")
         F.txtRWItemNumber.Text = "DF0630OAK"
-        Assert.Equal("6", F.lblRWReasonCode.Text) ' the species differs
+        Assert.Equal("1", F.lblRWReasonCode.Text) ' the style differs, and the species too: the first difference counts
         F.txtRWQuantity.Text = "1"
         F.btnRWStartStop.PerformClick()
-        Wait(Function() HostCount("ObservationType = 'Modified' AND Code3 = 'DR1530MPL' AND LocationCode = '6'") = 1)
+        Wait(Function() HostCount("ObservationType = 'Modified' AND Code3 = 'DR1530MPL' AND LocationCode = '1'") = 1)
         Assert.Equal("SUCCESS", F.lsvRWRecords.Items(0).SubItems(2).Text)
         Assert.Equal("DF0630OAK", FieldTags()(0).ItemNumber)
+        Wait(Function() F.btnRWScanTag.Enabled, "scan again")
+        File.WriteAllLines(Field, {"E28011002000100000000999 30002300AD14BA0FC80000000000"}) ' an employee tag
+        F.btnRWScanTag.PerformClick()
+        Wait(Function() F.lblRWCurrentItemNumDescription.Text.StartsWith("(Non-CT or unknown tag: "), "unknown tag")
     End Sub
 
     <Fact>
@@ -231,5 +247,17 @@ Public Class JobsRecodeInitTests
         Dim T As IAWCTag = M.GetNextTag()
         Assert.Equal({1, Num, Start.Date.Ticks}, {CLng(T.SerialNumber), CLng(T.Shift), T.ShiftDate.Ticks})
         Assert.Equal(Start, App.Configuration.LastStartShiftDateTime)
+    End Sub
+
+    <Fact>
+    Public Sub ShiftChangesAreRaisedAfterAHandlerFailed()
+        If Date.Now.TimeOfDay > New TimeSpan(23, 59, 0) Then Thread.Sleep(61000) ' the shifts below stay within one day
+        Dim Now As TimeSpan = Date.Now.TimeOfDay, Changes As Integer
+        Dim Shifts As New ShiftManager(Now.Add(TimeSpan.FromSeconds(2)), Now.Add(TimeSpan.FromSeconds(4)), Now.Add(TimeSpan.FromSeconds(30)))
+        AddHandler Shifts.OnShiftChange, Sub(m)
+                                             If Interlocked.Increment(Changes) = 1 Then Throw New InvalidOperationException("first handler call fails")
+                                         End Sub
+        Assert.True(SpinWait.SpinUntil(Function() Changes = 2, 10000))
+        Assert.Equal(2, Shifts.CurrentShiftNum)
     End Sub
 End Class

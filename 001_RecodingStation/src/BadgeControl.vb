@@ -333,7 +333,7 @@ Public Class BadgeControl
     ''' <remarks></remarks>
     Public Sub GetLastBarcodeData(ByRef BarcodeData As String, ByRef BarcodeTimestamp As Date)
 
-        mBarcodeCom.GetLastBarcodeData(BarcodeData, BarcodeTimestamp)
+        If mBarcodeCom IsNot Nothing Then mBarcodeCom.GetLastBarcodeData(BarcodeData, BarcodeTimestamp)
 
     End Sub
 
@@ -343,7 +343,7 @@ Public Class BadgeControl
     ''' <remarks></remarks>
     Public Sub ClearLastBarcodeData()
 
-        mBarcodeCom.ClearLastBarcodeData()
+        If mBarcodeCom IsNot Nothing Then mBarcodeCom.ClearLastBarcodeData()
 
     End Sub
 
@@ -371,7 +371,7 @@ Public Class BadgeControl
     ''' <remarks></remarks>
     Public Property LocationId() As UInteger
         Get
-            Return CUInt(mLocationId)
+            Return CUInt(mLocationId And UInteger.MaxValue) ' -1 (none) reads as UInteger.MaxValue
         End Get
         Set(ByVal value As UInteger)
             ' CInt throws OverflowException for values above Integer.MaxValue.
@@ -489,7 +489,7 @@ Public Class BadgeControl
     ''' <remarks></remarks>
     Public ReadOnly Property TimeoutTime() As DateTime
         Get
-            Return mLastActivityTime.Subtract(mActivityTimeout)
+            Return mLastActivityTime.Add(mActivityTimeout)
         End Get
     End Property
 

@@ -157,6 +157,7 @@ Public Class BarcodeComm
 
   Public Overloads Sub Connect(ByVal ByteStreamObject As Communications.ByteStreamIO)
 
+    Disconnect()
     HandleNewConnection(ByteStreamObject)
 
     HandleConnectionStatusChange()
@@ -164,7 +165,7 @@ Public Class BarcodeComm
   End Sub
 
   Public Overloads Sub Connect()
-    ConnectSerial(mPortName, mBaudRate)
+    ConnectSerial(mPortName, mBaudRate, mParity, mDataBits, mStopBits)
   End Sub
 
   Public Overloads Sub Connect(ByVal PortName As String)
@@ -180,7 +181,10 @@ Public Class BarcodeComm
   '---------------------------------------------------------------------------------------------------------------------------------------------------------
   'This method is required to support the older code base.
   Public Overloads Sub Connect(ByVal PortName As String, ByVal BaudRate As Integer, ByVal Parity As System.IO.Ports.Parity, ByVal DataBits As Integer, ByVal StopBits As System.IO.Ports.StopBits, ByVal HandShaking As System.IO.Ports.Handshake)
-    Connect(PortName)
+    mParity = Parity
+    mDataBits = DataBits
+    mStopBits = StopBits
+    Connect(PortName, BaudRate)
   End Sub
   '---------------------------------------------------------------------------------------------------------------------------------------------------------
 
@@ -250,7 +254,7 @@ Public Class BarcodeComm
       mLastBarcodeTimestamp = Date.Now
     End SyncLock
 
-    RaiseEvent RxBarcode(Me, mLastBarcodeScan)
+    RaiseEvent RxBarcode(Me, Line)
 
   End Sub
 
@@ -268,10 +272,11 @@ Public Class BarcodeComm
       BC.mHandShake = Handshake.XOnXOff
       BC.Connect(ComPort)
       S = BC.IsConnected
-      BC.Disconnect()
-      BC = Nothing
     Catch ex As Exception
       LogMsg(LogLevel.Exception, "Exception (Port: {0}): {1}", ComPort, ex.Message)
+    Finally
+      BC.Disconnect()
+      BC = Nothing
     End Try
     Return S
   End Function
@@ -294,8 +299,8 @@ Public Class BarcodeComm
         For Each dv As FTDI.FTDI.DeviceInfo In D
           'Found BarcodeComm
           If dv.ID = 67330049 Then
-            ' Each matching device gets a temporary 9600 baud, 8N1, XON/XOFF connection. result
-            ' holds the outcome for the last matching device only.
+            ' Each matching device gets a temporary 9600 baud, 8N1, XON/XOFF connection. A device
+            ' that passes sets result and LocationId; one that fails after it changes neither.
             Dim BC As New BarcodeComm
             Dim usbConnection As FTDI.FTDIUSBConnection = _
               New FTDI.FTDIUSBConnection(dv.LocId,
@@ -304,9 +309,12 @@ Public Class BarcodeComm
                                            FTDI.FTDI.Parity.NONE,
                                            FTDI.FTDI.Stop_Bits.STOP_BITS_1,
                                            FTDI.FTDI.Flow_Control.XON_XOFF)
-            BC.Connect(usbConnection)
-            result = BC.IsConnected
-            BC.Disconnect()
+            Try
+              BC.Connect(usbConnection)
+              If BC.IsConnected Then result = True : LocationId = dv.LocId
+            Finally
+              BC.Disconnect()
+            End Try
             BC = Nothing
           End If
         Next

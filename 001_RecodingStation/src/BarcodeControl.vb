@@ -83,7 +83,7 @@ Public Class BarcodeControl
       mLastBarcodeTimestamp = Date.Now
     End SyncLock
 
-    RaiseEvent RxBarcode(Me, mLastBarcodeScan)
+    RaiseEvent RxBarcode(Me, Line)
   End Sub
 
 
@@ -150,12 +150,11 @@ Public Class BarcodeControl
         For Each dv As FTDI.FTDI.DeviceInfo In D
           'Found BarcodeComm
           If dv.ID = 67330049 Then
-            ' Probes each matching FTDI device directly. ComPort receives that device's COM name.
-            ' LocationId is set only when the reply contains the pattern, so the last passing
-            ' device wins.
+            ' Probes each matching FTDI device directly. LocationId and ComPort (that device's COM
+            ' name) are set only when the reply contains the pattern, so the last passing device
+            ' wins.
             Dim ft As New FTDI.FTDIUSBPort
             ft.Connect(dv.LocId)
-            ft.GetCOMPort(ComPort)
             ft.Write(BARCODE_ENABLE)
             System.Threading.Thread.Sleep(500)
             ft.Write(BARCODE_VERIFY_PRODUCT_ID)
@@ -172,6 +171,7 @@ Public Class BarcodeControl
               data = System.Text.Encoding.UTF8.GetString(buf)
               If (data.Contains(BARCODE_ID_PATTERN)) Then
                 LocationId = dv.LocId
+                ft.GetCOMPort(ComPort)
                 Rtrn = True
               End If
             End If

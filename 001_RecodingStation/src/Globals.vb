@@ -54,8 +54,9 @@ Public Module Globals
 
         If GetLastInputInfo(lii) = True Then
             ' Both counts are milliseconds since system start. For example, TickCount 120000 and
-            ' dwTime 90000 give 30 seconds idle.
-            Return TimeSpan.FromMilliseconds(Environment.TickCount - CLng(lii.dwTime))
+            ' dwTime 90000 give 30 seconds idle. The difference is taken modulo 2^32, as both are
+            ' the same 32-bit tick count: the signed TickCount goes negative after 24.9 days.
+            Return TimeSpan.FromMilliseconds((Environment.TickCount - CLng(lii.dwTime)) And &HFFFFFFFFL)
         End If
 
         ' Zero is returned on failure, which looks the same as input just received.
@@ -67,7 +68,7 @@ Public Module Globals
         lii.cbSize = CUInt(System.Runtime.InteropServices.Marshal.SizeOf(lii))
 
         If GetLastInputInfo(lii) = True Then
-            Return Now.Subtract(TimeSpan.FromMilliseconds(Environment.TickCount - CLng(lii.dwTime)))
+            Return Now.Subtract(TimeSpan.FromMilliseconds((Environment.TickCount - CLng(lii.dwTime)) And &HFFFFFFFFL))
         End If
 
         ' Nothing here becomes DateTime.MinValue.
@@ -162,7 +163,7 @@ Public Module Globals
         Private mStatus As TagStatus = TagStatus.None
 
         Public Overrides Function ToString() As String
-            Dim Ret As String = mLastRFIDTagRead.ToString() & ", " & mStatus.ToString()
+            Dim Ret As String = If(mLastRFIDTagRead Is Nothing, mLastError, mLastRFIDTagRead.ToString()) & ", " & mStatus.ToString()
             If NewTag IsNot Nothing Then Ret = Ret & ", " & NewTag.ToString()
             Return Ret
         End Function

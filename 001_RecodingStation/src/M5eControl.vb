@@ -287,6 +287,7 @@ Public Class M5eControl
     Public Sub StartFinishRecodeTag(ByVal PaintedItemList As List(Of PaintedItemRecord), ByVal NumTagsToProcess As Integer, ByVal IsGlaze As Boolean, ByVal IsUnRecode As Boolean, ByVal IsSPCCHR As Boolean)
         ' If PaintedItemList is Nothing, no event is queued and the request never starts.
         Me.mFinishTagReq = New FinishTagRequest(NumTagsToProcess, IsGlaze, IsUnRecode, IsSPCCHR)
+        Me.mProcessTimeOut_ms = -1 ' No process timeout for finish recode
 
         If PaintedItemList IsNot Nothing Then
             'Convert the list of item pairs into sorted lists for the parent, list item pairs for the component and parent
@@ -522,6 +523,7 @@ Public Class M5eControl
                 Me.mPollReaderEvent.Reset()
                 Me.mWriteTagEvent.Reset()
                 Me.mRecodeTagEvent.Reset()
+                Me.mFinishRecodeTagEvent.Reset()
 
                 Me.SetState(CtrlState.Idle)
                 RaiseEvent RFIDProcessTimeout(Me)
@@ -710,7 +712,7 @@ Public Class M5eControl
             RetVal = Me.mMercuryComm.SetProtocolConfiguration(ProtocolValue.EPCGen2,
                                                               ProtocolOpcode.StartingQAlgorithm,
                                                               Nothing,
-                                                              1)
+                                                              Me.mGen2StartingQ)
         End If
         Return RetVal
     End Function
@@ -1301,6 +1303,7 @@ Next1:
         RaiseEvent TagWriteResponse(Me, TagRec)
         Me.mWriteTagEvent.Reset()
         Me.mProcessTimeOutTimer.Change(-1, -1)
+        Me.mIsIdle = True
         Me.SetState(CtrlState.Idle)
     End Sub
 
@@ -1709,6 +1712,7 @@ Next1:
                 Me.mMercuryComm.SetWriteTxPower(Me.mMercuryComm.MaxTxPower_dBm * 100)
                 If Not Me.mMercuryComm.C1G2KillTag(KILL_PASSWORD, aSelect) Then
                     LastError = "Could not kill Tag: " & CType(Me.mMercuryComm.LastStatusCode, UInt32).ToString
+                    Me.mMercuryComm.SetWriteTxPower(Me.mTxPower_dBm * 100)
                     Return False
                 End If
 
@@ -1728,6 +1732,7 @@ Next1:
                         Me.mMercuryComm.SetWriteTxPower(Me.mMercuryComm.MaxTxPower_dBm * 100)
                         If Not Me.mMercuryComm.C1G2KillTag(KILL_PASSWORD, aSelect) Then
                             LastError = "Could not kill Tag: " & CType(Me.mMercuryComm.LastStatusCode, UInt32).ToString
+                            Me.mMercuryComm.SetWriteTxPower(Me.mTxPower_dBm * 100)
                             Return False
                         End If
 
@@ -1743,6 +1748,7 @@ Next1:
             Return False
         End Try
 
+        LastError = "Tag doesn't match"
         Return False
     End Function
 
@@ -2038,7 +2044,7 @@ Next1:
         End Function
 
         Public Function CanProcessMoreTags() As Boolean
-            Return (NumberTagsComplete + NumberTagsInProcess) < NumberTagsToRecode
+            Return NumberTagsToRecode = 0 OrElse (NumberTagsComplete + NumberTagsInProcess) < NumberTagsToRecode
         End Function
 
         Public Sub New(ByVal CurrentItemNumber As String, ByVal NewItemNumber As String, ByVal NewProcessCode As ProcessCodes, ByVal NumberTagsToRecode As Integer)

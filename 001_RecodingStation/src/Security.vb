@@ -152,7 +152,7 @@ Public Module Security
         Dim bytValue() As Byte
         bytValue = Encoding.UTF8.GetBytes(PlainTextString)
 
-        Dim hmac As New HMACSHA1(Encoding.UTF8.GetBytes(Salt))
+        Dim hmac As New HMACRIPEMD160(Encoding.UTF8.GetBytes(Salt))
 
         ' The 20-byte digest encodes to 28 Base64 chars.
         Return Convert.ToBase64String(hmac.ComputeHash(bytValue))

@@ -206,21 +206,24 @@ Public Class ShiftManager
             inTimer = True
         End SyncLock
 
-        CheckForShiftChange()
+        Try
+            CheckForShiftChange()
 
-        ' Determine what the time interval for the next call into the timer should be.
+            ' Determine what the time interval for the next call into the timer should be.
 
-        Dim TimeLeftToNextShift As TimeSpan = (mNextStartShiftDateTime - DateTime.Now).Duration
+            Dim TimeLeftToNextShift As TimeSpan = (mNextStartShiftDateTime - DateTime.Now).Duration
 
-        If TimeLeftToNextShift.TotalSeconds <= 5 Then
-            mShiftCheckTimer.Interval = 500
-        ElseIf TimeLeftToNextShift.TotalSeconds <= 30 Then
-            mShiftCheckTimer.Interval = 5000
-        Else
-            mShiftCheckTimer.Interval = 30000
-        End If
-
-        inTimer = False
+            If TimeLeftToNextShift.TotalSeconds <= 5 Then
+                mShiftCheckTimer.Interval = 500
+            ElseIf TimeLeftToNextShift.TotalSeconds <= 30 Then
+                mShiftCheckTimer.Interval = 5000
+            Else
+                mShiftCheckTimer.Interval = 30000
+            End If
+        Finally
+            ' Cleared even when a handler or the lookup throws, so later checks still run.
+            inTimer = False
+        End Try
     End Sub
 
 

@@ -118,7 +118,13 @@ Partial Public Class frmMain
                                 ' run.
                                 gNYWMwahKw = btnMenuReadTag
                                 SetRunMode(btnMenuInitTag)
+                                ' The recursive call has selected Init, or refused it and chosen
+                                ' another mode; either way nothing is left to do here.
+                                Exit Sub
                             Else
+                                ' A refused Init must not stay the previous mode, or the call
+                                ' below would ask for the password again.
+                                If CStr(gNYWMwahKw.Tag) = "InitializeTag" Then gNYWMwahKw = btnMenuRecodeTag
                                 SetRunMode(gNYWMwahKw)
                                 Exit Sub
                             End If

@@ -272,7 +272,7 @@ Partial Public Class frmMain
             Return
         End If
 
-        If e.TabPage Is tbpEmployeeTag Then
+        If e.TabPage Is tbpEmployeeTag AndAlso _badgeReader IsNot Nothing Then
             lblEmployeeInfo.Text = String.Format("", _badgeReader.CurrentUser.BadgeNumber, _badgeReader.CurrentUser.EmployeeName)
         End If
     End Sub

@@ -708,7 +708,7 @@ Partial Public Class frmMain
                 End If
 
                 ' 6: species is different
-                If CurrentItemNumberRecord.Species <> ItemNumRecord.Species Then
+                If SubstitutionCode = 0 AndAlso CurrentItemNumberRecord.Species <> ItemNumRecord.Species Then
                     SubstitutionCode = 6
                 End If
 

@@ -136,7 +136,7 @@ Partial Public Class frmMain
             Me.lblRWCurrentItemNumDescription.Text = "(NA - No record)"
         Else
             'get tag item number and description...
-            Dim awct As IAWCTag = CType(tags(0).EPCData, IAWCTag)
+            Dim awct As IAWCTag = TryCast(tags(0).EPCData, IAWCTag)
             If awct IsNot Nothing Then
                 Me.txtRWCurrentItemNumber.Text = awct.ItemNumber
             Else
@@ -409,7 +409,7 @@ Partial Public Class frmMain
             If App.Configuration.RecodeReasonRequired And s_RecodeReasons.Count > 0 Then
                 Dim kl As IList(Of String) = s_RecodeReasons.Keys
                 For Each r As DataGridViewRow In Me.dgvTags.Rows
-                    r.Cells(2).Value = s_RecodeReasons(kl(0))
+                    r.Cells(2).Value = s_RecodeReasons(kl(0)).Code & "   -   " & s_RecodeReasons(kl(0)).Data1 ' an entry of colCode's list
                 Next
             End If
         Else
@@ -585,9 +585,8 @@ Partial Public Class frmMain
             'check share code check box and if enabled,
             'change all code values to selection...
             If Me.chkShareCode.Checked Then
-                ' CurrentCell is the code cell that was just changed, and its value is copied to
-                ' every row.
-                Dim v As String = dgvTags.CurrentCell.Value
+                ' The code cell that was just changed gives the value copied to every row.
+                Dim v As String = dgvTags.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
                 For Each r As DataGridViewRow In Me.dgvTags.Rows
                     r.Cells(2).Value = v
                 Next

@@ -194,6 +194,7 @@ Partial Public Class frmMain
                 lblCountStatusDisp = lblCountStatus
                 writeTagButton = btnWriteTag
             Case RunModes.Idle
+                Return ' no run shows a next tag
             Case Else
                 Return
         End Select
@@ -202,6 +203,7 @@ Partial Public Class frmMain
 
         Try
             Dim tag As IAWCTag = m_tagManager.PeekNextTag
+            lblMessageDisp.Text = Nothing
             If tag IsNot Nothing Then
                 Dim tagId As String = tag.GetTagUriString
                 If lblTagDataDisp IsNot Nothing Then lblTagDataDisp.Text = tagId
@@ -209,7 +211,6 @@ Partial Public Class frmMain
             Else
                 lblMessageDisp.Text = "Empty list"
             End If
-            lblMessageDisp.Text = Nothing
             lblMessageDisp.ForeColor = Color.Black
         Catch ex As Exception
             lblMessageDisp.Text = ex.Message
@@ -250,7 +251,7 @@ Partial Public Class frmMain
                 If _initValidator.IsControlValid(txtItemNumber) Then UpdateUI()
             End If
         Catch ex As Exception
-
+            AppLogger.LogMsg(LogLevel.ERR, "Exception in HandleShiftChangeEvent: {0}", ex)
         End Try
 
     End Sub

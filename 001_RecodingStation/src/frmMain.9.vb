@@ -220,6 +220,7 @@ Partial Public Class frmMain
                 End Select
             End If
         Catch ex As Exception
+            AppLogger.LogMsg(LogLevel.EXCEPTION, "Error executing M5ETagReader_TagWriteResponse: {0}", ex.Message)
         End Try
 
     End Sub

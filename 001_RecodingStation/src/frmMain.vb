@@ -100,8 +100,8 @@ Partial Public Class frmMain
 
     'Employee tag enums
     Private Const conEmployeeCodeType As String = "^[A-Z]{1,4}$" '1-4 uppercase alpha characters
-    Private Const conEmployeeTypeCode As String = "^OF|MF$" 'Office or Manufacturing
-    Private Const conEmployeeShareCode As String = "^WER|BER|WERR|WERL$" 'Middle, bottom, top right, top left
+    Private Const conEmployeeTypeCode As String = "^(OF|MF)$" 'Office or Manufacturing
+    Private Const conEmployeeShareCode As String = "^(WER|BER|WERR|WERL)$" 'Middle, bottom, top right, top left
     Private Const conEmployeeInitialVolume As String = "^BUTT$" 'Butt
 
     ''' <summary>
