@@ -172,4 +172,10 @@ Public Class LibraryTests
         Assert.False(Reply.IsError)
     End Sub
 
+    <Fact>
+    Public Sub PalletItemIsAZeroOrderOnlyForOrderNumberZero()
+        Assert.True((New GlazePalletItemRecord With {.OrderNo = "000"}).IsZeroOrder())
+        Assert.False((New GlazePalletItemRecord With {.OrderNo = "12345678901"}).IsZeroOrder())
+    End Sub
+
 End Class

@@ -156,13 +156,13 @@ Public Class GlazePalletItemRecord
     Public QtyScanned As Integer
 
     ''' <summary>
-    ''' True only for a numeric OrderNo that converts to 0, such as "000". CInt rounds, so "0.4"
-    ''' also counts. Null or non-numeric text gives False.
+    ''' True only for a numeric OrderNo that rounds to 0, such as "000". It rounds as CInt does, so
+    ''' "0.4" also counts. Null or non-numeric text gives False.
     ''' </summary>
     Public Function IsZeroOrder() As Boolean
 
         If IsNumeric(Me.OrderNo) Then
-            Return CInt(Me.OrderNo) = 0
+            Return Math.Round(CDbl(Me.OrderNo)) = 0
         End If
 
         Return False
