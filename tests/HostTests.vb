@@ -1,3 +1,4 @@
+Imports System.Data.SqlServerCe
 Imports System.IO
 Imports System.Net
 Imports System.ServiceModel
@@ -52,6 +53,33 @@ Public Class HostTests
         Assert.True(Lookup.LookupRFIDItemBase("DF0630OAK", Item, FromHost, Stamp))
         Assert.False(FromHost)
         Assert.Equal("Drawer front 6x30 oak", Item.Description)
+    End Sub
+
+    ''' <summary>A lookup on a cache copied once and then changed by Sql, as a later run finds it.</summary>
+    Private Shared Function CacheChangedBy(ByVal Sql As String) As PaintedItemLookup
+        Dim Cache As String = Path.Combine(Dir, Guid.NewGuid().ToString("N"))
+        Assert.True(New PaintedItemLookup(SqlConnectString(SqlPort), Cache).CopyHostTable())
+        Using cn As New SqlCeConnection("Data Source=" & Path.Combine(Cache, "HostCache.sdf")), cmd As SqlCeCommand = cn.CreateCommand()
+            cn.Open()
+            cmd.CommandText = Sql
+            cmd.ExecuteNonQuery()
+        End Using
+        Return New PaintedItemLookup(SqlConnectString(SqlPort), Cache)
+    End Function
+
+    <Fact>
+    Public Sub CopyCreatesACacheTableThatTheCacheLacks()
+        Dim Lookup As PaintedItemLookup = CacheChangedBy("DROP TABLE tblCALVENEXUser")
+        Assert.True(Lookup.CopyHostTable())
+        Lookup.CoreSqlConnectString = SqlConnectString(FreePort())
+        Dim User As CALVENEXUser = Nothing, FromHost As Boolean = True, Stamp As Date
+        Assert.True(Lookup.LookupUser("1001", User, FromHost, Stamp))
+        Assert.False(FromHost)
+    End Sub
+
+    <Fact>
+    Public Sub CopyFailsWhenATableDoesNotCopy()
+        Assert.False(CacheChangedBy("DROP TABLE MasterTableXRef; CREATE TABLE MasterTableXRef ( [Other] int )").CopyHostTable())
     End Sub
 
     <Fact>

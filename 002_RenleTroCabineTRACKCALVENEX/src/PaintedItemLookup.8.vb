@@ -196,6 +196,7 @@ Partial Public Class PaintedItemLookup
         ' holds the names read so far and the result is False.
         TableNames = Nothing
         Dim ConnectionOpen As Boolean = False
+        Dim Reader As IDataReader = Nothing
         Try
             If Connection.State = System.Data.ConnectionState.Closed Then
                 Connection.Open()
@@ -203,10 +204,10 @@ Partial Public Class PaintedItemLookup
             End If
             TableNames = New List(Of String)
             Dim Cmd As IDbCommand = Connection.CreateCommand
-            ' In SQL Server's sysobjects, type 'U' selects user tables only.
-            Cmd.CommandText = "SELECT [name] FROM sysobjects " &
-                              "WHERE type='U'"
-            Dim Reader As IDataReader = Cmd.ExecuteReader
+            ' INFORMATION_SCHEMA.TABLES lists the tables on SQL Server and on the compact edition
+            ' alike; the compact edition has no sysobjects.
+            Cmd.CommandText = "SELECT TABLE_NAME AS [name] FROM INFORMATION_SCHEMA.TABLES"
+            Reader = Cmd.ExecuteReader
             Do While Reader.Read
                 TableNames.Add(GetStringValue(Reader("name"), "", True))
             Loop
@@ -215,6 +216,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             LogMsg(LogLevel.MINIMAL, "Exception in GetColumnNames{0}", ex)
         Finally
+            If Reader IsNot Nothing Then Reader.Close()
             If ConnectionOpen Then
                 Connection.Close()
             End If
@@ -264,9 +266,8 @@ Partial Public Class PaintedItemLookup
     ' CreateMissingTables
     Private Function CreateMissingTables() As Boolean
 
-        ' The flag starts True and only a failed CREATE clears it. If GetTableNames fails, no
-        ' table is checked and the flag stays True. No Return is reached, so this function always
-        ' returns the default False.
+        ' The flag starts True; a failed CREATE, or a failed GetTableNames (then no table is
+        ' checked), clears it. The function returns the flag.
         _databaseReady = True
         Dim TableNames As List(Of String) = Nothing
         ' The connection is opened here so that GetTableNames, which closes only a connection it
@@ -295,8 +296,11 @@ Partial Public Class PaintedItemLookup
                     End Try
                 End If
             Next
+        Else
+            _databaseReady = False
         End If
         Connection.Close()
+        Return _databaseReady
 
     End Function
 

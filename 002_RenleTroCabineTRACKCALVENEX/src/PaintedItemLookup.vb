@@ -135,7 +135,7 @@ Partial Public Class PaintedItemLookup
 
     ''' <summary>
     ''' Refreshes every registered cache table from the host, table by table. It returns False when
-    ''' an exception escapes the loop.
+    ''' a table fails to copy or an exception escapes the loop.
     ''' </summary>
     Public Function CopyHostTable() As Boolean
         Dim TableResult As Boolean = True
@@ -166,6 +166,7 @@ Partial Public Class PaintedItemLookup
                 ' tables, and the cache keeps whatever that table held before.
                 If Not Copied Then
                     AppLogger.LogMsg(LogLevel.Warning, "Unable to copy host table ""{0}"" to the localhost cache.", TableInfo.TableName)
+                    AllTablesCopied = False
                 Else
                     ' This is set after each successful table, so it ends up as the finish time of
                     ' the last table that copied, not of the whole run. Until one copy succeeds in
