@@ -310,6 +310,7 @@ Partial Public Class PaintedItemLookup
         ' The connection is closed only if this method opened it. A connection the caller
         ' passed in already open is left open for the caller.
         Dim bAutoClose As Boolean = False
+        Dim dlrData As IDataReader = Nothing
         Try
             If Connection.State = ConnectionState.Closed Then
                 Connection.Open()
@@ -321,7 +322,7 @@ Partial Public Class PaintedItemLookup
 
             ' Only the first row is read. If several users share one full read location, the
             ' rest are ignored.
-            Dim dlrData As IDataReader = dlrcCommand.ExecuteReader()
+            dlrData = dlrcCommand.ExecuteReader()
             If dlrData.Read() = True Then
                 User = New CALVENEXUser()
                 ' Each column goes through SqlConnectionManager.GetStringValue with an
@@ -334,8 +335,9 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetCALVENEXUser() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
         Finally
-            ' The Finally also runs after the Return True above, so a connection opened here
-            ' is already closed when the caller gets the result.
+            ' The Finally also runs after the Return True above, so the reader and a connection
+            ' opened here are already closed when the caller gets the result.
+            If dlrData IsNot Nothing Then dlrData.Close()
             If bAutoClose = True Then
                 Connection.Close()
             End If

@@ -16,6 +16,7 @@ Partial Public Class PaintedItemLookup
         ' Tracks ownership: a connection the caller passed in already open is left open, and only
         ' one opened here is closed in Finally.
         Dim openedHere As Boolean = False
+        Dim itemReader As IDataReader = Nothing
         Try
             If dbConn.State = ConnectionState.Closed Then
                 dbConn.Open()
@@ -23,7 +24,7 @@ Partial Public Class PaintedItemLookup
             End If
             Dim selectCommand As IDbCommand = dbConn.CreateCommand()
             selectCommand.CommandText = selectText
-            Dim itemReader As IDataReader = selectCommand.ExecuteReader
+            itemReader = selectCommand.ExecuteReader
             ' Only the first row is used; any further rows for the same base code are ignored.
             If itemReader.Read() Then
                 fillItem = New RFIDItemBaseRecord
@@ -107,6 +108,7 @@ Partial Public Class PaintedItemLookup
             AppLogger.LogMsg(LogLevel.Debug, "FillFromDBTable Error: {0}", ex)
             result = False
         Finally
+            If itemReader IsNot Nothing Then itemReader.Close()
             If openedHere Then dbConn.Close()
         End Try
         Return result

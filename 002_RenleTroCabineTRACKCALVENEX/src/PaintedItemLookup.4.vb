@@ -25,6 +25,7 @@ Partial Public Class PaintedItemLookup
 
         Dim sql As String = strBulkSQL
         Dim blnClose As Boolean = False
+        Dim rdr As IDataReader = Nothing
 
         Try
 
@@ -40,7 +41,7 @@ Partial Public Class PaintedItemLookup
             Dim cmd As IDbCommand = cn.CreateCommand()
             cmd.CommandText = sql
 
-            Dim rdr As IDataReader = cmd.ExecuteReader()
+            rdr = cmd.ExecuteReader()
             While rdr.Read()
                 Dim bd As New RFIDItemBaseRecord()
                 For i As Integer = 0 To rdr.FieldCount - 1
@@ -117,8 +118,8 @@ Partial Public Class PaintedItemLookup
 
             End While
 
-            ' The Finally block still runs after this return, so a connection opened here is
-            ' closed on success too.
+            ' The Finally block still runs after this return, so the reader and a connection
+            ' opened here are closed on success too.
             Return True
 
         Catch ex As Exception
@@ -127,6 +128,7 @@ Partial Public Class PaintedItemLookup
             AppLogger.LogMsg(LogLevel.Debug, "FillBaseItemData Exception: {0}", ex)
 
         Finally
+            If rdr IsNot Nothing Then rdr.Close()
             If blnClose Then
                 cn.Close()
             End If

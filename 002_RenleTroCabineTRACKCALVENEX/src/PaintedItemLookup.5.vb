@@ -26,6 +26,7 @@ Partial Public Class PaintedItemLookup
         ' True means this method opened the connection itself. Only then is it closed, so a
         ' connection the caller passed in open stays open.
         Dim initialConnectionState As Boolean = False
+        Dim sqlDataReader As IDataReader = Nothing
 
 		Try
 			If sqlConnection.State = ConnectionState.Closed Then
@@ -36,7 +37,7 @@ Partial Public Class PaintedItemLookup
             Dim sqlCmd As IDbCommand = sqlConnection.CreateCommand
             sqlCmd.CommandText = queryString
 
-            Dim sqlDataReader As IDataReader = sqlCmd.ExecuteReader
+            sqlDataReader = sqlCmd.ExecuteReader
             ' Only the first row is read; any further rows are ignored.
             If sqlDataReader.Read Then
                 paintedItem = New RFIDItemBaseRecord
@@ -129,7 +130,8 @@ Partial Public Class PaintedItemLookup
             AppLogger.LogMsg(LogLevel.ERROR, "Exception looking for painted Item data - {0}", ex)
         Finally
             ' The Finally block also runs after the Return statements inside Try, so the
-            ' connection is closed on every path.
+            ' reader and a connection opened here are closed on every path.
+            If sqlDataReader IsNot Nothing Then sqlDataReader.Close()
             If initialConnectionState Then
 				sqlConnection.Close()
             End If

@@ -31,6 +31,7 @@ Partial Public Class PaintedItemLookup
         ' connection it opened itself. A connection the caller passed in already open is left
         ' open.
         Dim opened As Boolean = False
+        Dim reader As System.Data.IDataReader = Nothing
         Try
             'Open our connection if it hasn't been opened already.
             If s.State = ConnectionState.Closed Then
@@ -43,7 +44,7 @@ Partial Public Class PaintedItemLookup
             cmd.CommandText = q
 
             'Read the record.
-            Dim reader As System.Data.IDataReader = cmd.ExecuteReader()
+            reader = cmd.ExecuteReader()
             ' Only the first matching row is read, and any further rows for the same tag are
             ' ignored.
             If reader.Read Then
@@ -133,6 +134,7 @@ Partial Public Class PaintedItemLookup
             ' The exception is logged and not rethrown, and control falls through to Return False.
             LogMsg(LogLevel.Error, "An exception occured while loading properties from the database. {0}", ex)
         Finally
+            If reader IsNot Nothing Then reader.Close()
             'If we opened the connection then close it.
             If opened = True Then
                 s.Close()
@@ -157,6 +159,7 @@ Partial Public Class PaintedItemLookup
                                         SqlConnectionManager.AsValueString(rfid, 13, False))
 
         Dim opened As Boolean = False
+        Dim reader As System.Data.IDataReader = Nothing
         Try
             'Open our connection if it hasn't been opened already.
             If s.State = ConnectionState.Closed Then
@@ -169,7 +172,7 @@ Partial Public Class PaintedItemLookup
             cmd.CommandText = q
 
             'Read the record.
-            Dim reader As System.Data.IDataReader = cmd.ExecuteReader()
+            reader = cmd.ExecuteReader()
             If reader.Read Then
                 ' The column is looked up by name rather than by position.
                 status = SqlConnectionManager.GetIntegerValue(reader("status"), 0)
@@ -180,6 +183,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             LogMsg(LogLevel.Error, "An exception occured while loading properties from the database. {0}", ex)
         Finally
+            If reader IsNot Nothing Then reader.Close()
             'If we opened the connection then close it.
             If opened = True Then
                 s.Close()
@@ -207,6 +211,7 @@ Partial Public Class PaintedItemLookup
                                          SqlConnectionManager.AsValueString(parent_item_base, 13, False))
 
         Dim opened As Boolean = False
+        Dim reader As System.Data.IDataReader = Nothing
         Try
             'Open our connection if it hasn't been opened already.
             If s.State = ConnectionState.Closed Then
@@ -219,7 +224,7 @@ Partial Public Class PaintedItemLookup
             cmd.CommandText = q
 
             'Read the record.
-            Dim reader As System.Data.IDataReader = cmd.ExecuteReader()
+            reader = cmd.ExecuteReader()
             ' If no row matches, rec stays Nothing and the function returns False.
             If reader.Read Then
                 rec = New PaintedItemRecord()
@@ -236,6 +241,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             LogMsg(LogLevel.Error, "An exception occured while loading properties from the database. {0}", ex)
         Finally
+            If reader IsNot Nothing Then reader.Close()
             'If we opened the connection then close it.
             If opened = True Then
                 s.Close()
@@ -260,6 +266,7 @@ Partial Public Class PaintedItemLookup
         Dim q As String = "SELECT component_item_base, component_item_description, parent_item_color, parent_item_base, parent_item_description FROM tbl_painted_item_lookup WHERE rfid_tag = @rfid"
 
         Dim opened As Boolean = False
+        Dim reader As System.Data.IDataReader = Nothing
         Try
             'Open our connection if it hasn't been opened already.
             If s.State = ConnectionState.Closed Then
@@ -279,7 +286,7 @@ Partial Public Class PaintedItemLookup
             cmd.Parameters.Add(p)
 
             'Read the record.
-            Dim reader As System.Data.IDataReader = cmd.ExecuteReader()
+            reader = cmd.ExecuteReader()
             If reader.Read Then
                 ' As with the lookup by item bases, only the first matching row is loaded.
                 rec = New PaintedItemRecord()
@@ -296,6 +303,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             LogMsg(LogLevel.Error, "An exception occured while loading properties from the database. {0}", ex)
         Finally
+            If reader IsNot Nothing Then reader.Close()
             'If we opened the connection then close it.
             If opened = True Then
                 s.Close()
@@ -317,6 +325,7 @@ Partial Public Class PaintedItemLookup
 
         ' The same ownership rule applies here: only a connection opened by this call is closed.
         Dim opened As Boolean = False
+        Dim reader As System.Data.IDataReader = Nothing
         Try
             'Open our connection if it hasn't been opened already.
             If s.State = ConnectionState.Closed Then
@@ -334,7 +343,7 @@ Partial Public Class PaintedItemLookup
             cmd.CommandText = "SELECT parent_item_color FROM [tbl_painted_item_lookup] GROUP by parent_item_color"
 
             'Loop through and load our collection.
-            Dim reader As System.Data.IDataReader = cmd.ExecuteReader()
+            reader = cmd.ExecuteReader()
             ' Each distinct colour is added once, in the order the reader returns it.
             While reader.Read
                 col.Add(SqlConnectionManager.GetStringValue(reader("parent_item_color"), "", True))
@@ -346,6 +355,7 @@ Partial Public Class PaintedItemLookup
             ' holding whatever colours were added before the error.
             LogMsg(LogLevel.Error, "An exception occured while loading properties from the database. {0}", ex)
         Finally
+            If reader IsNot Nothing Then reader.Close()
             'If we opened the connection then close it.
             If opened = True Then
                 s.Close()

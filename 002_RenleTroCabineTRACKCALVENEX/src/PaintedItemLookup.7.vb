@@ -32,7 +32,7 @@ Partial Public Class PaintedItemLookup
         ' passed in already open stays open for the caller's later use.
         Dim autoOpened As Boolean = False
         Dim dbcom As IDbCommand
-        Dim dbdr As IDataReader
+        Dim dbdr As IDataReader = Nothing
         Dim record As PaintedItemRecord
 
         Try
@@ -72,8 +72,9 @@ Partial Public Class PaintedItemLookup
             ' The exception is logged and swallowed, so the caller only sees the False return.
             AppLogger.LogMsg(LogLevel.ERROR, "(PILDB0057) Exception caught: {0}", ex)
         Finally
-            ' Finally runs on the Return True path as well, so a connection opened here is
-            ' closed on success and on failure.
+            ' Finally runs on the Return True path as well, so the reader and a connection
+            ' opened here are closed on success and on failure.
+            If dbdr IsNot Nothing Then dbdr.Close()
             If autoOpened Then
                 dbc.Close()
             End If
@@ -98,7 +99,7 @@ Partial Public Class PaintedItemLookup
 
         Dim autoOpened As Boolean = False
         Dim dbcom As IDbCommand
-        Dim dbdr As IDataReader
+        Dim dbdr As IDataReader = Nothing
         Dim record As FinishPaintedItemRecord
 
         Try
@@ -144,6 +145,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERROR, "(PILDB0058) Exception caught: {0}", ex)
         Finally
+            If dbdr IsNot Nothing Then dbdr.Close()
             If autoOpened Then
                 dbc.Close()
             End If
@@ -164,7 +166,7 @@ Partial Public Class PaintedItemLookup
 
         Dim autoOpened As Boolean = False
         Dim dbcom As IDbCommand
-        Dim dbdr As IDataReader
+        Dim dbdr As IDataReader = Nothing
 
         Try
             ' connect if necessary
@@ -199,6 +201,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERROR, "(PILDB0057) Exception caught: {0}", ex)
         Finally
+            If dbdr IsNot Nothing Then dbdr.Close()
             If autoOpened Then
                 dbc.Close()
             End If
@@ -251,7 +254,7 @@ Partial Public Class PaintedItemLookup
         Dim sqlTemplate As String = My.Resources.GetListOfMasterItemsFromDB
         ' set up command
         Dim autoOpened As Boolean = False
-        Dim dbdr As IDataReader
+        Dim dbdr As IDataReader = Nothing
         Dim dbcom As IDbCommand
 
         Try
@@ -292,6 +295,7 @@ Partial Public Class PaintedItemLookup
             ' log it
             AppLogger.LogMsg(LogLevel.ERROR, "(PILDB0060) Exception caught ({0}): {1}", SQL, ex)
         Finally
+            If dbdr IsNot Nothing Then dbdr.Close()
             ' disconnect if we connected
             If autoOpened Then
                 dbc.Close()
@@ -312,7 +316,7 @@ Partial Public Class PaintedItemLookup
         ' set up command
         Dim sqlTemplate As String = My.Resources.FindMasterItemsQuery
         Dim autoOpened As Boolean = False
-        Dim dbdr As IDataReader
+        Dim dbdr As IDataReader = Nothing
         Dim dbcom As IDbCommand
 
         Try
@@ -350,6 +354,7 @@ Partial Public Class PaintedItemLookup
             ' log it
             AppLogger.LogMsg(LogLevel.ERROR, "(PILDB0061) Exception caught ({0}, {1}): {2}", SQL, secondSQLValue, ex)
         Finally
+            If dbdr IsNot Nothing Then dbdr.Close()
             ' disconnect if we connected
             If autoOpened Then
                 dbc.Close()
@@ -373,7 +378,7 @@ Partial Public Class PaintedItemLookup
         Dim sql As String = My.Resources.GetListOfGlazeItemsFromDB
 
         Dim autoOpened As Boolean = False
-        Dim dbdr As IDataReader
+        Dim dbdr As IDataReader = Nothing
         Dim dbcom As IDbCommand
 
         Try
@@ -463,6 +468,7 @@ Partial Public Class PaintedItemLookup
             ' log it
             AppLogger.LogMsg(LogLevel.ERROR, "(PILDB0062) Exception caught: {0}", ex)
         Finally
+            If dbdr IsNot Nothing Then dbdr.Close()
             ' disconnect if we connected
             If autoOpened Then
                 dbc.Close()

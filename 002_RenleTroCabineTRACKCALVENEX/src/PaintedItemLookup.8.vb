@@ -38,6 +38,7 @@ Partial Public Class PaintedItemLookup
                             "WHERE PalletID= @PalletID " &
                             "ORDER BY PalletID,ItemBase"
         Dim ConnectionOpen As Boolean = False
+        Dim SQLReader As IDataReader = Nothing
         Try
             ' The connection is opened only if it is closed, and Finally closes only a connection
             ' opened here. A connection the caller opened stays open after the call.
@@ -55,7 +56,7 @@ Partial Public Class PaintedItemLookup
                 SQLCmd.Parameters.Add(SqlCeConnectionManager.AsSqlParameter("@PalletID", PalletID, 8, False))
             End If
 
-            Dim SQLReader As IDataReader = SQLCmd.ExecuteReader
+            SQLReader = SQLCmd.ExecuteReader
             Do While SQLReader.Read
                 Dim GPIR As New GlazePalletItemRecord
 
@@ -112,14 +113,15 @@ Partial Public Class PaintedItemLookup
                 End If
 
             Loop
-            ' Finally still runs after this Return, so a connection opened here is closed before
-            ' the caller continues.
+            ' Finally still runs after this Return, so the reader and a connection opened here are
+            ' closed before the caller continues.
             Return True
 
         Catch ex As Exception
             LogMsg(LogLevel.MINIMAL, "sql question", ex)
 
         Finally
+            If SQLReader IsNot Nothing Then SQLReader.Close()
             If ConnectionOpen Then Connection.Close()
         End Try
         ' This is reached only after an exception was caught and logged.
@@ -233,6 +235,7 @@ Partial Public Class PaintedItemLookup
 
         ColumNames = Nothing
         Dim ConnectionOpen As Boolean = False
+        Dim Reader As IDataReader = Nothing
         Try
             If Connection.State = ConnectionState.Closed Then
                 Connection.Open()
@@ -244,7 +247,7 @@ Partial Public Class PaintedItemLookup
             ' AsValueString with a limit of 128 first.
             Cmd.CommandText = String.Format("SELECT name FROM syscolumns " &
               "WHERE id=OBJECT_ID(N'{0}')", AsValueString(TableName, 128, False))
-            Dim Reader As IDataReader = Cmd.ExecuteReader
+            Reader = Cmd.ExecuteReader
             Do While Reader.Read
                 ColumNames.Add(GetStringValue(Reader("name"), "", True))
             Loop
@@ -253,6 +256,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             LogMsg(LogLevel.MINIMAL, "Exception in GetColumnNames{0}", ex)
         Finally
+            If Reader IsNot Nothing Then Reader.Close()
             If ConnectionOpen Then
                 Connection.Close()
             End If
