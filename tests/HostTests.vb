@@ -134,4 +134,18 @@ Public Class HostTests
             Link.ShutdownWithWait(5000)
         End Try
     End Sub
+
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub HostLinkWithoutADatabaseLooksUpOnceRestartedWithOne(ByVal ByEndpointName As Boolean)
+        Dim Link As New CoreClientControl("127.0.0.1", WcfPort)
+        If ByEndpointName Then
+            Link.Restart("netTCP_LocalHost", SqlConnectString(SqlPort))
+        Else
+            Link.Restart("127.0.0.1", WcfPort, SqlConnectString(SqlPort))
+        End If
+        Dim User As CALVENEXUser = Nothing, FromHost As Boolean, Stamp As Date
+        Assert.True(Link.LookupUser("1001", User, FromHost, Stamp))
+    End Sub
 End Class

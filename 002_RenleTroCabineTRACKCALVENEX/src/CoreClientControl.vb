@@ -194,6 +194,7 @@ Public Class CoreClientControl : Inherits ThreadManager
         ' An empty connection string here removes the lookup, so later lookups return False.
         If (String.IsNullOrWhiteSpace(CoreDBConnectionString) = False) Then
             '
+            If (Me.m_PaintedItemLookup Is Nothing) Then Me.m_PaintedItemLookup = New PaintedItemLookup(CoreDBConnectionString, Me.m_DataDirectory)
             Me.m_PaintedItemLookup.CoreSqlConnectString = CoreDBConnectionString
         Else
             Me.m_PaintedItemLookup = Nothing
@@ -223,6 +224,7 @@ Public Class CoreClientControl : Inherits ThreadManager
         ' An empty connection string leaves the current lookup unchanged.
         If (String.IsNullOrWhiteSpace(CoreDBConnectionString) = False) Then
             '
+            If (Me.m_PaintedItemLookup Is Nothing) Then Me.m_PaintedItemLookup = New PaintedItemLookup(CoreDBConnectionString, Me.m_DataDirectory)
             Me.m_PaintedItemLookup.CoreSqlConnectString = CoreDBConnectionString
         End If
 
