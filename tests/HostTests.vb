@@ -135,6 +135,27 @@ Public Class HostTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub HostLinkLogsOnAgainAMinuteAfterTheCoreRejectedItsLogon()
+        Dim Station As New Dictionary(Of String, Object) From {{"@ip", "10.0.0.9"}}
+        HostDb.Execute("UPDATE Station SET IPAddress = @ip", Station)
+        Dim Link As New CoreClientControl("127.0.0.1", WcfPort)
+        Dim LogOn As New Concurrent.BlockingCollection(Of StationLogOnReply), Reply As StationLogOnReply = Nothing
+        AddHandler Link.ConnectionStatusChanged, Sub(s, Connected, r) If Connected Then LogOn.Add(r)
+        Link.Start()
+        Try
+            Assert.True(Threading.SpinWait.SpinUntil(Function() Link.LastErrorCode = ErrorCode.NotAuthorized, 20000))
+        Finally
+            Station("@ip") = "127.0.0.1"
+            HostDb.Execute("UPDATE Station SET IPAddress = @ip", Station)
+        End Try
+        Try
+            Assert.True(LogOn.TryTake(Reply, 90000))
+        Finally
+            Link.ShutdownWithWait(5000)
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(False)>
     <InlineData(True)>

@@ -786,9 +786,9 @@ Public Class CoreClientControl : Inherits ThreadManager
                             ' Stopped at zero while the logon call runs; it is restarted below
                             ' only on failure or an error reply.
                             Accum.Reset()
-                            ' TryForSessionId is True only when the logon reply carries no
-                            ' error. On failure the timer restarts and the next attempt waits
-                            ' another m_ReTryTime.
+                            ' TryForSessionId is True when the core replied to the logon, with
+                            ' or without an error. On failure the timer restarts and the next
+                            ' attempt waits another m_ReTryTime.
                             If (Not Me.TryForSessionId) Then
                                 '
                                 ' failed to log on, give it a kick up the rear end
@@ -810,6 +810,9 @@ Public Class CoreClientControl : Inherits ThreadManager
                                             Me.m_ReTryTime = m_SessionIdRetrievalFrequencyAfterDBFailure
                                     End Select
                                     Accum = Stopwatch.StartNew
+                                    ' The rejected logon left the channel open; the restart drops
+                                    ' it, so the next logon waits m_ReTryTime.
+                                    Me.m_RestartEvent.Set()
 
                                 Else
                                     '
@@ -1071,7 +1074,7 @@ Public Class CoreClientControl : Inherits ThreadManager
             Dim LastErrCode As ErrorCode = Me.m_StationLogOnReply.ErrCode
             SyncLock (Me.m_StationLogOnReply)
                 Me.m_StationLogOnReply = Me.m_CoreClient.StationLogOn_v2()
-                retVal = (Me.m_StationLogOnReply.IsError = False)
+                retVal = (Me.m_StationLogOnReply IsNot Nothing)
                 ' Keeps LastErrorCode and LastErrorMessage in step with the latest logon
                 ' reply. On an exception they become NoResponse and the exception text.
                 SetLastError(Me.m_StationLogOnReply)
