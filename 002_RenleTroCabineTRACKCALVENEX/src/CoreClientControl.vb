@@ -1099,7 +1099,10 @@ Public Class CoreClientControl : Inherits ThreadManager
         ' should have checked for valid client earlier
         ' We do not care about the reply since we are one way
         Try
-            m_CoreClient.SetStationStatus_v2(Me.m_StationStatus)
+            ' The same lock as SetStationStatus, so the three fields go out together.
+            SyncLock (Me.m_UpdateStationInfoEvent)
+                m_CoreClient.SetStationStatus_v2(Me.m_StationStatus)
+            End SyncLock
         Catch ex As Exception
             ' problem at the other end, restart to check session Id status
             m_RestartEvent.Set()

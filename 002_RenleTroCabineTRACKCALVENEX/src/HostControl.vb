@@ -556,10 +556,13 @@ Partial Public Class HostControl
                     ' manual-reset events stay set until the loop handles and resets them.
                     If (intWaitHandleIndex = 258) Then 'Timeout (Neither signal nor Request)
                         If blnHostConnected Then
-                            mStationStatus.UpTime = Me.UpTime
-                            If Not mHostComm.SetStationStatus(mStationStatus) Then
-                                blnHostConnected = False
-                            End If
+                            ' The same lock as SetStationStatus, as in the send above.
+                            SyncLock mStationStatusChanged
+                                mStationStatus.UpTime = Me.UpTime
+                                If Not mHostComm.SetStationStatus(mStationStatus) Then
+                                    blnHostConnected = False
+                                End If
+                            End SyncLock
                         End If
                     End If
                 End If

@@ -384,6 +384,7 @@ Public Class TagObservationStore
                 While DataReader.Read()
                     TableNames.Add(SqlConnectionManager.GetStringValue(DataReader.Item(COL_TABLE_NAME), "", True))
                 End While
+                DataReader.Close()
                 Return True
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.ERROR, "Failed(2) to query database schema:{0}", ex)
@@ -399,6 +400,7 @@ Public Class TagObservationStore
                 While DataReader.Read()
                     ColumnNames.Add(SqlConnectionManager.GetStringValue(DataReader.Item(COL_COLUMN_NAME), "", True))
                 End While
+                DataReader.Close()
                 Return True
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.ERROR, "Failed(3) to query database schema:{0}", ex)
@@ -440,6 +442,7 @@ Public Class TagObservationStore
 
             ' If the table list cannot be read, no tables are created.
             If GetTableNames(TableNames) Then
+                RetVal = True
 
                 For Each KvP In AppTableSchema
                     If Not TableNames.Contains(KvP.Key) Then
