@@ -527,7 +527,7 @@ Public Class RFIDItemBaseRecord
     ''' and a Nothing string prints as empty.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return String.Format("{0}|{1}|{2}|{3}|{4}|{5}|{6}|{7}|{8}|{9}|{10}|{11}|{12}|{13}|{14}|{15}|{16}|{17}|{18}|{19}|{20}|{21}|{22}|{23}|{24}|{25}|{26}|{27}|{28}",
+        Return String.Format("{0}|{1}|{2}|{3}|{4}|{5}|{6}|{7}|{8}|{9}|{10}|{11}|{12}|{13}|{14}|{15}|{16}|{17}|{18}|{19}|{20}|{21}|{22}|{23}|{24}|{25}|{26}|{27}|{28}|{29}",
                              New Object() {Me.ItemBase, Me.Description, Me.Length.ToString, Me.Width.ToString, Me.Thickness.ToString, Me.Species, Me.SpeciesCharacteristic, Me.ExteriorColor, Me.FinishingCharacteristic, Me.Style, Me.InsertProfile, Me.InsertCharacteristic, Me.InsertLength.ToString, Me.InsertWidth.ToString, Me.InsertThickness.ToString, Me.ProductGroup, Me.SubType1, Me.PickLocation, Me.Department, Me.ModularLength, Me.ModularWidth, Me.ModularDetail, Me.SpecialCharacteristics, Me.InsertType, Me.InsideProfileHZ, Me.InsideProfileVT, Me.OutsideProfileHZ, Me.OutSideProfileVT, Me.SubType2, Me.ModularDetailCharacteristics})
     End Function
 End Class
