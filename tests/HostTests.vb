@@ -1,3 +1,4 @@
+Imports System.Data.SqlServerCe
 Imports System.IO
 Imports System.Net
 Imports System.ServiceModel
@@ -54,6 +55,33 @@ Public Class HostTests
         Assert.Equal("Drawer front 6x30 oak", Item.Description)
     End Sub
 
+    ''' <summary>A lookup on a cache copied once and then changed by Sql, as a later run finds it.</summary>
+    Private Shared Function CacheChangedBy(ByVal Sql As String) As PaintedItemLookup
+        Dim Cache As String = Path.Combine(Dir, Guid.NewGuid().ToString("N"))
+        Assert.True(New PaintedItemLookup(SqlConnectString(SqlPort), Cache).CopyHostTable())
+        Using cn As New SqlCeConnection("Data Source=" & Path.Combine(Cache, "HostCache.sdf")), cmd As SqlCeCommand = cn.CreateCommand()
+            cn.Open()
+            cmd.CommandText = Sql
+            cmd.ExecuteNonQuery()
+        End Using
+        Return New PaintedItemLookup(SqlConnectString(SqlPort), Cache)
+    End Function
+
+    <Fact>
+    Public Sub CopyCreatesACacheTableThatTheCacheLacks()
+        Dim Lookup As PaintedItemLookup = CacheChangedBy("DROP TABLE tblCALVENEXUser")
+        Assert.True(Lookup.CopyHostTable())
+        Lookup.CoreSqlConnectString = SqlConnectString(FreePort())
+        Dim User As CALVENEXUser = Nothing, FromHost As Boolean = True, Stamp As Date
+        Assert.True(Lookup.LookupUser("1001", User, FromHost, Stamp))
+        Assert.False(FromHost)
+    End Sub
+
+    <Fact>
+    Public Sub CopyFailsWhenATableDoesNotCopy()
+        Assert.False(CacheChangedBy("DROP TABLE MasterTableXRef; CREATE TABLE MasterTableXRef ( [Other] int )").CopyHostTable())
+    End Sub
+
     <Fact>
     Public Sub TagHistoryComesByStoredProcedureAfterTheObservationsAreLogged()
         App.Configuration.SQLDataSource = "127.0.0.1," & SqlPort
@@ -105,5 +133,40 @@ Public Class HostTests
         Finally
             Link.ShutdownWithWait(5000)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub HostLinkLogsOnAgainAMinuteAfterTheCoreRejectedItsLogon()
+        Dim Station As New Dictionary(Of String, Object) From {{"@ip", "10.0.0.9"}}
+        HostDb.Execute("UPDATE Station SET IPAddress = @ip", Station)
+        Dim Link As New CoreClientControl("127.0.0.1", WcfPort)
+        Dim LogOn As New Concurrent.BlockingCollection(Of StationLogOnReply), Reply As StationLogOnReply = Nothing
+        AddHandler Link.ConnectionStatusChanged, Sub(s, Connected, r) If Connected Then LogOn.Add(r)
+        Link.Start()
+        Try
+            Assert.True(Threading.SpinWait.SpinUntil(Function() Link.LastErrorCode = ErrorCode.NotAuthorized, 20000))
+        Finally
+            Station("@ip") = "127.0.0.1"
+            HostDb.Execute("UPDATE Station SET IPAddress = @ip", Station)
+        End Try
+        Try
+            Assert.True(LogOn.TryTake(Reply, 90000))
+        Finally
+            Link.ShutdownWithWait(5000)
+        End Try
+    End Sub
+
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub HostLinkWithoutADatabaseLooksUpOnceRestartedWithOne(ByVal ByEndpointName As Boolean)
+        Dim Link As New CoreClientControl("127.0.0.1", WcfPort)
+        If ByEndpointName Then
+            Link.Restart("netTCP_LocalHost", SqlConnectString(SqlPort))
+        Else
+            Link.Restart("127.0.0.1", WcfPort, SqlConnectString(SqlPort))
+        End If
+        Dim User As CALVENEXUser = Nothing, FromHost As Boolean, Stamp As Date
+        Assert.True(Link.LookupUser("1001", User, FromHost, Stamp))
     End Sub
 End Class

@@ -38,6 +38,7 @@ Partial Public Class PaintedItemLookup
                             "WHERE PalletID= @PalletID " &
                             "ORDER BY PalletID,ItemBase"
         Dim ConnectionOpen As Boolean = False
+        Dim SQLReader As IDataReader = Nothing
         Try
             ' The connection is opened only if it is closed, and Finally closes only a connection
             ' opened here. A connection the caller opened stays open after the call.
@@ -55,7 +56,7 @@ Partial Public Class PaintedItemLookup
                 SQLCmd.Parameters.Add(SqlCeConnectionManager.AsSqlParameter("@PalletID", PalletID, 8, False))
             End If
 
-            Dim SQLReader As IDataReader = SQLCmd.ExecuteReader
+            SQLReader = SQLCmd.ExecuteReader
             Do While SQLReader.Read
                 Dim GPIR As New GlazePalletItemRecord
 
@@ -112,14 +113,15 @@ Partial Public Class PaintedItemLookup
                 End If
 
             Loop
-            ' Finally still runs after this Return, so a connection opened here is closed before
-            ' the caller continues.
+            ' Finally still runs after this Return, so the reader and a connection opened here are
+            ' closed before the caller continues.
             Return True
 
         Catch ex As Exception
             LogMsg(LogLevel.MINIMAL, "sql question", ex)
 
         Finally
+            If SQLReader IsNot Nothing Then SQLReader.Close()
             If ConnectionOpen Then Connection.Close()
         End Try
         ' This is reached only after an exception was caught and logged.
@@ -196,6 +198,7 @@ Partial Public Class PaintedItemLookup
         ' holds the names read so far and the result is False.
         TableNames = Nothing
         Dim ConnectionOpen As Boolean = False
+        Dim Reader As IDataReader = Nothing
         Try
             If Connection.State = System.Data.ConnectionState.Closed Then
                 Connection.Open()
@@ -203,10 +206,10 @@ Partial Public Class PaintedItemLookup
             End If
             TableNames = New List(Of String)
             Dim Cmd As IDbCommand = Connection.CreateCommand
-            ' In SQL Server's sysobjects, type 'U' selects user tables only.
-            Cmd.CommandText = "SELECT [name] FROM sysobjects " &
-                              "WHERE type='U'"
-            Dim Reader As IDataReader = Cmd.ExecuteReader
+            ' INFORMATION_SCHEMA.TABLES lists the tables on SQL Server and on the compact edition
+            ' alike; the compact edition has no sysobjects.
+            Cmd.CommandText = "SELECT TABLE_NAME AS [name] FROM INFORMATION_SCHEMA.TABLES"
+            Reader = Cmd.ExecuteReader
             Do While Reader.Read
                 TableNames.Add(GetStringValue(Reader("name"), "", True))
             Loop
@@ -215,6 +218,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             LogMsg(LogLevel.MINIMAL, "Exception in GetColumnNames{0}", ex)
         Finally
+            If Reader IsNot Nothing Then Reader.Close()
             If ConnectionOpen Then
                 Connection.Close()
             End If
@@ -231,6 +235,7 @@ Partial Public Class PaintedItemLookup
 
         ColumNames = Nothing
         Dim ConnectionOpen As Boolean = False
+        Dim Reader As IDataReader = Nothing
         Try
             If Connection.State = ConnectionState.Closed Then
                 Connection.Open()
@@ -242,7 +247,7 @@ Partial Public Class PaintedItemLookup
             ' AsValueString with a limit of 128 first.
             Cmd.CommandText = String.Format("SELECT name FROM syscolumns " &
               "WHERE id=OBJECT_ID(N'{0}')", AsValueString(TableName, 128, False))
-            Dim Reader As IDataReader = Cmd.ExecuteReader
+            Reader = Cmd.ExecuteReader
             Do While Reader.Read
                 ColumNames.Add(GetStringValue(Reader("name"), "", True))
             Loop
@@ -251,6 +256,7 @@ Partial Public Class PaintedItemLookup
         Catch ex As Exception
             LogMsg(LogLevel.MINIMAL, "Exception in GetColumnNames{0}", ex)
         Finally
+            If Reader IsNot Nothing Then Reader.Close()
             If ConnectionOpen Then
                 Connection.Close()
             End If
@@ -264,9 +270,8 @@ Partial Public Class PaintedItemLookup
     ' CreateMissingTables
     Private Function CreateMissingTables() As Boolean
 
-        ' The flag starts True and only a failed CREATE clears it. If GetTableNames fails, no
-        ' table is checked and the flag stays True. No Return is reached, so this function always
-        ' returns the default False.
+        ' The flag starts True; a failed CREATE, or a failed GetTableNames (then no table is
+        ' checked), clears it. The function returns the flag.
         _databaseReady = True
         Dim TableNames As List(Of String) = Nothing
         ' The connection is opened here so that GetTableNames, which closes only a connection it
@@ -295,8 +300,11 @@ Partial Public Class PaintedItemLookup
                     End Try
                 End If
             Next
+        Else
+            _databaseReady = False
         End If
         Connection.Close()
+        Return _databaseReady
 
     End Function
 
@@ -519,7 +527,7 @@ Public Class RFIDItemBaseRecord
     ''' and a Nothing string prints as empty.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return String.Format("{0}|{1}|{2}|{3}|{4}|{5}|{6}|{7}|{8}|{9}|{10}|{11}|{12}|{13}|{14}|{15}|{16}|{17}|{18}|{19}|{20}|{21}|{22}|{23}|{24}|{25}|{26}|{27}|{28}",
+        Return String.Format("{0}|{1}|{2}|{3}|{4}|{5}|{6}|{7}|{8}|{9}|{10}|{11}|{12}|{13}|{14}|{15}|{16}|{17}|{18}|{19}|{20}|{21}|{22}|{23}|{24}|{25}|{26}|{27}|{28}|{29}",
                              New Object() {Me.ItemBase, Me.Description, Me.Length.ToString, Me.Width.ToString, Me.Thickness.ToString, Me.Species, Me.SpeciesCharacteristic, Me.ExteriorColor, Me.FinishingCharacteristic, Me.Style, Me.InsertProfile, Me.InsertCharacteristic, Me.InsertLength.ToString, Me.InsertWidth.ToString, Me.InsertThickness.ToString, Me.ProductGroup, Me.SubType1, Me.PickLocation, Me.Department, Me.ModularLength, Me.ModularWidth, Me.ModularDetail, Me.SpecialCharacteristics, Me.InsertType, Me.InsideProfileHZ, Me.InsideProfileVT, Me.OutsideProfileHZ, Me.OutSideProfileVT, Me.SubType2, Me.ModularDetailCharacteristics})
     End Function
 End Class
