@@ -1303,8 +1303,13 @@ Next1:
         RaiseEvent TagWriteResponse(Me, TagRec)
         Me.mWriteTagEvent.Reset()
         Me.mProcessTimeOutTimer.Change(-1, -1)
-        Me.mIsIdle = True
-        Me.SetState(CtrlState.Idle)
+        If Me.mPollReaderEvent.WaitOne(0, False) Then
+            ' If the poll reader event is signaled then we were probably reading tags
+            Me.SetState(CtrlState.ReadingTag)
+        Else
+            Me.mIsIdle = True
+            Me.SetState(CtrlState.Idle)
+        End If
     End Sub
 
     ''' <summary>
