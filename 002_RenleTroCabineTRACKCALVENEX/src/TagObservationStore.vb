@@ -486,12 +486,13 @@ Public Class TagObservationStore
                     Directory.CreateDirectory(DBPath)
                 End If
 
-                Dim sqlEngine As New SqlCeEngine(ConnStr)
-                sqlEngine.CreateDatabase()
-                Dim sqlConn As New SqlCeConnection(ConnStr)
-                sqlConn.Open()
-                CreateSchema(sqlConn)
-                sqlConn.Close()
+                Using sqlEngine As New SqlCeEngine(ConnStr)
+                    sqlEngine.CreateDatabase()
+                End Using
+                Using sqlConn As New SqlCeConnection(ConnStr)
+                    sqlConn.Open()
+                    CreateSchema(sqlConn)
+                End Using
                 Return True
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.ERROR, "Failed to create database/schema:{0}", ex)

@@ -7,6 +7,8 @@ Imports System.Text.RegularExpressions
 Imports Microsoft.Data.Sqlite
 
 Public Class SqlCeEngine
+    Implements IDisposable
+
     Private ReadOnly mConnectionString As String
 
     Public Sub New(ByVal ConnectionString As String)
@@ -24,6 +26,10 @@ Public Class SqlCeEngine
                 cmd.ExecuteNonQuery()
             End Using
         End Using
+    End Sub
+
+    ''' <summary>Each call opens and closes its own file handle, so nothing is held here.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
     End Sub
 End Class
 
