@@ -146,12 +146,12 @@ Public Class JobsOptionsHostTests
         Try
             Main.Show()
             Main.tbcModes.SelectedIndex = 6 ' the employee page, with no badge reader until Options
-            Dim Link As CoreClientControl = Field(Of CoreClientControl)(Main, "m_calvenexClient")
+            Dim Link As CoreClientControl = Field(Of CoreClientControl)(Main, "m_coreClient")
             Pump(Function() Link.IsConnected, 40000)
             Assert.True(Link.IsConnected)
-            Dim OldShifts As ShiftManager = Field(Of ShiftManager)(Main, "m_daManager")
+            Dim OldShifts As ShiftManager = Field(Of ShiftManager)(Main, "m_shiftManager")
             Invoke(Main, "mnuOptions_Click", Nothing, EventArgs.Empty)
-            Dim Shifts As ShiftManager = Field(Of ShiftManager)(Main, "m_daManager")
+            Dim Shifts As ShiftManager = Field(Of ShiftManager)(Main, "m_shiftManager")
             Assert.NotSame(OldShifts, Shifts)
             Assert.Equal(2, Shifts.CurrentShiftNum)
             Dim Display As ToolStripStatusLabel = Field(Of ToolStripStatusLabel)(Main, "tsslCurrentShift")
@@ -195,7 +195,7 @@ Public Class JobsOptionsHostTests
         Dim Tag As EPCEncoding = New CALVENEX128(FilterValues.Component, ProcessCodes.NoMark, "DR1530MPL", 1, 1, 1, #1/3/2026#, 1, 99)
         Try
             Main.Show()
-            Dim Link As CoreClientControl = Field(Of CoreClientControl)(Main, "m_calvenexClient")
+            Dim Link As CoreClientControl = Field(Of CoreClientControl)(Main, "m_coreClient")
             Dim Lookup As PaintedItemLookup = Field(Of PaintedItemLookup)(Link, "m_PaintedItemLookup")
             Dim Status As ToolStripStatusLabel = Field(Of ToolStripStatusLabel)(Main, "tsslHostStatus")
             Pump(Function() Status.BackColor = Color.LimeGreen AndAlso Field(Of Date)(Lookup, "_bulkCopyTimeStamp") > Date.MinValue, 60000)

@@ -29,13 +29,7 @@ Partial Public Class frmMain
         RewriteTags
         ReadTagForRewrite
     End Enum
-    Private Property M3T2Imm8F7 As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator6
-        Get
-            Return m_formValidator6 : End Get
-        Set(value As RenleTro.Windows.Forms.FormValidator)
-            m_formValidator6 = value : End Set
-    End Property
-    Dim gNYWMwahKw As System.Windows.Forms.Button
+    Dim m_selectedModeButton As System.Windows.Forms.Button
 #End Region
 
 #Region "Window Events"
@@ -61,7 +55,7 @@ Partial Public Class frmMain
             selectedButton.BackColor = Color.LightGreen
 
             ' Only proceed if we did not just press the same button
-            If Not gNYWMwahKw Is selectedButton OrElse selectedButton Is btnMenuInitTag Then
+            If Not m_selectedModeButton Is selectedButton OrElse selectedButton Is btnMenuInitTag Then
                 ' Re-pressing the Init button still gets here, so a station in the
                 ' duplicate-disable state can be unlocked from the button that is already
                 ' selected.
@@ -83,8 +77,8 @@ Partial Public Class frmMain
                         If Not CheckPassword(App.Configuration.InstalledResourceCode2) Then
                             ' Falling back to Recode keeps the refused Kill button from staying
                             ' highlighted as the current mode.
-                            If CStr(gNYWMwahKw.Tag) = "Kill" Then gNYWMwahKw = btnMenuRecodeTag
-                            SetRunMode(gNYWMwahKw)
+                            If CStr(m_selectedModeButton.Tag) = "Kill" Then m_selectedModeButton = btnMenuRecodeTag
+                            SetRunMode(m_selectedModeButton)
                             ' Leaving here skips the final assignment, so the previous mode stays
                             ' recorded.
                             Exit Sub
@@ -99,8 +93,8 @@ Partial Public Class frmMain
                         tbcModes.SelectedIndex = 3
                     Case "RewriteTag"
                         If Not CheckPassword(App.Configuration.InstalledResourceCode2) Then
-                            If CStr(gNYWMwahKw.Tag) = "RewriteTag" Then gNYWMwahKw = btnMenuRecodeTag
-                            SetRunMode(gNYWMwahKw)
+                            If CStr(m_selectedModeButton.Tag) = "RewriteTag" Then m_selectedModeButton = btnMenuRecodeTag
+                            SetRunMode(m_selectedModeButton)
                             Exit Sub
                         End If
                         tbcModes.SelectedIndex = 8
@@ -116,7 +110,7 @@ Partial Public Class frmMain
                                 ' Pointing the last mode at Read makes the recursive call treat
                                 ' Init as a new selection, so the reason code and log-on checks
                                 ' run.
-                                gNYWMwahKw = btnMenuReadTag
+                                m_selectedModeButton = btnMenuReadTag
                                 SetRunMode(btnMenuInitTag)
                                 ' The recursive call has selected Init, or refused it and chosen
                                 ' another mode; either way nothing is left to do here.
@@ -124,20 +118,20 @@ Partial Public Class frmMain
                             Else
                                 ' A refused Init must not stay the previous mode, or the call
                                 ' below would ask for the password again.
-                                If CStr(gNYWMwahKw.Tag) = "InitializeTag" Then gNYWMwahKw = btnMenuRecodeTag
-                                SetRunMode(gNYWMwahKw)
+                                If CStr(m_selectedModeButton.Tag) = "InitializeTag" Then m_selectedModeButton = btnMenuRecodeTag
+                                SetRunMode(m_selectedModeButton)
                                 Exit Sub
                             End If
-                        ElseIf gNYWMwahKw Is selectedButton Then
+                        ElseIf m_selectedModeButton Is selectedButton Then
                             Exit Sub
                         Else
                             LoadModeReasonCodes(cbInitReasonCode, "Initialize")
 
                             ' Initializing tags is refused until a station log-on reply exists.
-                            If vgZWXlJyLy Is Nothing Then
+                            If m_stationAccess Is Nothing Then
                                 RenleTro.Windows.Forms.BigMessageBox.Show("A station log on is required to initialize tags.", "Initialize Tags", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
-                                If CStr(gNYWMwahKw.Tag) = "InitializeTag" Then gNYWMwahKw = btnMenuRecodeTag
-                                SetRunMode(gNYWMwahKw)
+                                If CStr(m_selectedModeButton.Tag) = "InitializeTag" Then m_selectedModeButton = btnMenuRecodeTag
+                                SetRunMode(m_selectedModeButton)
                                 Exit Sub
                             End If
                         End If
@@ -153,14 +147,14 @@ Partial Public Class frmMain
 
                 ' The mode is recorded only on paths that did not exit, so refused modes are never
                 ' remembered.
-                gNYWMwahKw = selectedButton
+                m_selectedModeButton = selectedButton
             End If
         End If
     End Sub
 
     Private Sub UpdateBayWriteTagButton(ByVal ctrl As System.Windows.Forms.Control, ByVal valid As Boolean)
         ' The result is recomputed from the whole form, so ctrl and valid do not affect it.
-        btnBayWriteTag.Enabled = AllowReadWrite() AndAlso M3T2Imm8F7.AllControlsAreValid()
+        btnBayWriteTag.Enabled = AllowReadWrite() AndAlso m_bayTagValidator.AllControlsAreValid()
     End Sub
 
     Private Sub llbHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles llbHelp.Click

@@ -39,43 +39,43 @@ Partial Public Class frmMain
 
         'Build the Validators
         'Tag Initialization Tab
-        _initValidator = New FormValidator
-        AddHandler _initValidator.ControlValidated, AddressOf InitFields_OnControlValidating
-        _initValidator.AddCustom(Me.txtItemNumber, Nothing, AddressOf ValidateItemNum, True)
-        _initValidator.AddCustomRegEx(Me.txtComment, Nothing, "[a-zA-Z0-9_-]*[\s]*\S+[a-zA-Z0-9_-]+", False)
-        _initValidator.AddInteger(Me.txtQuantity, 0, 1, 9999, False, False)
+        m_initValidator = New FormValidator
+        AddHandler m_initValidator.ControlValidated, AddressOf InitFields_OnControlValidating
+        m_initValidator.AddCustom(Me.txtItemNumber, Nothing, AddressOf ValidateItemNum, True)
+        m_initValidator.AddCustomRegEx(Me.txtComment, Nothing, "[a-zA-Z0-9_-]*[\s]*\S+[a-zA-Z0-9_-]+", False)
+        m_initValidator.AddInteger(Me.txtQuantity, 0, 1, 9999, False, False)
         'Recode Tag Tab
-        _recodeValidator = New FormValidator
-        AddHandler _recodeValidator.ControlValidated, AddressOf mRecodeValidator_ControlValidated
+        m_recodeValidator = New FormValidator
+        AddHandler m_recodeValidator.ControlValidated, AddressOf mRecodeValidator_ControlValidated
 
-        _recodeValidator.AddCustom(Me.txtRecodeCurrentItemNumber, Nothing, AddressOf ValidateRecodeFromItemNum, True)
-        _recodeValidator.AddCustom(Me.txtRecodeNewItemNumber, Nothing, AddressOf ValidateRecodeItemNum, True)
-        _recodeValidator.AddInteger(Me.txtRecodeQty, 0, 1, 9999, False, False)
+        m_recodeValidator.AddCustom(Me.txtRecodeCurrentItemNumber, Nothing, AddressOf ValidateRecodeFromItemNum, True)
+        m_recodeValidator.AddCustom(Me.txtRecodeNewItemNumber, Nothing, AddressOf ValidateRecodeItemNum, True)
+        m_recodeValidator.AddInteger(Me.txtRecodeQty, 0, 1, 9999, False, False)
         'Paint Recode Tab
-        _paintRecodeValidator = New FormValidator
-        AddHandler _paintRecodeValidator.ControlValidated, AddressOf UpdateStartProductionEnabled
+        m_paintRecodeValidator = New FormValidator
+        AddHandler m_paintRecodeValidator.ControlValidated, AddressOf UpdateStartProductionEnabled
 
-        _paintRecodeValidator.AddNotBlank(Me.cmbPaintColorCode, Nothing)
-        _paintRecodeValidator.AddInteger(Me.txtPaintQty, 0, 1, 9999, False, False)
+        m_paintRecodeValidator.AddNotBlank(Me.cmbPaintColorCode, Nothing)
+        m_paintRecodeValidator.AddInteger(Me.txtPaintQty, 0, 1, 9999, False, False)
 
         'Repair Recode Tab
-        _repairRecodeValidator = New FormValidator
-        AddHandler _repairRecodeValidator.ControlValidated, AddressOf RFTestValidator_ControlValidatedChanged
+        m_repairValidator = New FormValidator
+        AddHandler m_repairValidator.ControlValidated, AddressOf RFTestValidator_ControlValidatedChanged
 
-        _killValidator = New FormValidator
-        AddHandler _killValidator.ControlValidated, AddressOf KillValidator_ControlValidatedChanged
+        m_killValidator = New FormValidator
+        AddHandler m_killValidator.ControlValidated, AddressOf KillValidator_ControlValidatedChanged
         'Rewrite Validation tab Construction
-        _rewriteValidator = New FormValidator
+        m_bayTagValidator = New FormValidator
 
-        AddHandler _rewriteValidator.ControlValidated, AddressOf UpdateBayWriteTagButton
-        _rewriteValidator.AddCustomRegEx(Me.txtBayNumber, Nothing, CALVENEXBay.CALVENEXBayTagPattern, False)
+        AddHandler m_bayTagValidator.ControlValidated, AddressOf UpdateBayWriteTagButton
+        m_bayTagValidator.AddCustomRegEx(Me.txtBayNumber, Nothing, CALVENEXBay.CALVENEXBayTagPattern, False)
 
 
-        _rewriteRecodeValidator = New FormValidator
-        AddHandler _rewriteRecodeValidator.ControlValidated, AddressOf RewriteTagValidator_OnControlValidating
-        _rewriteRecodeValidator.AddCustom(Me.txtRWCurrentItemNumber, Nothing, AddressOf ValidateRewriteFromItemNum, True)
-        _rewriteRecodeValidator.AddCustom(Me.txtRWItemNumber, Nothing, AddressOf ValidateRewriteItemNum, True)
-        _rewriteRecodeValidator.AddInteger(Me.txtRWQuantity, 1, 1, 9999, False, False)
+        m_rewriteValidator = New FormValidator
+        AddHandler m_rewriteValidator.ControlValidated, AddressOf RewriteTagValidator_OnControlValidating
+        m_rewriteValidator.AddCustom(Me.txtRWCurrentItemNumber, Nothing, AddressOf ValidateRewriteFromItemNum, True)
+        m_rewriteValidator.AddCustom(Me.txtRWItemNumber, Nothing, AddressOf ValidateRewriteItemNum, True)
+        m_rewriteValidator.AddInteger(Me.txtRWQuantity, 1, 1, 9999, False, False)
 
         ' InitializeReasonCodeUI adds rules to all five validators, so it has to run after every
         ' one of them is constructed above.
@@ -116,16 +116,16 @@ Partial Public Class frmMain
         LoadPaintColorCodes()
 
         'Initialize the Run Mode
-        _runMode = RunModes.Idle
+        m_runMode = RunModes.Idle
 
         'Initialize the shift manager
-        _shiftManager = New ShiftManager(App.Configuration.Shift1StartTime, App.Configuration.Shift2StartTime, App.Configuration.Shift3StartTime)
+        m_shiftManager = New ShiftManager(App.Configuration.Shift1StartTime, App.Configuration.Shift2StartTime, App.Configuration.Shift3StartTime)
         ' The tag manager below is built with this shift manager, so the shift manager is created
         ' first.
-        AddHandler _shiftManager.OnShiftChange, AddressOf HandleShiftChangeEvent
+        AddHandler m_shiftManager.OnShiftChange, AddressOf HandleShiftChangeEvent
 
         'Initialize the Tag Manager
-        _tagManager = New TagManager(_shiftManager)
+        m_tagManager = New TagManager(m_shiftManager)
 
         'Start the INV Color update Timer
         tmrInventoryColorUpdate.Enabled = False
@@ -135,55 +135,55 @@ Partial Public Class frmMain
         InitializeBadgeReader()
 
         'Initialize the Database Manager
-        _dbManager = New DBManager(Globals.GetSQLConnectionString(App.Configuration.SQLCabineTRACKInitialCatalog))
+        m_dbManager = New DBManager(Globals.GetSQLConnectionString(App.Configuration.SQLCabineTRACKInitialCatalog))
 
         'Initialize the Core Client Control
-        _coreClient = New CoreClientControl(App.Configuration.HostIPAdrs, App.Configuration.HostPort, Globals.GetSQLConnectionString(App.Configuration.SQLSnapshotInitialCatalog))
+        m_coreClient = New CoreClientControl(App.Configuration.HostIPAdrs, App.Configuration.HostPort, Globals.GetSQLConnectionString(App.Configuration.SQLSnapshotInitialCatalog))
         ' Handlers are attached before Start, so events raised while the client starts up are not
         ' lost.
-        AddHandler _coreClient.ConnectionStatusChanged, AddressOf HandleConnectionStatusChanged
-        AddHandler _coreClient.TagObservationSent, AddressOf client_TagObservationSent
-        AddHandler _coreClient.TagObservationStored, AddressOf client_TagObservationStored
-        AddHandler _coreClient.DuplicateTagProduced, AddressOf HandleDuplicateTagProduced
-        _coreClient.Start()
+        AddHandler m_coreClient.ConnectionStatusChanged, AddressOf HandleConnectionStatusChanged
+        AddHandler m_coreClient.TagObservationSent, AddressOf client_TagObservationSent
+        AddHandler m_coreClient.TagObservationStored, AddressOf client_TagObservationStored
+        AddHandler m_coreClient.DuplicateTagProduced, AddressOf HandleDuplicateTagProduced
+        m_coreClient.Start()
         ' The station reports False for all three status flags until later code changes them.
-        _coreClient.SetStationStatus(False, False, False)
+        m_coreClient.SetStationStatus(False, False, False)
 
         'Initialize the RFID Control
 
-        _rfidControl = New M5eControl
-        AddHandler _rfidControl.ConnectionStatusChanged, AddressOf M5ETagReader_ConnectionStatusChanged
-        AddHandler _rfidControl.ReaderInformationChange, AddressOf M5ETagReader_ReaderInformationChange
-        AddHandler _rfidControl.StatusChange, AddressOf M5ETagReader_CtrlStateChanged
-        AddHandler _rfidControl.RFIDProcessTimeout, AddressOf M5ETagReader_RFIDProcessTimeout
-        AddHandler _rfidControl.RFIDTagsRead, AddressOf M5ETagReader_RFIDTagsRead
-        AddHandler _rfidControl.TagWriteResponse, AddressOf M5ETagReader_TagWriteResponse
-        AddHandler _rfidControl.KillTagResponse, AddressOf M5ETagReader_KillTagResponse
+        m_rfidControl = New M5eControl
+        AddHandler m_rfidControl.ConnectionStatusChanged, AddressOf M5ETagReader_ConnectionStatusChanged
+        AddHandler m_rfidControl.ReaderInformationChange, AddressOf M5ETagReader_ReaderInformationChange
+        AddHandler m_rfidControl.StatusChange, AddressOf M5ETagReader_CtrlStateChanged
+        AddHandler m_rfidControl.RFIDProcessTimeout, AddressOf M5ETagReader_RFIDProcessTimeout
+        AddHandler m_rfidControl.RFIDTagsRead, AddressOf M5ETagReader_RFIDTagsRead
+        AddHandler m_rfidControl.TagWriteResponse, AddressOf M5ETagReader_TagWriteResponse
+        AddHandler m_rfidControl.KillTagResponse, AddressOf M5ETagReader_KillTagResponse
         AddHandler Me.dgvTags.DataError, AddressOf dgvTags_DataError
-        AddHandler _rfidControl.RecodeResponse, AddressOf M5ETagReader_RecodeResponse
-        AddHandler _rfidControl.RewriteResponse, AddressOf M5ETagReader_RewriteResponse
-        AddHandler _rfidControl.RFIDTagRead, AddressOf M5ETagReader_RFIDTagRead
-        AddHandler _rfidControl.FinishAction, AddressOf M5ETagReader_FinishActivity
+        AddHandler m_rfidControl.RecodeResponse, AddressOf M5ETagReader_RecodeResponse
+        AddHandler m_rfidControl.RewriteResponse, AddressOf M5ETagReader_RewriteResponse
+        AddHandler m_rfidControl.RFIDTagRead, AddressOf M5ETagReader_RFIDTagRead
+        AddHandler m_rfidControl.FinishAction, AddressOf M5ETagReader_FinishActivity
 
         ' IsMatch is not anchored, so any value containing "COM" and a digit, such as "COM3", is
         ' used as a port name. Any other value is passed to the reader as a serial number.
         If System.Text.RegularExpressions.Regex.IsMatch(App.Configuration.RG900_SerialNumber, "COM(\d\d|\d|\d)") Then
-            _rfidControl.ComPort = App.Configuration.RG900_SerialNumber
+            m_rfidControl.ComPort = App.Configuration.RG900_SerialNumber
         Else
-            _rfidControl.SerialNumber = App.Configuration.RG900_SerialNumber
+            m_rfidControl.SerialNumber = App.Configuration.RG900_SerialNumber
         End If
 
-        _rfidControl.Antenna = App.Configuration.RG900_Antenna
-        _rfidControl.TxPower = App.Configuration.RG900_TxPower_dBm
+        m_rfidControl.Antenna = App.Configuration.RG900_Antenna
+        m_rfidControl.TxPower = App.Configuration.RG900_TxPower_dBm
         ' The port, antenna and power must be set before Start.
-        _rfidControl.Start()
+        m_rfidControl.Start()
 
         dtPaintDate = App.Configuration.LastPaintStartShiftDateTime
         shiftDate = App.Configuration.LastPaintShiftNum
         shiftPaintCount = App.Configuration.LastPaintShiftCount
 
         ' The form always opens in the recode tool.
-        InitializeToolMode(Me.btnMenuRecodeTag)
+        SetRunMode(Me.btnMenuRecodeTag)
 
     End Sub
 
@@ -191,28 +191,28 @@ Partial Public Class frmMain
         MyBase.OnClosing(e)
 
         ''If the application is in any Run Mode then warn the user and keep them from closing the form
-        If Me._runMode <> RunModes.Idle Then
+        If Me.m_runMode <> RunModes.Idle Then
 
             ' Only TagInitialization shows INITIALIZING; every other active mode shows READING.
-            Dim tneo As String = If(Me._runMode = RunModes.TagInitialization, "INITIALIZING", "READING")
+            Dim tneo As String = If(Me.m_runMode = RunModes.TagInitialization, "INITIALIZING", "READING")
 
             MessageBox.Show(String.Format("TAGS ARE STILL BEING {0}!", tneo), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
             ' Re-selects the tool for the mode that is running, so the user is returned to the
             ' active operation.
-            Select Case Me._runMode
+            Select Case Me.m_runMode
                 Case RunModes.TagInitialization
-                    InitializeToolMode(Me.btnMenuInitTag)
+                    SetRunMode(Me.btnMenuInitTag)
                 Case RunModes.ReadTags
-                    InitializeToolMode(Me.btnMenuReadTag)
+                    SetRunMode(Me.btnMenuReadTag)
                 Case RunModes.RecodeTags
-                    InitializeToolMode(Me.btnMenuRecodeTag)
+                    SetRunMode(Me.btnMenuRecodeTag)
                 Case RunModes.KillTags
-                    InitializeToolMode(Me.btnMenuKillTag)
+                    SetRunMode(Me.btnMenuKillTag)
                 Case RunModes.RepairFinishTags
-                    InitializeToolMode(Me.btnMenuRepairTag)
+                    SetRunMode(Me.btnMenuRepairTag)
                 Case RunModes.PaintRecodeTag
-                    InitializeToolMode(Me.btnMenuPaintedRecode)
+                    SetRunMode(Me.btnMenuPaintedRecode)
                 Case RunModes.Idle
 
             End Select
@@ -236,21 +236,21 @@ Partial Public Class frmMain
         ShutdownBadgeReader()
 
         'Stop the RFID Control
-        If _rfidControl IsNot Nothing Then _rfidControl.Shutdown()
+        If m_rfidControl IsNot Nothing Then m_rfidControl.Shutdown()
 
         'Stop Core Client 
-        If _coreClient IsNot Nothing Then
+        If m_coreClient IsNot Nothing Then
 
-            _coreClient.SetStationStatus(False, False, False)
+            m_coreClient.SetStationStatus(False, False, False)
 
             ' The observation handlers are detached before the shutdown wait, so no observation
             ' events reach the form while it closes. The connection-status and duplicate-tag
             ' handlers stay attached until the wait ends.
-            RemoveHandler _coreClient.TagObservationSent, AddressOf client_TagObservationSent
-            RemoveHandler _coreClient.TagObservationStored, AddressOf client_TagObservationStored
-            _coreClient.ShutdownWithWait(1000)
-            RemoveHandler _coreClient.ConnectionStatusChanged, AddressOf HandleConnectionStatusChanged
-            RemoveHandler _coreClient.DuplicateTagProduced, AddressOf HandleDuplicateTagProduced
+            RemoveHandler m_coreClient.TagObservationSent, AddressOf client_TagObservationSent
+            RemoveHandler m_coreClient.TagObservationStored, AddressOf client_TagObservationStored
+            m_coreClient.ShutdownWithWait(1000)
+            RemoveHandler m_coreClient.ConnectionStatusChanged, AddressOf HandleConnectionStatusChanged
+            RemoveHandler m_coreClient.DuplicateTagProduced, AddressOf HandleDuplicateTagProduced
         End If
 
         ' The window state is saved only after all devices are stopped.
@@ -272,16 +272,16 @@ Partial Public Class frmMain
             Return
         End If
 
-        If e.TabPage Is tbpEmployeeTag AndAlso _badgeReader IsNot Nothing Then
-            lblEmployeeInfo.Text = String.Format("", _badgeReader.CurrentUser.BadgeNumber, _badgeReader.CurrentUser.EmployeeName)
+        If e.TabPage Is tbpEmployeeTag AndAlso m_badgeReader IsNot Nothing Then
+            lblEmployeeInfo.Text = String.Format("", m_badgeReader.CurrentUser.BadgeNumber, m_badgeReader.CurrentUser.EmployeeName)
         End If
     End Sub
 
 #Region " Recode Tag Tab "
 
     Private Sub txtRecodeNewItemNumber_Leave(sender As Object, e As System.EventArgs) Handles txtRecodeNewItemNumber.Leave
-        If _recodeNewItemBase IsNot Nothing Then
-            CheckItemWarning(_recodeNewItemBase)
+        If m_newItem IsNot Nothing Then
+            CheckItemWarning(m_newItem)
         End If
     End Sub
 
@@ -291,7 +291,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub btnRecodeStartStop_Click(sender As Object, e As System.EventArgs) Handles btnRecodeStartStop.Click
         If AllowReadWrite Then
-            Select Case _runMode
+            Select Case m_runMode
                 Case RunModes.Idle
                     StartRecode()
                 Case RunModes.RecodeTags
@@ -302,7 +302,7 @@ Partial Public Class frmMain
 
     Private Sub btnRecodeRead_Click(sender As Object, e As System.EventArgs) Handles btnRecodeRead.Click
         If AllowReadWrite Then
-            Select Case _runMode
+            Select Case m_runMode
                 Case RunModes.Idle
                     StartReadTagForItemNumber()
                 Case RunModes.ReadTagForItemNumber
@@ -331,11 +331,11 @@ Partial Public Class frmMain
         End If
 
         If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, ITEMNUMBER_REGEX) Then
-            If _coreClient.LookupItemBase(itemNumber, itemBase, False, Date.MinValue) Then
+            If m_coreClient.LookupItemBase(itemNumber, itemBase, False, Date.MinValue) Then
                 lblRecodeCurrentItemNumDescription.Text = itemBase.Description
                 ' The new item number's check depends on the current item number, so it is
                 ' validated again whenever the current one changes.
-                _recodeValidator.ReValidateControl(txtRecodeNewItemNumber)
+                m_recodeValidator.ReValidateControl(txtRecodeNewItemNumber)
                 Return True
             Else
                 Return False
@@ -366,7 +366,7 @@ Partial Public Class frmMain
         isValidating = True
         ' Cleared on every pass, so txtRecodeNewItemNumber_Leave raises the item warning only for
         ' an item base found by the latest validation.
-        _recodeNewItemBase = Nothing
+        m_newItem = Nothing
 
         Dim itemNumber As String = Ctrl.Text.Trim()
         Ctrl.Text = itemNumber
@@ -378,13 +378,13 @@ Partial Public Class frmMain
         End If
 
         If System.Text.RegularExpressions.Regex.IsMatch(itemNumber, ITEMNUMBER_REGEX) Then
-            If _coreClient.LookupItemBase(itemNumber, _recodeNewItemBase, False, Date.MinValue) Then
-                lblRecodeNewItemNumDescription.Text = _recodeNewItemBase.Description
+            If m_coreClient.LookupItemBase(itemNumber, m_newItem, False, Date.MinValue) Then
+                lblRecodeNewItemNumDescription.Text = m_newItem.Description
 
                 Dim paintedItem As PaintedItemRecord = Nothing
                 ' The new item number is valid only if a painted-item record exists for this pair
                 ' of current and new item numbers.
-                If _coreClient.LookupPaintedItemRecord(txtRecodeCurrentItemNumber.Text, itemNumber, paintedItem, False, Date.MinValue) Then
+                If m_coreClient.LookupPaintedItemRecord(txtRecodeCurrentItemNumber.Text, itemNumber, paintedItem, False, Date.MinValue) Then
                     result = True
                 Else
                     result = False
@@ -402,7 +402,7 @@ Partial Public Class frmMain
 
     Protected Sub mRecodeValidator_ControlValidated(ctrl As Control, IsValid As Boolean)
         ' Recoding can start only while the reader is connected and every recode field is valid.
-        btnRecodeStartStop.Enabled = AllowReadWrite AndAlso _recodeValidator.AllControlsAreValid()
+        btnRecodeStartStop.Enabled = AllowReadWrite AndAlso m_recodeValidator.AllControlsAreValid()
     End Sub
 
 #End Region
@@ -418,7 +418,7 @@ Partial Public Class frmMain
     Private Sub InitializeBadgeReader()
 
         'Make sure that the badge reader is shut down
-        If _badgeReader IsNot Nothing Then
+        If m_badgeReader IsNot Nothing Then
             ShutdownBadgeReader()
         End If
 
@@ -434,12 +434,12 @@ Partial Public Class frmMain
                 If _
                     App.Configuration.BadgeReaderComPort =
                         "AUTO" _
-                Then _badgeReader = _
+                Then m_badgeReader = _
                         New _
                         BadgeControl _
                         (App.Configuration _
                     .InactivityTimeout) _
-                Else _badgeReader = _
+                Else m_badgeReader = _
                         New _
                         BadgeControl _
                         (CUInt _
@@ -447,7 +447,7 @@ Partial Public Class frmMain
                          .BadgeReaderComPort),
                          App.Configuration _
                              .InactivityTimeout)
-            Else : _badgeReader = _
+            Else : m_badgeReader = _
                     New BadgeControl _
                     (App.Configuration _
                  .BadgeReaderComPort,
@@ -456,14 +456,14 @@ Partial Public Class frmMain
             End If
 
             AddHandler _
-                _badgeReader.RxBarcode,
+                m_badgeReader.RxBarcode,
                        AddressOf _
                        m_badgecontrol_RxBarcode_ScannedCode
             AddHandler _
-                _badgeReader.Inactivity,
+                m_badgeReader.Inactivity,
                        AddressOf _
                        HandleCodeChange
-            _badgeReader.Start()
+            m_badgeReader.Start()
 
         End If
 
@@ -476,20 +476,20 @@ Partial Public Class frmMain
     Private _
         Sub ShutdownBadgeReader(
         )
-        If _badgeReader IsNot _
+        If m_badgeReader IsNot _
             Nothing Then
             ' Waits up to 5000 before detaching the handlers.
-            _badgeReader.ShutdownWithWait(
+            m_badgeReader.ShutdownWithWait(
                 5000)
             RemoveHandler _
-                _badgeReader.RxBarcode,
+                m_badgeReader.RxBarcode,
                           AddressOf _
                           m_badgecontrol_RxBarcode_ScannedCode
             RemoveHandler _
-                _badgeReader.Inactivity,
+                m_badgeReader.Inactivity,
                           AddressOf _
                           HandleCodeChange
-            _badgeReader = _
+            m_badgeReader = _
                 Nothing
         End If
     End Sub
@@ -502,17 +502,17 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub InitializeReasonCodeUI()
 
-        _initValidator.RemoveControl(Me.cbInitReasonCode)
-        _recodeValidator.RemoveControl(Me.cbRecodeReasonCode)
-        _paintRecodeValidator.RemoveControl(Me.cbPaintReasonCode)
-        _repairRecodeValidator.RemoveControl(Me.cbRepairReasonCode)
-        _killValidator.RemoveControl(Me.cbKillReasonCode)
+        m_initValidator.RemoveControl(Me.cbInitReasonCode)
+        m_recodeValidator.RemoveControl(Me.cbRecodeReasonCode)
+        m_paintRecodeValidator.RemoveControl(Me.cbPaintReasonCode)
+        m_repairValidator.RemoveControl(Me.cbRepairReasonCode)
+        m_killValidator.RemoveControl(Me.cbKillReasonCode)
         If App.Configuration.RecodeReasonRequired Then
-            _initValidator.AddNotBlank(Me.cbInitReasonCode, Nothing)
-            _recodeValidator.AddNotBlank(Me.cbRecodeReasonCode, Nothing)
-            _paintRecodeValidator.AddNotBlank(Me.cbPaintReasonCode, Nothing)
-            _repairRecodeValidator.AddNotBlank(Me.cbRepairReasonCode, Nothing)
-            _killValidator.AddNotBlank(Me.cbKillReasonCode, Nothing)
+            m_initValidator.AddNotBlank(Me.cbInitReasonCode, Nothing)
+            m_recodeValidator.AddNotBlank(Me.cbRecodeReasonCode, Nothing)
+            m_paintRecodeValidator.AddNotBlank(Me.cbPaintReasonCode, Nothing)
+            m_repairValidator.AddNotBlank(Me.cbRepairReasonCode, Nothing)
+            m_killValidator.AddNotBlank(Me.cbKillReasonCode, Nothing)
         End If
     End Sub
 #End Region
@@ -576,16 +576,16 @@ Partial Public Class frmMain
     ''' Only from Idle. The current item fields are cleared so that the tag read can fill them.
     ''' </summary>
     Private Sub StartReadTagForItemNumber()
-        If _runMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
             txtRecodeCurrentItemNumber.Text = Nothing
             lblRecodeCurrentItemNumDescription.Text = Nothing
             SetRunMode(RunModes.ReadTagForItemNumber)
-            _rfidControl.ReadTag(1000)
+            m_rfidControl.ReadTag(1000)
         End If
     End Sub
 
     Private Sub StopReadTagForItemNumber()
-        If _runMode = RunModes.ReadTagForItemNumber OrElse _runMode = RunModes.ReadTagForRewrite Then
+        If m_runMode = RunModes.ReadTagForItemNumber OrElse m_runMode = RunModes.ReadTagForRewrite Then
             SetRunMode(RunModes.Idle)
         End If
     End Sub
@@ -593,33 +593,33 @@ Partial Public Class frmMain
     Private Sub StartRecode()
         Dim processCode As Byte
 
-        If _runMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
             ' If the new item's process code lookup fails, the method returns before the run mode
             ' changes.
-            If Not _coreClient.LookupProcessCodeFromItemBase(txtRecodeNewItemNumber.Text, processCode, False, Date.MinValue) Then
+            If Not m_coreClient.LookupProcessCodeFromItemBase(txtRecodeNewItemNumber.Text, processCode, False, Date.MinValue) Then
                 lblRecodeMessage.Text = ""
                 Return
             End If
 
             ' RecodeNextTag takes the item number and process code from the tag returned by
             ' PeekNextTag, so both are set on the tag manager before that call.
-            _tagManager.ItemNumber = txtRecodeNewItemNumber.Text
-            _tagManager.ProcessCode = processCode
+            m_tagManager.ItemNumber = txtRecodeNewItemNumber.Text
+            m_tagManager.ProcessCode = processCode
 
-            If Not Integer.TryParse(txtRecodeQty.Text.Trim(), _recodeQuantity) Then
+            If Not Integer.TryParse(txtRecodeQty.Text.Trim(), m_requestedCount) Then
                 lblRecodeMessage.Text = ""
                 Return
             End If
 
             ' A quantity below 1 returns silently, leaving the mode Idle.
-            If _recodeQuantity >= 1 Then
-                _recodeCount = 0
+            If m_requestedCount >= 1 Then
+                m_completedCount = 0
 
-                ' With no reason code selected, _reasonCode is Nothing.
+                ' With no reason code selected, m_reasonCode is Nothing.
                 If cbRecodeReasonCode.SelectedIndex > -1 Then
-                    _reasonCode = DirectCast(cbRecodeReasonCode.SelectedItem, Globals.CodeInfo).Code
+                    m_reasonCode = DirectCast(cbRecodeReasonCode.SelectedItem, Globals.CodeInfo).Code
                 Else
-                    _reasonCode = Nothing
+                    m_reasonCode = Nothing
                 End If
 
                 ' The config panel stays locked for the whole run and is re-enabled only in
@@ -630,7 +630,7 @@ Partial Public Class frmMain
                 lblRecodeMessage.Text = Nothing
                 lsvRecodeRecords.Items.Clear()
 
-                RecodeNextTag(txtRecodeCurrentItemNumber.Text, _tagManager.PeekNextTag())
+                RecodeNextTag(txtRecodeCurrentItemNumber.Text, m_tagManager.PeekNextTag())
             End If
         End If
     End Sub
@@ -640,9 +640,9 @@ Partial Public Class frmMain
     ''' Idle.
     ''' </summary>
     Private Sub StopRecode(clearFields As Boolean)
-        If _runMode = RunModes.RecodeTags Then
+        If m_runMode = RunModes.RecodeTags Then
             pnlRecodeConfig.Enabled = True
-            _rfidControl.StopWriteTagWithWait(1500)
+            m_rfidControl.StopWriteTagWithWait(1500)
             SetRunMode(RunModes.Idle)
 
             If clearFields Then
@@ -659,9 +659,9 @@ Partial Public Class frmMain
 
     Private Sub RecodeNextTag(currentItemNumber As String, tag As IAWCTag)
         SetEnableWriteTag(True)
-        ' The tag being written is kept in _currentTag before the recode starts.
-        _currentTag = tag
-        _rfidControl.StartRecodeTag(currentItemNumber, tag.ItemNumber, tag.ProcCode, _recodeQuantity)
+        ' The tag being written is kept in m_currentTag before the recode starts.
+        m_currentTag = tag
+        m_rfidControl.StartRecodeTag(currentItemNumber, tag.ItemNumber, tag.ProcCode, m_requestedCount)
     End Sub
 
 #End Region
@@ -679,7 +679,7 @@ Partial Public Class frmMain
         Boolean
         Get
             Return _
-                If(_rfidControl Is Nothing, False, _rfidControl.IsConnected)
+                If(m_rfidControl Is Nothing, False, m_rfidControl.IsConnected)
         End Get
     End Property
 

@@ -11,85 +11,17 @@ Partial Public Class frmMain
 
 #Region "Form Data"
 
-    ' Run Mode
-    Private Property ddTWLgE2hd As RunModes ' another name of m_runMode
-        Get
-            Return m_runMode : End Get
-        Set(value As RunModes)
-            m_runMode = value : End Set
-    End Property
-
-    ' Form Validators
-    Private Property OiP25K86rT As FormValidator ' another name of m_formValidator1
-        Get
-            Return m_formValidator1 : End Get
-        Set(value As FormValidator)
-            m_formValidator1 = value : End Set
-    End Property
-    Private Property fuh2xFPhrP As FormValidator ' another name of m_formValidator7
-        Get
-            Return m_formValidator7 : End Get
-        Set(value As FormValidator)
-            m_formValidator7 = value : End Set
-    End Property
-
-    ' RFID Controls
-    Private Property oQT2kJBYKP As M5eControl ' another name of m5eNetwork
-        Get
-            Return m5eNetwork : End Get
-        Set(value As M5eControl)
-            m5eNetwork = value : End Set
-    End Property
-    Private Property Ni02nZXkE8 As CoreClientControl ' another name of m_calvenexClient
-        Get
-            Return m_calvenexClient : End Get
-        Set(value As CoreClientControl)
-            m_calvenexClient = value : End Set
-    End Property
-
-    ' Log On
-    Private Property vgZWXlJyLy As StationLogOnReply ' another name of m_stationAccess
-        Get
-            Return m_stationAccess : End Get
-        Set(value As StationLogOnReply)
-            m_stationAccess = value : End Set
-    End Property
-
-    ' Config
-    Private Property UtrWjZM3Zr As Boolean ' another name of _EnableWriteTag
-        Get
-            Return _EnableWriteTag : End Get
-        Set(value As Boolean)
-            _EnableWriteTag = value : End Set
-    End Property
-
     ' Counters
-    Private DPSW2eUcRf As Integer
-    Private zJKWWsKxus As Integer
+    Private m_requestedCount As Integer
+    Private m_completedCount As Integer
 
     ' Record Comments
-    Private UpHWiV0LkE As String
-    Private hOC2cPBKjU As String
+    Private m_comment As String
+    Private m_reasonCode As String
 
     ' Item Number
-    Private V2RWDZl1IN As RFIDItemBaseRecord
-    Private GCAWTRKEpf As RFIDItemBaseRecord
-
-
-    ' Tag Management
-    Private Property NpkWYsmqdT As IAWCTag ' another name of m_currentTag
-        Get
-            Return m_currentTag : End Get
-        Set(value As IAWCTag)
-            m_currentTag = value : End Set
-    End Property
-    Private Property l1hWlQubRL As TagManager ' another name of m_tagManager
-        Get
-            Return m_tagManager : End Get
-        Set(value As TagManager)
-            m_tagManager = value : End Set
-    End Property
-
+    Private m_initItem As RFIDItemBaseRecord
+    Private m_rewriteItem As RFIDItemBaseRecord
 
 #End Region
 
@@ -124,8 +56,8 @@ Partial Public Class frmMain
                 SendTagObservation(CType(Record.OriginalTag, IAWCTag).ItemNumber, CType(Record.NewTag, IAWCTag), TagObservation.ObservationType.Revised)
 
                 ' update the count status
-                zJKWWsKxus += 1
-                UpdateCountStatus(lblRecodeCountStatus)
+                m_completedCount += 1
+                UpdateCountStatusLbl(lblRecodeCountStatus)
 
 
             Else
@@ -134,7 +66,7 @@ Partial Public Class frmMain
             End If
 
             ' Check for completion
-            If DPSW2eUcRf > 0 And zJKWWsKxus >= DPSW2eUcRf Then
+            If m_requestedCount > 0 And m_completedCount >= m_requestedCount Then
                 StopRecode(True)
             End If
 
@@ -181,12 +113,12 @@ Partial Public Class frmMain
             SendTagObservation(NewTag, TagObservation.ObservationType.Revised)
 
             ' update the count status
-            zJKWWsKxus += 1
+            m_completedCount += 1
             lblRecodeResult.Text = "Tag written successfully"
             lblRecodeResult.ForeColor = Color.Black
 
             ' Clear current tag from placeholder
-            NpkWYsmqdT = Nothing
+            m_currentTag = Nothing
 
         Else
             lblRecodeResult.Text = "Error writing tag: " & ErrorMessage
@@ -194,10 +126,10 @@ Partial Public Class frmMain
         End If
 
         ' Refresh read mode
-        RefreshReadMode(False)
+        SetEnableWriteTag(False)
 
         ' Check for completion
-        If DPSW2eUcRf > 0 And zJKWWsKxus >= DPSW2eUcRf Then
+        If m_requestedCount > 0 And m_completedCount >= m_requestedCount Then
             StopRecode(True)
         End If
     End Sub
@@ -227,17 +159,17 @@ Partial Public Class frmMain
     ''' The reason code is looked up only when validation found an item record.
     ''' </summary>
     Private Sub txtItemNumber_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles txtItemNumber.Leave
-        If V2RWDZl1IN IsNot Nothing Then
+        If m_initItem IsNot Nothing Then
             ' now look up the reason code for the item number record
-            CheckItemWarning(V2RWDZl1IN)
+            CheckItemWarning(m_initItem)
         End If
     End Sub
 
     Private Sub btnTagInitStartStop_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnTagInitStartStop.Click
-        If InitialChecks() Then
+        If AllowReadWrite() Then
             ' The button toggles by run mode. During the other recoding modes it is disabled. The
             ' two read-tag modes do nothing.
-            Select Case ddTWLgE2hd
+            Select Case m_runMode
                 Case RunModes.ReadTagForItemNumber
                 Case RunModes.ReadTagForKill
 
@@ -253,12 +185,12 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub btnWriteTag_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnWriteTag.Click
-        If oQT2kJBYKP IsNot Nothing Then
-            If ddTWLgE2hd = RunModes.TagInitialization Then
-                ' Writes happen only when UtrWjZM3Zr is False and tag initialization is running.
-                If Not UtrWjZM3Zr Then
+        If m_rfidControl IsNot Nothing Then
+            If m_runMode = RunModes.TagInitialization Then
+                ' Writes happen only when _EnableWriteTag is False and tag initialization is running.
+                If Not _EnableWriteTag Then
                     ' write current placeholder tag
-                    WriteTag(l1hWlQubRL.PeekNextTag)
+                    WriteTag(m_tagManager.PeekNextTag)
                 End If
             End If
         End If
@@ -285,7 +217,7 @@ Partial Public Class frmMain
 
         RunNow = True
         Dim ItemNumber As String = Ctrl.Text.Trim
-        V2RWDZl1IN = Nothing
+        m_initItem = Nothing
         Ctrl.Text = ItemNumber
 
         ' On a match the first two characters are dropped. The field is rewritten and the caret is
@@ -298,8 +230,8 @@ Partial Public Class frmMain
 
         If Not Regex.IsMatch(ItemNumber, ITEMNUMBER_REGEX) Then
             Valid = False
-        ElseIf Ni02nZXkE8.LookupItemBase(ItemNumber, V2RWDZl1IN) Then
-            lblInitItemNumDescription.Text = V2RWDZl1IN.Description
+        ElseIf m_coreClient.LookupItemBase(ItemNumber, m_initItem) Then
+            lblInitItemNumDescription.Text = m_initItem.Description
             Valid = True
         Else
             Valid = False
@@ -309,7 +241,7 @@ Partial Public Class frmMain
     End Function
 
     Private Sub InitFields_OnControlValidating(ByVal Ctrl As Control, ByVal IsValid As Boolean)
-        btnTagInitStartStop.Enabled = InitialChecks() AndAlso OiP25K86rT.AllControlsAreValid
+        btnTagInitStartStop.Enabled = AllowReadWrite() AndAlso m_initValidator.AllControlsAreValid
     End Sub
 
 #End Region
@@ -320,13 +252,13 @@ Partial Public Class frmMain
         Dim ProcessCode As Byte
 
         ' Only do a single item type
-        If ddTWLgE2hd <> RunModes.Idle Then
+        If m_runMode <> RunModes.Idle Then
             Exit Sub
         End If
 
         ' The process code is looked up before the tag manager is touched. On failure the tag
         ' manager keeps its earlier settings.
-        Dim LookupItemNumber As Boolean = Ni02nZXkE8.LookupProcessCodeFromItemBase(txtItemNumber.Text, ProcessCode)
+        Dim LookupItemNumber As Boolean = m_coreClient.LookupProcessCodeFromItemBase(txtItemNumber.Text, ProcessCode)
 
         If Not LookupItemNumber Then
             lblMessageValue.Text = "An error occured looking up the process code for this tag."
@@ -334,23 +266,23 @@ Partial Public Class frmMain
         End If
 
 
-        l1hWlQubRL.ItemNumber = txtItemNumber.Text
-        l1hWlQubRL.ProcessCode = ProcessCode
+        m_tagManager.ItemNumber = txtItemNumber.Text
+        m_tagManager.ProcessCode = ProcessCode
         ' CByte raises an OverflowException for values outside 0 to 255.
-        l1hWlQubRL.PlantCode = CByte(vgZWXlJyLy.PlantCode)
-        l1hWlQubRL.StationId = CByte(vgZWXlJyLy.StationId)
+        m_tagManager.PlantCode = CByte(m_stationAccess.PlantCode)
+        m_tagManager.StationId = CByte(m_stationAccess.StationId)
 
-        UpHWiV0LkE = txtComment.Text
+        m_comment = txtComment.Text
         ' A quantity that is not a whole number of at least 1 starts nothing, and no message is
         ' shown. The counter is reset only after the quantity is accepted.
-        If Integer.TryParse(txtQuantity.Text.Trim, DPSW2eUcRf) AndAlso DPSW2eUcRf >= 1 Then
-            zJKWWsKxus = 0
+        If Integer.TryParse(txtQuantity.Text.Trim, m_requestedCount) AndAlso m_requestedCount >= 1 Then
+            m_completedCount = 0
 
             ' No selection leaves the reason code as Nothing.
             If cbInitReasonCode.SelectedIndex > -1 Then
-                hOC2cPBKjU = CType(cbInitReasonCode.SelectedItem, Globals.CodeInfo).Code
+                m_reasonCode = CType(cbInitReasonCode.SelectedItem, Globals.CodeInfo).Code
             Else
-                hOC2cPBKjU = Nothing
+                m_reasonCode = Nothing
             End If
 
             pnlInitConfig.Enabled = False
@@ -358,15 +290,15 @@ Partial Public Class frmMain
             ' Set to write mode
             SetRunMode(RunModes.TagInitialization)
             ' Must follow SetRunMode, so the next tag id shown belongs to the new run.
-            UpdateNextTagId()
+            UpdateUI()
             ' Clear the write buffer
-            oQT2kJBYKP.ClearWriteTagBuffer()
+            m_rfidControl.ClearWriteTagBuffer()
         End If
 
     End Sub
 
     Private Sub StopTagInitialization(ByVal ClearAll As Boolean)
-        If ddTWLgE2hd = RunModes.TagInitialization Then
+        If m_runMode = RunModes.TagInitialization Then
             pnlInitConfig.Enabled = True
             lblNextTagIdValue.Text = Nothing
 
@@ -388,14 +320,14 @@ Partial Public Class frmMain
 #End Region
 
     Private Sub WriteTag(ByVal Tag As IAWCTag)
-        RefreshReadMode(True)
+        SetEnableWriteTag(True)
         lblResultValue.Text = "Writing tag..."
         lblResultValue.ForeColor = Color.Black
 
-        NpkWYsmqdT = Tag
+        m_currentTag = Tag
 
 
-        oQT2kJBYKP.StartWriteTag(5000, CType(Tag, EPCEncoding))
+        m_rfidControl.StartWriteTag(5000, CType(Tag, EPCEncoding))
     End Sub
 
     ''' <summary>
@@ -406,10 +338,10 @@ Partial Public Class frmMain
             SendTagObservation(CType(Record.NewTag, IAWCTag), TagObservation.ObservationType.Initialized)
 
             ' update the count status
-            zJKWWsKxus += 1
+            m_completedCount += 1
 
             ' add next placeholder tag
-            l1hWlQubRL.GetNextTag()
+            m_tagManager.GetNextTag()
 
             lblResultValue.Text = "Tag written successfully"
             lblResultValue.ForeColor = Color.Black
@@ -418,17 +350,17 @@ Partial Public Class frmMain
             lblLastTagIdValue.Text = Record.NewTag.GetTagUriString
 
             ' Clear current tag from placeholder
-            NpkWYsmqdT = Nothing
+            m_currentTag = Nothing
 
             ' update the next tag id
-            UpdateNextTagId()
+            UpdateUI()
 
         Else
             ' Get a new tag on a new tag error
             Select Case Record.ErrorCode
                 Case WriteTagRecord.TagError.NewTagError
-                    l1hWlQubRL.GetNextTag()
-                    UpdateNextTagId()
+                    m_tagManager.GetNextTag()
+                    UpdateUI()
                 Case WriteTagRecord.TagError.MultiTagError
             End Select
             lblResultValue.Text = "Error writing tag: " & Record.LastError
@@ -436,18 +368,18 @@ Partial Public Class frmMain
         End If
 
         ' Refresh read mode
-        RefreshReadMode(False)
+        SetEnableWriteTag(False)
 
         ' Check for completion
-        If DPSW2eUcRf > 0 And zJKWWsKxus >= DPSW2eUcRf Then
+        If m_requestedCount > 0 And m_completedCount >= m_requestedCount Then
             StopTagInitialization(True)
         End If
 
     End Sub
 
     Private Sub btnRWScanTag_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRWScanTag.Click
-        If InitialChecks() Then
-            Select Case ddTWLgE2hd
+        If AllowReadWrite() Then
+            Select Case m_runMode
                 Case RunModes.Idle
                     StartReadTagForItemNum()
                 Case RunModes.ReadTagForRewrite
@@ -458,8 +390,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub btnRWStartStop_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRWStartStop.Click
-        If InitialChecks() Then
-            Select Case ddTWLgE2hd
+        If AllowReadWrite() Then
+            Select Case m_runMode
                 Case RunModes.Idle
                     StartItemNumberInitialization()
                 Case RunModes.RewriteTags
@@ -473,7 +405,7 @@ Partial Public Class frmMain
     ''' earlier item do not carry into the next read.
     ''' </summary>
     Private Sub StartReadTagForItemNum()
-        If ddTWLgE2hd <> RunModes.Idle Then
+        If m_runMode <> RunModes.Idle Then
             Exit Sub
         End If
 
@@ -481,67 +413,67 @@ Partial Public Class frmMain
         lblRWItemNumDescription.Text = Nothing
         txtRWItemNumber.Text = Nothing
         lblRWReasonCode.Text = Nothing
-        hOC2cPBKjU = Nothing
+        m_reasonCode = Nothing
         txtRWCurrentItemNumber.Text = Nothing
         lblRWCurrentItemNumDescription.Text = Nothing
         lblRWCountStatus.Text = Nothing
-        GCAWTRKEpf = Nothing
+        m_rewriteItem = Nothing
 
         cbRWSubstitutionCode.Checked = False
 
         SetRunMode(RunModes.ReadTagForRewrite)
-        oQT2kJBYKP.ReadTag(1000)
+        m_rfidControl.ReadTag(1000)
     End Sub
 
     Private Sub StartItemNumberInitialization()
-        If ddTWLgE2hd <> RunModes.Idle Then
+        If m_runMode <> RunModes.Idle Then
             Exit Sub
         End If
 
         Dim ItemProcessCode As Byte
-        Dim LookupItemNumber As Boolean = Ni02nZXkE8.LookupProcessCodeFromItemBase(txtRWItemNumber.Text, ItemProcessCode)
+        Dim LookupItemNumber As Boolean = m_coreClient.LookupProcessCodeFromItemBase(txtRWItemNumber.Text, ItemProcessCode)
 
         If Not LookupItemNumber Then
             lblRWMessage.Text = "An error occured looking up the process code for this tag."
             Exit Sub
         End If
 
-        l1hWlQubRL.ItemNumber = txtRWItemNumber.Text
-        l1hWlQubRL.ProcessCode = ItemProcessCode
-        UpHWiV0LkE = ""
+        m_tagManager.ItemNumber = txtRWItemNumber.Text
+        m_tagManager.ProcessCode = ItemProcessCode
+        m_comment = ""
 
         ' The quantity validator must pass before CInt runs.
-        If Not fuh2xFPhrP.IsControlValid(txtRWQuantity) Then
+        If Not m_rewriteValidator.IsControlValid(txtRWQuantity) Then
             lblRWMessage.Text = "Quantity must be greater than 0."
             Exit Sub
         Else
-            DPSW2eUcRf = CInt(txtRWQuantity.Text)
+            m_requestedCount = CInt(txtRWQuantity.Text)
         End If
         ' The counter is reset before the run mode changes, so the count shown starts at 0.
-        zJKWWsKxus = 0
+        m_completedCount = 0
         pnlRWWriting.Enabled = False
         App.Configuration.LastItemNumber = txtRWItemNumber.Text
         ' Set to write mode
         SetRunMode(RunModes.RewriteTags)
 
         ' Update count status
-        UpdateCountStatus(lblRWCountStatus)
+        UpdateCountStatusLbl(lblRWCountStatus)
 
         lblRWMessage.Text = Nothing
         lsvRWRecords.Items.Clear()
 
         ' The recode starts from the current item number typed in the form and the tag manager's
         ' next placeholder.
-        StartReWrite(txtRWCurrentItemNumber.Text, l1hWlQubRL.PeekNextTag)
+        StartReWrite(txtRWCurrentItemNumber.Text, m_tagManager.PeekNextTag)
 
     End Sub
 
     Private Sub StopReWrite(ByVal ClearAll As Boolean)
-        If ddTWLgE2hd = RunModes.RewriteTags Then
+        If m_runMode = RunModes.RewriteTags Then
             pnlRWWriting.Enabled = True
             ' The write is stopped before returning to Idle, so the reader is not still writing
             ' while the form is re-enabled.
-            oQT2kJBYKP.StopWriteTagWithWait(1500)
+            m_rfidControl.StopWriteTagWithWait(1500)
             SetRunMode(RunModes.Idle)
 
             If ClearAll Then
@@ -556,11 +488,11 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub StartReWrite(ByVal CurrentItemNumber As String, ByVal NewTag As IAWCTag)
-        RefreshReadMode(True)
-        NpkWYsmqdT = NewTag
-        ' The quantity is passed to the reader as well as kept in DPSW2eUcRf for the completion
+        SetEnableWriteTag(True)
+        m_currentTag = NewTag
+        ' The quantity is passed to the reader as well as kept in m_requestedCount for the completion
         ' check.
-        oQT2kJBYKP.StartRecodeTag(CurrentItemNumber, NewTag.ItemNumber, NewTag.ProcCode, DPSW2eUcRf)
+        m_rfidControl.StartRecodeTag(CurrentItemNumber, NewTag.ItemNumber, NewTag.ProcCode, m_requestedCount)
 
     End Sub
 
@@ -586,10 +518,10 @@ Partial Public Class frmMain
         ' Check for regex match
         If Regex.IsMatch(ItemNumber, ITEMNUMBER_REGEX) Then
 
-            If Ni02nZXkE8.LookupItemBase(ItemNumber, ItemNumRecord) Then
+            If m_coreClient.LookupItemBase(ItemNumber, ItemNumRecord) Then
                 lblRWCurrentItemNumDescription.Text = ItemNumRecord.Description
                 ' Revalidate the new item number
-                fuh2xFPhrP.ReValidateControl(txtRWItemNumber)
+                m_rewriteValidator.ReValidateControl(txtRWItemNumber)
 
                 Return True
             Else
@@ -613,7 +545,7 @@ Partial Public Class frmMain
             Return False
         Else
             ItemNumber = Ctrl.Text.Trim
-            GCAWTRKEpf = Nothing
+            m_rewriteItem = Nothing
 
             If Regex.IsMatch(ItemNumber, ITEMNUMBER_CALVENEX_REGEX) Then
                 ItemNumber = ItemNumber.Substring(2)
@@ -625,9 +557,9 @@ Partial Public Class frmMain
         ' Check for regex match
         If Regex.IsMatch(ItemNumber, ITEMNUMBER_REGEX) Then
 
-            If Ni02nZXkE8.LookupItemBase(ItemNumber, GCAWTRKEpf) Then
-                DoCheckSubstitutionCode(GCAWTRKEpf)
-                lblRWItemNumDescription.Text = GCAWTRKEpf.Description
+            If m_coreClient.LookupItemBase(ItemNumber, m_rewriteItem) Then
+                DoCheckSubstitutionCode(m_rewriteItem)
+                lblRWItemNumDescription.Text = m_rewriteItem.Description
 
                 Return True
             Else
@@ -641,14 +573,14 @@ Partial Public Class frmMain
     End Function
 
     Private Sub RewriteTagValidator_OnControlValidating(ByVal Ctrl As Control, ByVal IsValid As Boolean)
-        btnRWStartStop.Enabled = InitialChecks() AndAlso fuh2xFPhrP.AllControlsAreValid
+        btnRWStartStop.Enabled = AllowReadWrite() AndAlso m_rewriteValidator.AllControlsAreValid
     End Sub
 
     Private Sub cbRWSubstitutionCode_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cbRWSubstitutionCode.CheckedChanged
-        ' GCAWTRKEpf is filled only by a successful lookup in ValidateRewriteItemNum. Checking
+        ' m_rewriteItem is filled only by a successful lookup in ValidateRewriteItemNum. Checking
         ' validity first keeps a stale or Nothing record from being used.
-        If fuh2xFPhrP.IsControlValid(txtRWItemNumber) Then
-            DoCheckSubstitutionCode(GCAWTRKEpf)
+        If m_rewriteValidator.IsControlValid(txtRWItemNumber) Then
+            DoCheckSubstitutionCode(m_rewriteItem)
         End If
 
     End Sub
@@ -666,7 +598,7 @@ Partial Public Class frmMain
         If cbRWSubstitutionCode.Checked Then
             SubstitutionCode = -1
         Else
-            If Ni02nZXkE8.LookupItemBase(txtRWCurrentItemNumber.Text, CurrentItemNumberRecord) Then
+            If m_coreClient.LookupItemBase(txtRWCurrentItemNumber.Text, CurrentItemNumberRecord) Then
                 ' 1: style is different
                 If CurrentItemNumberRecord.Style <> ItemNumRecord.Style Then
                     SubstitutionCode = 1
@@ -746,28 +678,28 @@ Partial Public Class frmMain
         ' Codes other than 1 to 9, including -1 and 0, map to the equipmental substitute code.
         Select Case SubstitutionCode
             Case 1
-                hOC2cPBKjU = CHK_SUB_CODE_STYLE_DIFFERENT
+                m_reasonCode = CHK_SUB_CODE_STYLE_DIFFERENT
             Case 2
-                hOC2cPBKjU = CHK_SUB_CODE_SIZE_DIFFERENT
+                m_reasonCode = CHK_SUB_CODE_SIZE_DIFFERENT
             Case 3
-                hOC2cPBKjU = CHK_SUB_CODE_ASSORTMENT_BUNDLE_STYLE_DIFFERENT
+                m_reasonCode = CHK_SUB_CODE_ASSORTMENT_BUNDLE_STYLE_DIFFERENT
             Case 4
-                hOC2cPBKjU = CHK_SUB_CODE_FILLER_MATERIAL_USE_DIFFERENT
+                m_reasonCode = CHK_SUB_CODE_FILLER_MATERIAL_USE_DIFFERENT
             Case 5
-                hOC2cPBKjU = CHK_SUB_CODE_FILLER_MATERIAL_TYPE_DIFFERENT
+                m_reasonCode = CHK_SUB_CODE_FILLER_MATERIAL_TYPE_DIFFERENT
             Case 6
-                hOC2cPBKjU = CHK_SUB_CODE_SPECIES_DIFFERENT
+                m_reasonCode = CHK_SUB_CODE_SPECIES_DIFFERENT
             Case 7
-                hOC2cPBKjU = CHK_SUB_CODE_FINISH_DIFFERENT
+                m_reasonCode = CHK_SUB_CODE_FINISH_DIFFERENT
             Case 8
-                hOC2cPBKjU = CHK_SUB_CODE_EXT_COLOR_DIFF
+                m_reasonCode = CHK_SUB_CODE_EXT_COLOR_DIFF
             Case 9
-                hOC2cPBKjU = CHK_SUB_CODE_GRAIN_DIFFERS
+                m_reasonCode = CHK_SUB_CODE_GRAIN_DIFFERS
             Case Else
-                hOC2cPBKjU = CHK_SUB_CODE_EQUIPMENTAL_SUBSTITUTE
+                m_reasonCode = CHK_SUB_CODE_EQUIPMENTAL_SUBSTITUTE
         End Select
 
-        lblRWReasonCode.Text = hOC2cPBKjU
+        lblRWReasonCode.Text = m_reasonCode
     End Sub
 
 End Class

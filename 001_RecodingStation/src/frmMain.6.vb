@@ -9,48 +9,6 @@ Partial Public Class frmMain
 
 #Region "Module-Level Variables"
 
-    Private Shared Property s_RecodeReasons As SortedList(Of String, Globals.CodeInfo) ' another name of m_recodeReasonCodes
-        Get
-            Return m_recodeReasonCodes : End Get
-        Set(value As SortedList(Of String, Globals.CodeInfo))
-            m_recodeReasonCodes = value : End Set
-    End Property
-    Private Property m_KillReasonCode As String ' another name of hOC2cPBKjU
-        Get
-            Return hOC2cPBKjU : End Get
-        Set(value As String)
-            hOC2cPBKjU = value : End Set
-    End Property
-    Private Property m_RFTestValidator As FormValidator ' another name of m_formValidator4
-        Get
-            Return m_formValidator4 : End Get
-        Set(value As FormValidator)
-            m_formValidator4 = value : End Set
-    End Property
-    Private Property m_KillValidator As FormValidator ' another name of m_formValidator5
-        Get
-            Return m_formValidator5 : End Get
-        Set(value As FormValidator)
-            m_formValidator5 = value : End Set
-    End Property
-    Private Property m_Reader As M5eControl ' another name of m5eNetwork
-        Get
-            Return m5eNetwork : End Get
-        Set(value As M5eControl)
-            m5eNetwork = value : End Set
-    End Property
-    Private Property m_TotalKillsExpected As Integer ' another name of DPSW2eUcRf
-        Get
-            Return DPSW2eUcRf : End Get
-        Set(value As Integer)
-            DPSW2eUcRf = value : End Set
-    End Property
-    Private Property m_TotalKillsCompleted As Integer ' another name of zJKWWsKxus
-        Get
-            Return zJKWWsKxus : End Get
-        Set(value As Integer)
-            zJKWWsKxus = value : End Set
-    End Property
     Private m_ContinueToKill As RFIDTag
     Private m_ContinueKillList As New List(Of RFIDTag)
     Private m_ContinueKillRow As DataGridViewRow
@@ -92,8 +50,8 @@ Partial Public Class frmMain
                 MoveToTopOfList(Me.lsvRWRecords, lvm)
                 ' The original tag must implement IAWCTag here, because CType throws otherwise.
                 SendTagObservation(CType(record.OriginalTag, IAWCTag).ItemNumber, record.NewTag, TagObservation.ObservationType.ReadWrite)
-                Me.m_TotalKillsCompleted += 1
-                UpdateCountStatus(Me.lblRWCountStatus)
+                Me.m_completedCount += 1
+                UpdateCountStatusLbl(Me.lblRWCountStatus)
             Else
                 lvm.BackColor = Color.LightPink
                 lvm.SubItems(2).Text = message
@@ -102,7 +60,7 @@ Partial Public Class frmMain
 
             ' An expected count of 0 means there is no target, and the session never finishes
             ' automatically.
-            If Me.m_TotalKillsExpected > 0 And Me.m_TotalKillsCompleted >= Me.m_TotalKillsExpected Then
+            If Me.m_requestedCount > 0 And Me.m_completedCount >= Me.m_requestedCount Then
                 Call StopReWrite(True)
             End If
         End If
@@ -122,7 +80,7 @@ Partial Public Class frmMain
             lvm.BackColor = Color.LightGoldenrodYellow
             Me.lsvRWRecords.Items.Insert(0, lvm)
 
-            AddObservation(tag, ObservationType.Release)
+            SendTagObservation(tag, ObservationType.Release)
         End If
     End Sub
 
@@ -166,7 +124,7 @@ Partial Public Class frmMain
     Private Sub btnKillScanTag_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnKillScanTag.Click
         ' This unchecks select-all before a scan so that newly added rows start unchecked.
         Me.chkSelectAll.Checked = False
-        If Me.ReaderIsReady Then
+        If Me.AllowReadWrite Then
             Select Case Me.m_RunMode
                 Case RunModes.Idle
                     Call StartReadTagForKill()
@@ -177,7 +135,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub btnKillTag_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnKillTag.Click
-        If Me.ReaderIsReady Then
+        If Me.AllowReadWrite Then
             If Me.btnEnableMultiKill.BackColor = Color.LightGreen Then
                 ' Multi mode needs at least one row, and at least one of them checked, before
                 ' asking for confirmation.
@@ -239,9 +197,9 @@ Partial Public Class frmMain
                         ' In single mode the reason code is captured when the scan starts.
                         ' Changing the combo after scanning does not change the code used for the
                         ' kill.
-                        Me.m_KillReasonCode = CType(Me.cbKillReasonCode.SelectedItem, Globals.CodeInfo).Code
+                        Me.m_reasonCode = CType(Me.cbKillReasonCode.SelectedItem, Globals.CodeInfo).Code
                     Else
-                        Me.m_KillReasonCode = Nothing
+                        Me.m_reasonCode = Nothing
                     End If
                 Case Else
                     Exit Sub
@@ -249,7 +207,7 @@ Partial Public Class frmMain
         End If
 
         Call SetRunMode(RunModes.ReadTagForKill)
-        Me.m_Reader.ReadTag(1000)
+        Me.m_rfidControl.ReadTag(1000)
     End Sub
 
     Private Sub EndReadTagForKill()
@@ -266,7 +224,7 @@ Partial Public Class frmMain
     Private Sub KillNextTag()
         If Me.btnEnableMultiKill.BackColor = Color.LightGreen Then
             Me.btnLogOut.Enabled = False 'performing operations
-            Me.m_KillReasonCode = Nothing
+            Me.m_reasonCode = Nothing
 
             Me.m_ContinueKillRow = Nothing
             Dim found As Boolean = False
@@ -291,14 +249,14 @@ Partial Public Class frmMain
                             Me.m_ContinueKillRow = dr
                             ' The reason code is the displayed text of the combo cell
                             ' (FormattedValue), not the cell's underlying value.
-                            Me.m_KillReasonCode = dr.Cells(2).FormattedValue.ToString
+                            Me.m_reasonCode = dr.Cells(2).FormattedValue.ToString
                             found = True
                         End If
                     Else
                         If t.FullEPCHexString = dr.Cells(1).Value.ToString And dr.Cells(0).Value = True Then
                             Me.m_ContinueToKill = t
                             Me.m_ContinueKillRow = dr
-                            Me.m_KillReasonCode = dr.Cells(2).FormattedValue.ToString
+                            Me.m_reasonCode = dr.Cells(2).FormattedValue.ToString
                             found = True
                         End If
                     End If
@@ -313,7 +271,7 @@ Partial Public Class frmMain
             If Me.m_ContinueKillRow IsNot Nothing Then
                 Call SetRunMode(RunModes.KillTags)
                 Call ShowKillInProgress()
-                Me.m_Reader.StartKillTag(1000, Me.m_ContinueToKill)
+                Me.m_rfidControl.StartKillTag(1000, Me.m_ContinueToKill)
             Else
                 Call EndKillTags(False)
             End If
@@ -323,7 +281,7 @@ Partial Public Class frmMain
             If Me.m_RunMode = RunModes.Idle Then
                 Call SetRunMode(RunModes.KillTags)
                 Call ShowKillInProgress()
-                Me.m_Reader.StartKillTag(1000, Me.m_ContinueToKill)
+                Me.m_rfidControl.StartKillTag(1000, Me.m_ContinueToKill)
             End If
         End If
     End Sub
@@ -405,11 +363,11 @@ Partial Public Class frmMain
             End If
 
             ' When a reason is required, every row defaults to the first reason in the sorted key
-            ' order of s_RecodeReasons.
-            If App.Configuration.RecodeReasonRequired And s_RecodeReasons.Count > 0 Then
-                Dim kl As IList(Of String) = s_RecodeReasons.Keys
+            ' order of m_recodeReasonCodes.
+            If App.Configuration.RecodeReasonRequired And m_recodeReasonCodes.Count > 0 Then
+                Dim kl As IList(Of String) = m_recodeReasonCodes.Keys
                 For Each r As DataGridViewRow In Me.dgvTags.Rows
-                    r.Cells(2).Value = s_RecodeReasons(kl(0)).Code & "   -   " & s_RecodeReasons(kl(0)).Data1 ' an entry of colCode's list
+                    r.Cells(2).Value = m_recodeReasonCodes(kl(0)).Code & "   -   " & m_recodeReasonCodes(kl(0)).Data1 ' an entry of colCode's list
                 Next
             End If
         Else
@@ -438,7 +396,7 @@ Partial Public Class frmMain
                 Dim killedTag As IAWCTag = Nothing
                 killedTag = TryCast(tag, IAWCTag)
                 If killedTag IsNot Nothing Then
-                    Me.AddObservation(killedTag, ObservationType.Kill)
+                    Me.SendTagObservation(killedTag, ObservationType.Kill)
                 End If
                 Me.lblKillMessage.Text = "SUCCESS!"
                 ' m_ContinueKillRow was set by KillNextTag before the kill started and must not be
@@ -479,14 +437,14 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        ' Single mode: m_TotalKillsCompleted counts only successes and is the same counter the
+        ' Single mode: m_completedCount counts only successes and is the same counter the
         ' read/write progress handler increments. On failure m_ContinueToKill is kept, so pressing
         ' Kill again retries the same tag.
         Dim awct As IAWCTag = Nothing
         awct = TryCast(tag, IAWCTag)
         If success Then
-            Me.AddObservation(awct, ObservationType.Kill)
-            Me.m_TotalKillsCompleted += 1
+            Me.SendTagObservation(awct, ObservationType.Kill)
+            Me.m_completedCount += 1
             Me.lblKillMessage.Text = "SUCCESS!"
             Me.lblKillMessage.ForeColor = Color.Black
             Me.lblKillLastTagId.Text = tag.GetTagUriString
@@ -607,11 +565,11 @@ Partial Public Class frmMain
     Private Sub RFTestValidator_ControlValidatedChanged(ByVal ctrl As Windows.Forms.Control, ByVal isValid As Boolean)
         'enable rf test only if na/calvenex order number fields are valid
         'n.b. this may not be the last field validated, but all are validated.
-        Me.btnRFTScan.Enabled = Me.m_RFTestValidator.AllControlsAreValid
+        Me.btnRFTScan.Enabled = Me.m_repairValidator.AllControlsAreValid
     End Sub
 
     Private Sub btnRFTScan_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRFTScan.Click
-        If Me.ReaderIsReady Then
+        If Me.AllowReadWrite Then
             Select Case Me.m_RunMode
                 Case RunModes.Idle
                     Call DoStartReadTagForRepairFinish()

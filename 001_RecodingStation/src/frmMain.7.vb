@@ -20,81 +20,11 @@ Partial Public Class frmMain
     ''' </summary>
     Private Shared md_colorInfos As New SortedList(Of String, Globals.CodeInfo)
 
-    Private Property ms_finishReasonCode As String ' The finish tag's reason (normally grounds); another name of hOC2cPBKjU
-        Get
-            Return hOC2cPBKjU : End Get
-        Set(value As String)
-            hOC2cPBKjU = value : End Set
-    End Property
-
-    Private Property mo_formValidator As FormValidator ' another name of m_formValidator3
-        Get
-            Return m_formValidator3 : End Get
-        Set(value As FormValidator)
-            m_formValidator3 = value : End Set
-    End Property
-
-    Private Property mo_M5eControl As M5eControl 'The class to interact with the M5e; another name of m5eNetwork
-        Get
-            Return m5eNetwork : End Get
-        Set(value As M5eControl)
-            m5eNetwork = value : End Set
-    End Property
-
-    Private Property mo_CabineTRACKComp As CoreClientControl ' another name of m_calvenexClient
-        Get
-            Return m_calvenexClient : End Get
-        Set(value As CoreClientControl)
-            m_calvenexClient = value : End Set
-    End Property
-
-    Private Property mo_BadgeControl As BadgeControl ' another name of m_badgeReader
-        Get
-            Return m_badgeReader : End Get
-        Set(value As BadgeControl)
-            m_badgeReader = value : End Set
-    End Property
-
-    Private Property mo_DBManager As DBManager ' another name of m_dbManager
-        Get
-            Return m_dbManager : End Get
-        Set(value As DBManager)
-            m_dbManager = value : End Set
-    End Property
-
-    Private Property me_RunMode As RunModes   'The group of buttons to enable or disable; another name of m_runMode
-        Get
-            Return m_runMode : End Get
-        Set(value As RunModes)
-            m_runMode = value : End Set
-    End Property
-
     Private mo_RepairFinishItem As Globals.FinishTagRepair
 
     Private ms_FIColorCode As String
 
-    Private Property mi_FIPaintLimit As Integer ' another name of DPSW2eUcRf
-        Get
-            Return DPSW2eUcRf : End Get
-        Set(value As Integer)
-            DPSW2eUcRf = value : End Set
-    End Property
-
-    Private Property mi_FIPaintCount As Integer ' another name of zJKWWsKxus
-        Get
-            Return zJKWWsKxus : End Get
-        Set(value As Integer)
-            zJKWWsKxus = value : End Set
-    End Property
-
     Private mi_totalTags As Integer
-
-    Private Property mo_ShiftManager As ShiftManager ' another name of m_daManager
-        Get
-            Return m_daManager : End Get
-        Set(value As ShiftManager)
-            m_daManager = value : End Set
-    End Property
 
     Private Const MAX_FI_GRID_SIZE As Integer = 50
 
@@ -106,7 +36,7 @@ Partial Public Class frmMain
 
     Private Sub DoStartReadTagForRepairFinish()
 
-        If me_RunMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
 
             ' Clears the previous result and disables repair so a tag from an earlier scan cannot
             ' be rewritten.
@@ -121,19 +51,19 @@ Partial Public Class frmMain
 
             If cbRepairReasonCode.SelectedIndex > -1 Then
 
-                ms_finishReasonCode = CType(cbRepairReasonCode.SelectedItem, Globals.CodeInfo).Code
+                m_reasonCode = CType(cbRepairReasonCode.SelectedItem, Globals.CodeInfo).Code
 
             Else
 
-                ms_finishReasonCode = Nothing
+                m_reasonCode = Nothing
 
             End If
 
             ' The mode is set before the read starts so the read handler's exit step, which acts
             ' only in ReadTagForRepairFinish, can return the station to Idle.
-            DoChangeToRunMode(RunModes.ReadTagForRepairFinish)
+            SetRunMode(RunModes.ReadTagForRepairFinish)
 
-            mo_M5eControl.ReadTag(1500)
+            m_rfidControl.ReadTag(1500)
 
         End If
 
@@ -141,10 +71,10 @@ Partial Public Class frmMain
 
     Private Sub DoExitReadTagForRepairFinish()
 
-        If me_RunMode = RunModes.ReadTagForRepairFinish Then
+        If m_runMode = RunModes.ReadTagForRepairFinish Then
 
-            DoChangeToRunMode(RunModes.Idle)
-            mo_M5eControl.StopReadTag()
+            SetRunMode(RunModes.Idle)
+            m_rfidControl.StopReadTag()
 
         End If
 
@@ -197,7 +127,7 @@ Partial Public Class frmMain
 
         Dim lo_TagHistList As List(Of TagObservation) = Nothing
 
-        If mo_DBManager.GetTagHistoryByObservationType(e.UniqueId, TagObservation.ObservationType.FinishGenerated, lo_TagHistList) Then
+        If m_dbManager.GetTagHistoryByObservationType(e.UniqueId, TagObservation.ObservationType.FinishGenerated, lo_TagHistList) Then
 
             If lo_TagHistList.Count = 1 Then    'Only if there is only one is it valid.
 
@@ -205,7 +135,7 @@ Partial Public Class frmMain
 
                 ' The prefinish observation's Comment is passed as the parent item color for this
                 ' lookup.
-                If mo_CabineTRACKComp.GetPaintedItemByComponentItemAndParentItemColor(mo_RepairFinishItem.PreFinishTagId.ItemNumber, mo_RepairFinishItem.PreFinishTagObs.Comment, mo_RepairFinishItem.FinishItemRecord) Then
+                If m_coreClient.GetPaintedItemByComponentItemAndParentItemColor(mo_RepairFinishItem.PreFinishTagId.ItemNumber, mo_RepairFinishItem.PreFinishTagObs.Comment, mo_RepairFinishItem.FinishItemRecord) Then
 
 
                     ' Builds the tag to write: the read tag's id with ProcCodes set to FinalRepair
@@ -261,7 +191,7 @@ Partial Public Class frmMain
 
     Private Sub btnRFTRepair_Click(sender As Object, e As EventArgs) Handles btnRFTRepair.Click
 
-        If IsRFIDReaderInitialized() Then
+        If AllowReadWrite() Then
 
             DoStartReWriteTag()
 
@@ -271,14 +201,14 @@ Partial Public Class frmMain
 
     Private Sub DoStartReWriteTag()
 
-        If me_RunMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
 
-            DoChangeToRunMode(RunModes.RepairFinishTags)
+            SetRunMode(RunModes.RepairFinishTags)
 
             lblKillResult.Text = ""
-            mo_M5eControl.ClearWriteTagBuffer()
+            m_rfidControl.ClearWriteTagBuffer()
 
-            mo_M5eControl.StartReWriteTag(1000, mo_RepairFinishItem.FinishTagId)
+            m_rfidControl.StartReWriteTag(1000, mo_RepairFinishItem.FinishTagId)
 
         End If
 
@@ -290,10 +220,10 @@ Partial Public Class frmMain
         ' Disabled even outside RepairFinishTags, so another repair needs a fresh scan.
         btnRFTRepair.Enabled = False
 
-        If me_RunMode = RunModes.RepairFinishTags Then
+        If m_runMode = RunModes.RepairFinishTags Then
 
-            mo_M5eControl.StopWriteTagWithWait(1500)
-            DoChangeToRunMode(RunModes.Idle)
+            m_rfidControl.StopWriteTagWithWait(1500)
+            SetRunMode(RunModes.Idle)
 
             btnRFTScan.Focus()
 
@@ -350,9 +280,9 @@ Partial Public Class frmMain
 
     Private Sub btnReadTagsStartStop_Click(ByVal sender As Object, e As EventArgs) Handles btnReadTagsStartStop.Click
 
-        If IsRFIDReaderInitialized() Then
+        If AllowReadWrite() Then
 
-            Select Case me_RunMode
+            Select Case m_runMode
 
                 Case RunModes.ReadTags
 
@@ -387,17 +317,17 @@ Partial Public Class frmMain
 
     Private Sub DoStartReadTags()
 
-        If me_RunMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
 
 
-            DoChangeToRunMode(RunModes.ReadTags)
+            SetRunMode(RunModes.ReadTags)
 
             ' Ticks once a second while reading. DoStopReadTags turns it off before stopping the
             ' reader.
             tmrInventoryColorUpdate.Interval = 1000
             tmrInventoryColorUpdate.Enabled = True
 
-            mo_M5eControl.StartReadTag(-1)
+            m_rfidControl.StartReadTag(-1)
 
         End If
 
@@ -405,12 +335,12 @@ Partial Public Class frmMain
 
     Private Sub DoStopReadTags()
 
-        If me_RunMode = RunModes.ReadTags Then
+        If m_runMode = RunModes.ReadTags Then
 
             tmrInventoryColorUpdate.Enabled = False
 
-            mo_M5eControl.StopReadTagWithWait(1500)
-            DoChangeToRunMode(RunModes.Idle)
+            m_rfidControl.StopReadTagWithWait(1500)
+            SetRunMode(RunModes.Idle)
 
         End If
 
@@ -425,9 +355,9 @@ Partial Public Class frmMain
 
     Private Sub btnFIStartProduction_Click(sender As Object, e As EventArgs) Handles btnFIStartProduction.Click
 
-        If IsRFIDReaderInitialized() Then
+        If AllowReadWrite() Then
 
-            Select Case me_RunMode
+            Select Case m_runMode
 
                 Case RunModes.Idle
 
@@ -457,15 +387,15 @@ Partial Public Class frmMain
     ''' <remarks></remarks>
     Private Sub DoStartFinishRecode()
 
-        If me_RunMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
 
             ' TryParse sets the limit to 0 on failure. A number below 1 parses but leaves the
             ' station Idle with no message.
-            If Integer.TryParse(txtPaintQty.Text.Trim, mi_FIPaintLimit) Then
+            If Integer.TryParse(txtPaintQty.Text.Trim, m_requestedCount) Then
 
-                If mi_FIPaintLimit >= 1 Then
+                If m_requestedCount >= 1 Then
 
-                    mi_FIPaintCount = 0
+                    m_completedCount = 0
 
                     ' The start button is enabled only while a color is selected, so SelectedItem
                     ' is expected to hold a CodeInfo here.
@@ -476,24 +406,24 @@ Partial Public Class frmMain
                     lblFIColor.Text = mo_colorCode.Data1.ToString
                     lblFIColor.BackColor = Color.Yellow
 
-                    mo_CabineTRACKComp.GetByParentItemColor(ms_FIColorCode, mo_ColorList)
+                    m_coreClient.GetByParentItemColor(ms_FIColorCode, mo_ColorList)
 
                     ' The paint reason overwrites the same field the repair scan sets, so the mode
                     ' started last decides the reason.
                     If cbPaintReasonCode.SelectedIndex > -1 Then
 
-                        ms_finishReasonCode = CType(cbPaintReasonCode.SelectedItem, Globals.CodeInfo).Code
+                        m_reasonCode = CType(cbPaintReasonCode.SelectedItem, Globals.CodeInfo).Code
 
                     Else
 
-                        ms_finishReasonCode = Nothing
+                        m_reasonCode = Nothing
 
                     End If
 
                     ' The config panel stays locked for the whole run so color and quantity cannot
                     ' change mid-run. DoStopFinishRecode unlocks it.
                     pnlPaintConfig.Enabled = False
-                    DoChangeToRunMode(RunModes.PaintRecodeTag)
+                    SetRunMode(RunModes.PaintRecodeTag)
 
                     UpdateCountStatusLbl(lblPaintCountStatus)
 
@@ -504,7 +434,7 @@ Partial Public Class frmMain
 
                     ' The painted-item list fetched above for this color, the quantity and the
                     ' color's glaze and SPCCHR flags all go to the reader together.
-                    mo_M5eControl.StartFinishRecodeTag(mo_ColorList, mi_FIPaintLimit, mo_colorCode.IsGlaze, chkFIUnRecode.Checked, mo_colorCode.IsSPCCHR)
+                    m_rfidControl.StartFinishRecodeTag(mo_ColorList, m_requestedCount, mo_colorCode.IsGlaze, chkFIUnRecode.Checked, mo_colorCode.IsSPCCHR)
 
                 End If
 
@@ -525,12 +455,12 @@ Partial Public Class frmMain
     ''' <remarks></remarks>
     Private Sub DoStopFinishRecode(Optional ByVal e_clearFields As Boolean = False)
 
-        If me_RunMode = RunModes.PaintRecodeTag Then
+        If m_runMode = RunModes.PaintRecodeTag Then
 
             pnlPaintConfig.Enabled = True
 
-            mo_M5eControl.StopWriteTagWithWait(1500)
-            DoChangeToRunMode(RunModes.Idle)
+            m_rfidControl.StopWriteTagWithWait(1500)
+            SetRunMode(RunModes.Idle)
 
             btnFIStopProduction.Visible = False
 
@@ -563,7 +493,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub UpdateStartProductionEnabled(ByVal ctrl As Control, ByVal isValid As Boolean)
 
-        btnFIStartProduction.Enabled = IsRFIDReaderInitialized() AndAlso mo_formValidator.AllControlsAreValid() AndAlso cmbPaintColorCode.SelectedIndex > -1
+        btnFIStartProduction.Enabled = AllowReadWrite() AndAlso m_paintRecodeValidator.AllControlsAreValid() AndAlso cmbPaintColorCode.SelectedIndex > -1
 
     End Sub
 
@@ -615,7 +545,7 @@ Partial Public Class frmMain
         Select Case e.TagObs.ObsType
 
             Case TagObservation.ObservationType.FinishRepair
-                mi_FIPaintCount += 1
+                m_completedCount += 1
                 Beep1_Tick(True)
                 UpdateCountStatusLbl(lblPaintCountStatus)
 
@@ -623,7 +553,7 @@ Partial Public Class frmMain
 
         ' The start step only accepts a limit of 1 or more, so this ends the run once that many
         ' FinishRepair observations have been counted. A quantity of 3 stops on the third.
-        If mi_FIPaintLimit > 0 And mi_FIPaintCount >= mi_FIPaintLimit Then
+        If m_requestedCount > 0 And m_completedCount >= m_requestedCount Then
 
             DoStopFinishRecode()
 
@@ -684,7 +614,7 @@ Partial Public Class frmMain
         Dim log_MasterItemRecord As List(Of MasterItemRecord) = Nothing
 
         ' Get the most up to date paint color information on startup
-        If Not mo_CabineTRACKComp.GetColorsFromMasterTable(log_MasterItemRecord, lb_pastCurrentShift, ldt_LastUpdateShiftTime) Then
+        If Not m_coreClient.GetColorsFromMasterTable(log_MasterItemRecord, lb_pastCurrentShift, ldt_LastUpdateShiftTime) Then
 
             AppLogger.LogMsg(LogLevel.Error, "Recode Station PopColorList -> Failed color fetch from Master table.")
 
@@ -706,7 +636,7 @@ Partial Public Class frmMain
 
         ' Get the glaze colors
         Dim log_GlazeMasterItemRecord As List(Of MasterItemRecord) = Nothing
-        If Not mo_CabineTRACKComp.GetGlazeColorsFromMasterTable(log_GlazeMasterItemRecord, lb_pastCurrentShift, ldt_LastUpdateShiftTime) Then
+        If Not m_coreClient.GetGlazeColorsFromMasterTable(log_GlazeMasterItemRecord, lb_pastCurrentShift, ldt_LastUpdateShiftTime) Then
 
             AppLogger.LogMsg(LogLevel.Error, "Recode Station PopColorList -> Failed glaze color fetch from Master table.")
 
@@ -729,7 +659,7 @@ Partial Public Class frmMain
 
         ' Get the SPCCHR colors
         Dim log_SPCCHRMasterItemRecord As List(Of MasterItemRecord) = Nothing
-        If Not mo_CabineTRACKComp.GetSPCCHRColorsFromMasterTable(log_SPCCHRMasterItemRecord, lb_pastCurrentShift, ldt_LastUpdateShiftTime) Then
+        If Not m_coreClient.GetSPCCHRColorsFromMasterTable(log_SPCCHRMasterItemRecord, lb_pastCurrentShift, ldt_LastUpdateShiftTime) Then
 
             AppLogger.LogMsg(LogLevel.Error, "Recode Station PopColorList -> Failed SPCCHR color fetch from Master table.")
 
@@ -784,14 +714,14 @@ Partial Public Class frmMain
         Dim ldt_StartShift As DateTime
         Dim li_CurShift As Integer
 
-        mo_ShiftManager.GetCurrentStartShiftDateTimeAndShift(CheckDateTime, ldt_StartShift, li_CurShift)
+        m_shiftManager.GetCurrentStartShiftDateTimeAndShift(CheckDateTime, ldt_StartShift, li_CurShift)
 
         If ldt_StartShift < CurStartShiftDateTime Then
 
             Dim ldt_NextStartShift As DateTime
             Dim li_NextShift As Integer
 
-            mo_ShiftManager.GetNextStartShiftDateTimeAndShift(CheckDateTime, ldt_NextStartShift, li_NextShift)
+            m_shiftManager.GetNextStartShiftDateTimeAndShift(CheckDateTime, ldt_NextStartShift, li_NextShift)
 
         End If
 
@@ -803,9 +733,9 @@ Partial Public Class frmMain
 
     Private Sub btnEmployeeWriteTag_Click(sender As System.Object, e As EventArgs) Handles btnEmployeeWriteTag.Click
 
-        If IsRFIDReaderInitialized() Then
+        If AllowReadWrite() Then
 
-            Select Case me_RunMode
+            Select Case m_runMode
 
                 Case RunModes.Idle
 
@@ -824,19 +754,19 @@ Partial Public Class frmMain
 
     Private Sub DoInitializeEmployeeTag()
 
-        If me_RunMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
 
-            DoChangeToRunMode(RunModes.EmployeeTagInit)
+            SetRunMode(RunModes.EmployeeTagInit)
             btnEmployeeWriteTag.Text = "Cancel"
             lblEmployeeStatus.BackColor = SystemColors.Control
             lblEmployeeStatus.Text = ""
 
 
             ' Requires a logged-in badge user. The tag is written with that user's badge number.
-            Dim lo_employee As New CALVENEXEmployee(mo_BadgeControl.CurrentUser.BadgeNumber)
+            Dim lo_employee As New CALVENEXEmployee(m_badgeReader.CurrentUser.BadgeNumber)
 
-            mo_M5eControl.ClearWriteTagBuffer()
-            mo_M5eControl.StartWriteTag(1200, lo_employee)
+            m_rfidControl.ClearWriteTagBuffer()
+            m_rfidControl.StartWriteTag(1200, lo_employee)
 
 
         End If
@@ -845,9 +775,9 @@ Partial Public Class frmMain
 
     Private Sub DoExitInitializeEmployeeTag(ByVal ib_initTagNotStarted As Boolean)
 
-        If me_RunMode = RunModes.EmployeeTagInit Then
+        If m_runMode = RunModes.EmployeeTagInit Then
 
-            DoChangeToRunMode(RunModes.Idle)
+            SetRunMode(RunModes.Idle)
             btnEmployeeWriteTag.Text = "Initiate Tag"
             btnEmployeeWriteTag.Focus()
 
@@ -894,9 +824,9 @@ Partial Public Class frmMain
 
     Private Sub btnScanBayTag_Click(sender As Object, e As EventArgs) Handles btnBayWriteTag.Click
 
-        If IsRFIDReaderInitialized() Then
+        If AllowReadWrite() Then
 
-            Select Case me_RunMode
+            Select Case m_runMode
 
                 Case RunModes.Idle
 
@@ -915,9 +845,9 @@ Partial Public Class frmMain
 
     Private Sub DoInitializeBayTag()
 
-        If me_RunMode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
 
-            DoChangeToRunMode(RunModes.BayTagInit)
+            SetRunMode(RunModes.BayTagInit)
             btnBayWriteTag.Text = "Cancel"
             lblBayResult.BackColor = SystemColors.Control
             lblBayResult.Text = ""
@@ -929,8 +859,8 @@ Partial Public Class frmMain
 
             Dim lo_bayTag As New CALVENEXBayTag(lo_bay.Warehouse, lo_bay.Aisle, lo_bay.Bay, lo_bay.Shelf, lo_bay.Slot, 0)
 
-            mo_M5eControl.ClearWriteTagBuffer()
-            mo_M5eControl.StartWriteTag(1500, lo_bayTag)
+            m_rfidControl.ClearWriteTagBuffer()
+            m_rfidControl.StartWriteTag(1500, lo_bayTag)
 
 
         End If
@@ -939,9 +869,9 @@ Partial Public Class frmMain
 
     Private Sub DoExitInitializeBayTag(ByVal ib_initTagNotStarted As Boolean)
 
-        If me_RunMode = RunModes.BayTagInit Then
+        If m_runMode = RunModes.BayTagInit Then
 
-            DoChangeToRunMode(RunModes.Idle)
+            SetRunMode(RunModes.Idle)
             btnBayWriteTag.Text = "Initiate Tag"
             ' Cleared on success, failure and cancel alike, so each bay tag needs its number typed
             ' again.

@@ -28,7 +28,7 @@ Partial Public Class frmMain
             Dim currentShift3StartTime = App.Configuration.Shift3StartTime
             Dim currentVerboseLoggingEnabled As Boolean = App.Configuration.VerboseLoggingEnabled
 
-            Dim loggedInUser As CALVENEXUser = If(m_userSession Is Nothing, Nothing, m_userSession.CurrentUser) ' no badge reader until Options sets one
+            Dim loggedInUser As CALVENEXUser = If(m_badgeReader Is Nothing, Nothing, m_badgeReader.CurrentUser) ' no badge reader until Options sets one
             Dim oldHostIPAdrs As String = App.Configuration.HostIPAdrs
 
             LogIfShiftStaffingSet()
@@ -63,7 +63,7 @@ Partial Public Class frmMain
             End If
 
             If m_rfidControl.IsRunning Then
-                If (Not IsAmbientRFIDControl()) OrElse
+                If (Not AllowReadWrite()) OrElse
                     m_rfidControl.SerialNumber <> App.Configuration.RG900_SerialNumber Then
                     m_rfidControl.ShutdownWithWait(-1)
                 End If
@@ -82,7 +82,7 @@ Partial Public Class frmMain
             UpdateReaderStatus()
 
             InitializeBadgeReader() ' the badge reader chosen in Options; the user stays logged in on it
-            If m_userSession IsNot Nothing Then m_userSession.LogInUser(loggedInUser)
+            If m_badgeReader IsNot Nothing Then m_badgeReader.LogInUser(loggedInUser)
             PopupWarningIfRequired()
 
         End Using
@@ -113,7 +113,7 @@ Partial Public Class frmMain
         Close()
     End Sub
 
-    Private Sub SendAddBoxTagObservation(tagId As IAWCTag, obsType As TagObservation.ObservationType)
+    Private Sub SendTagObservation(tagId As IAWCTag, obsType As TagObservation.ObservationType)
         SendTagObservation(Nothing, tagId, obsType)
     End Sub
 
@@ -134,8 +134,8 @@ Partial Public Class frmMain
     Private Sub SendTagObservation(obs As TagObservation)
         obs.StationName = App.Configuration.StationName
         obs.LocationCode = m_reasonCode
-        If m_userSession.CurrentUser IsNot Nothing Then
-            obs.UserId = m_userSession.CurrentUser.BadgeNumber
+        If m_badgeReader.CurrentUser IsNot Nothing Then
+            obs.UserId = m_badgeReader.CurrentUser.BadgeNumber
         End If
         obs.Comment = m_comment
         m_coreClient.LogTagObservation(obs)
@@ -227,15 +227,15 @@ Partial Public Class frmMain
 
     Private Sub UpdateCountStatusLbl(ByVal lbl As Label)
 
-        If m_preselectRecordCount > 0 Then
-            If m_currentRecordCount < m_preselectRecordCount Then
-                lbl.Text = String.Format("Recode {0} of {1}, {2} remain", m_currentRecordCount, m_preselectRecordCount,
-                                         m_preselectRecordCount - m_currentRecordCount)
+        If m_requestedCount > 0 Then
+            If m_completedCount < m_requestedCount Then
+                lbl.Text = String.Format("Recode {0} of {1}, {2} remain", m_completedCount, m_requestedCount,
+                                         m_requestedCount - m_completedCount)
             Else
-                lbl.Text = String.Format("Recoded {0} of {1}", m_currentRecordCount, m_preselectRecordCount)
+                lbl.Text = String.Format("Recoded {0} of {1}", m_completedCount, m_requestedCount)
             End If
         Else
-            lbl.Text = String.Format("Recoded {0}", m_currentRecordCount)
+            lbl.Text = String.Format("Recoded {0}", m_completedCount)
         End If
 
     End Sub
@@ -248,7 +248,7 @@ Partial Public Class frmMain
             Else
                 UpdateShiftDisplay()
                 LogPaintTag(False)
-                If _initValidator.IsControlValid(txtItemNumber) Then UpdateUI()
+                If m_initValidator.IsControlValid(txtItemNumber) Then UpdateUI()
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "Exception in HandleShiftChangeEvent: {0}", ex)
@@ -288,12 +288,12 @@ Partial Public Class frmMain
 
             AppLogger.LogMsg(LogLevel.INFO, "User {0} - {1} logged in", user.BadgeNumber, user.EmployeeName)
 
-            m_userSession.LogInUser(user)
+            m_badgeReader.LogInUser(user)
 
             lblUser.Text = user.EmployeeName
             pnlLogIn.Visible = False
 
-            m_coreClient.SetStationStatus(False, True, IsAmbientRFIDControl())
+            m_coreClient.SetStationStatus(False, True, AllowReadWrite())
 
             Return True
 
@@ -348,7 +348,7 @@ Partial Public Class frmMain
 
         ToggleFormBorder(False, True)
 
-        m_userSession.LogOutUser()
+        m_badgeReader.LogOutUser()
 
         RestoreLastRunMode()
 
@@ -366,7 +366,7 @@ Partial Public Class frmMain
                 PopulateRecodeReasonCodes(cbPaintReasonCode, "Paint Recode")
         End Select
 
-        m_coreClient.SetStationStatus(False, True, IsAmbientRFIDControl())
+        m_coreClient.SetStationStatus(False, True, AllowReadWrite())
 
     End Sub
 
@@ -379,7 +379,7 @@ Partial Public Class frmMain
     Private Sub PopulateRecodeReasonCodes(ByVal cbox As ComboBox, ByVal resource As String)
 
         m_reasonCode = Nothing
-        m_dictReasonCodeLookup.Clear()
+        m_recodeReasonCodes.Clear()
 
         Dim master_item_table As List(Of MasterItemRecord) = Nothing
 
@@ -406,11 +406,11 @@ Partial Public Class frmMain
 
         For Each item As MasterItemRecord In master_item_table
             If Not String.IsNullOrEmpty(item.Code) Then
-                m_dictReasonCodeLookup.Add(item.Code, New CodeInfo(item.Code, item.CodeData))
+                m_recodeReasonCodes.Add(item.Code, New CodeInfo(item.Code, item.CodeData))
             End If
         Next
 
-        For Each item As CodeInfo In m_dictReasonCodeLookup.Values
+        For Each item As CodeInfo In m_recodeReasonCodes.Values
             cbox.Items.Add(item)
         Next
 
@@ -419,7 +419,7 @@ Partial Public Class frmMain
             If Not App.Configuration.RecodeReasonRequired Then
                 reasonCodeList.Add("")
             End If
-            For Each item As CodeInfo In m_dictReasonCodeLookup.Values
+            For Each item As CodeInfo In m_recodeReasonCodes.Values
                 reasonCodeList.Add(item.Code & "   -   " & item.Data1)
             Next
             colCode.DataSource = reasonCodeList
@@ -486,11 +486,11 @@ Partial Public Class frmMain
                             sender, connected, reply)
             Else
                 If reply IsNot Nothing Then
-                    m_running_station_reply = reply
-                    If m_running_station_reply.PlantCode <> App.Configuration.CALVENEX96_PlantCode OrElse
-                        m_running_station_reply.StationId <> App.Configuration.CALVENEX96_StationId Then
-                        App.Configuration.CALVENEX96_PlantCode = CByte(m_running_station_reply.PlantCode)
-                        App.Configuration.CALVENEX96_StationId = CByte(m_running_station_reply.StationId)
+                    m_stationAccess = reply
+                    If m_stationAccess.PlantCode <> App.Configuration.CALVENEX96_PlantCode OrElse
+                        m_stationAccess.StationId <> App.Configuration.CALVENEX96_StationId Then
+                        App.Configuration.CALVENEX96_PlantCode = CByte(m_stationAccess.PlantCode)
+                        App.Configuration.CALVENEX96_StationId = CByte(m_stationAccess.StationId)
                         App.Configuration.Write()
                     End If
                     lblTagDataValue.Text = String.Format("MFR:{0}, PLANT:{1}, ST:{2}", App.Configuration.CALVENEX96_MfrCode,

@@ -10,68 +10,7 @@ Imports RenleTro.CabineTRACK.CALVENEX
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private Property validTagInit As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator1
-        Get
-            Return m_formValidator1 : End Get
-        Set(value As RenleTro.Windows.Forms.FormValidator)
-            m_formValidator1 = value : End Set
-    End Property
-    Private Property validRecodeClass As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator2
-        Get
-            Return m_formValidator2 : End Get
-        Set(value As RenleTro.Windows.Forms.FormValidator)
-            m_formValidator2 = value : End Set
-    End Property
-    Private Property validRW As RenleTro.Windows.Forms.FormValidator ' another name of m_formValidator7
-        Get
-            Return m_formValidator7 : End Get
-        Set(value As RenleTro.Windows.Forms.FormValidator)
-            m_formValidator7 = value : End Set
-    End Property
-    Private Property M5ETagReader As M5eControl ' another name of m5eNetwork
-        Get
-            Return m5eNetwork : End Get
-        Set(value As M5eControl)
-            m5eNetwork = value : End Set
-    End Property
-    Private Property client As CoreClientControl ' another name of m_calvenexClient
-        Get
-            Return m_calvenexClient : End Get
-        Set(value As CoreClientControl)
-            m_calvenexClient = value : End Set
-    End Property
-    Private Property badger As BadgeControl ' another name of m_badgeReader
-        Get
-            Return m_badgeReader : End Get
-        Set(value As BadgeControl)
-            m_badgeReader = value : End Set
-    End Property
-
-    Private Property mode As RunModes ' another name of m_runMode
-        Get
-            Return m_runMode : End Get
-        Set(value As RunModes)
-            m_runMode = value : End Set
-    End Property
     Private _EnableWriteTag As Boolean
-    Private Property _ActiveTagCount As Integer ' another name of mi_totalTags
-        Get
-            Return mi_totalTags : End Get
-        Set(value As Integer)
-            mi_totalTags = value : End Set
-    End Property
-    Private Property _LastActionedTag As RFIDTag ' another name of m_ContinueToKill
-        Get
-            Return m_ContinueToKill : End Get
-        Set(value As RFIDTag)
-            m_ContinueToKill = value : End Set
-    End Property
-    Private Property _PreviouslyActionedTag As IAWCTag ' another name of m_ContinueKillTag
-        Get
-            Return m_ContinueKillTag : End Get
-        Set(value As IAWCTag)
-            m_ContinueKillTag = value : End Set
-    End Property
 
 #Region " Alternative Host Event Handlers "
 
@@ -131,10 +70,10 @@ Partial Public Class frmMain
                 Me.BeginInvoke(New M5eControl.StatusChangeDelegate(AddressOf M5ETagReader_CtrlStateChanged), New Object() {sender, state})
             Else
                 If _EnableWriteTag And state <> M5eControl.CtrlState.WritingTag Then
-                    If mode = RunModes.TagInitialization Then
+                    If m_runMode = RunModes.TagInitialization Then
                         WriteTagHandler(New WriteTagRecord("", WriteTagRecord.TagError.None))
                     Else
-                        RefreshReadMode(False)
+                        SetEnableWriteTag(False)
                     End If
                 End If
                 UpdateControllerState()
@@ -168,10 +107,10 @@ Partial Public Class frmMain
             Else
 
                 'Update the user interface to show there has been activity
-                badger.ActivityOccured()
+                m_badgeReader.ActivityOccured()
 
                 'Now if are in some form of Read Mode, then process the tags
-                Select Case mode
+                Select Case m_runMode
                     Case RunModes.TagInitialization, RunModes.RecodeTags, RunModes.KillTags, RunModes.RepairFinishTags
                         'Ignore the tags
                     Case RunModes.Idle
@@ -202,10 +141,10 @@ Partial Public Class frmMain
             Else
 
                 'Update the user interface to show there has been activity
-                badger.ActivityOccured()
+                m_badgeReader.ActivityOccured()
 
                 'Now if are in some form of Read Mode, then process the tags
-                Select Case mode
+                Select Case m_runMode
                     Case RunModes.ReadTagForRepairFinish, RunModes.PaintRecodeTag
                     Case RunModes.RepairFinishTags
                         DoWriteCompleted(record)
@@ -236,7 +175,7 @@ Partial Public Class frmMain
                                New Object() {sender, epc, success, errorMessage})
             Else
                 'Update the user interface to show there has been activity
-                badger.ActivityOccured()
+                m_badgeReader.ActivityOccured()
 
                 If btnEnableMultiKill.BackColor = Color.LightGreen Then
                     ' error will override successful kill
@@ -246,18 +185,18 @@ Partial Public Class frmMain
                     End If
                     If epc IsNot Nothing Then
                         If TypeOf epc Is IAWCTag Then
-                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.FullEPCHexString & _
+                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & m_ContinueToKill.FullEPCHexString & _
                                               " - Status: " & CStr(success) & " - Error Message: " & errorMessage)
                         Else
-                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.FullEPCHexString)
+                            AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & m_ContinueToKill.FullEPCHexString)
                         End If
 
                     Else
-                        AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & _LastActionedTag.FullEPCHexString)
+                        AppLogger.LogMsg(LogLevel.DEBUG, "KillTagResponse: " & m_ContinueToKill.FullEPCHexString)
                     End If
 
                     ' Let's process this success/failure clearing the list for success.
-                    Select Case mode
+                    Select Case m_runMode
                         Case RunModes.KillTags
                             m_Reader_KillTagProgress(epc, success, errorMessage)
                     End Select
@@ -268,7 +207,7 @@ Partial Public Class frmMain
                             errorMessage = "No data found"
                         End If
                     End If
-                    Select Case mode
+                    Select Case m_runMode
                         Case RunModes.KillTags
                             m_Reader_KillTagProgress(epc, success, errorMessage)
                     End Select
@@ -292,10 +231,10 @@ Partial Public Class frmMain
         End If
 
         'Update the user interface to show there has been activity
-        badger.ActivityOccured()
+        m_badgeReader.ActivityOccured()
 
         'Now if are in some form of Read Mode, then process the tags
-        Select Case mode
+        Select Case m_runMode
             'Process success/failure clear list.
             Case RunModes.RecodeTags
                 WriteTagHandler(success, record, errorMessage)
@@ -317,9 +256,9 @@ Partial Public Class frmMain
         End If
 
         'Update the user interface to show there has been activity
-        badger.ActivityOccured()
+        m_badgeReader.ActivityOccured()
 
-        Select Case mode
+        Select Case m_runMode
             Case RunModes.RewriteTags
         End Select
 
@@ -333,10 +272,10 @@ Partial Public Class frmMain
         End If
 
         'Update the user interface to show there has been activity
-        badger.ActivityOccured()
+        m_badgeReader.ActivityOccured()
 
         'Now if are in some form of Read Mode, then process the tags
-        Select Case mode
+        Select Case m_runMode
             Case RunModes.RecodeTags
                 AddReadTagRecord(tag)
             Case RunModes.RewriteTags
@@ -364,7 +303,7 @@ Partial Public Class frmMain
         End If
 
         'Now if are in some form of Read Mode, then process the timeout
-        Select Case mode
+        Select Case m_runMode
             Case RunModes.Idle
                 'Ignore the timeout
             Case RunModes.ReadTagForItemNumber
@@ -406,7 +345,7 @@ Partial Public Class frmMain
                 Dim description As String = ""
                 Dim itemBase As RFIDItemBaseRecord = Nothing
                 If calvenexTag IsNot Nothing Then
-                    If client.LookupItemBase(calvenexTag.ItemNumber, itemBase, False, DateTime.MinValue) Then
+                    If m_coreClient.LookupItemBase(calvenexTag.ItemNumber, itemBase, False, DateTime.MinValue) Then
                         description = itemBase.Description
                     End If
                 Else
@@ -431,8 +370,8 @@ Partial Public Class frmMain
                 item.Tag = DateTime.Now
                 item.UseItemStyleForSubItems = False
                 lvwInventory.Items.Insert(0, item)
-                _ActiveTagCount += 1
-                lblReadTagCount.Text = _ActiveTagCount.ToString()
+                mi_totalTags += 1
+                lblReadTagCount.Text = mi_totalTags.ToString()
             End If
         Next
         Me.ResumeLayout()
@@ -477,8 +416,8 @@ Partial Public Class frmMain
 
     Private Sub UpdateStationConnectionStatus()
 
-        Dim active As Boolean = mode <> RunModes.Idle AndAlso mode <> RunModes.ReadTags
-        client.SetStationStatus(active, True, IsReaderConnected())
+        Dim active As Boolean = m_runMode <> RunModes.Idle AndAlso m_runMode <> RunModes.ReadTags
+        m_coreClient.SetStationStatus(active, True, AllowReadWrite())
 
     End Sub
 
@@ -486,9 +425,9 @@ Partial Public Class frmMain
 
         Dim connected As Boolean = False
         Dim count As Integer = 0
-        If client IsNot Nothing Then
-            connected = client.IsConnected
-            count = client.TagObservationCount
+        If m_coreClient IsNot Nothing Then
+            connected = m_coreClient.IsConnected
+            count = m_coreClient.TagObservationCount
         End If
         Dim status As String = String.Format("", If(connected, "", ""))
         If count > 0 Then
@@ -502,7 +441,7 @@ Partial Public Class frmMain
 
     Private Sub SetRunMode(ByVal newMode As RunModes)
 
-        mode = newMode
+        m_runMode = newMode
         SetButtonStatus()
 
     End Sub
@@ -530,9 +469,9 @@ Partial Public Class frmMain
 
         Dim connected As Boolean = False
         Dim serialNumber As String = ""
-        If M5ETagReader IsNot Nothing Then
-            connected = IsReaderConnected()
-            serialNumber = M5ETagReader.SerialNumber
+        If m_rfidControl IsNot Nothing Then
+            connected = AllowReadWrite()
+            serialNumber = m_rfidControl.SerialNumber
         End If
         tsslRG900Status.Text = String.Format("", serialNumber)
         tsslRG900Status.ForeColor = If(connected, Color.Black, Color.White)
@@ -542,29 +481,29 @@ Partial Public Class frmMain
 
     Private Sub SetButtonStatus()
 
-        btnTagInitStartStop.Text = If(mode = RunModes.TagInitialization, "", "")
-        btnTagInitStartStop.Enabled = mode <> RunModes.ReadTags AndAlso IsReaderConnected() AndAlso validTagInit.AllControlsAreValid()
-        txtItemNumber.ReadOnly = mode <> RunModes.Idle
-        txtComment.ReadOnly = mode <> RunModes.Idle
-        txtQuantity.ReadOnly = mode <> RunModes.Idle
-        btnWriteTag.Enabled = mode = RunModes.TagInitialization AndAlso Not _EnableWriteTag
-        btnRecodeStartStop.Text = If(mode = RunModes.RecodeTags, "", "")
-        btnRecodeStartStop.Enabled = IsReaderConnected() AndAlso validRecodeClass.AllControlsAreValid()
-        txtRecodeCurrentItemNumber.ReadOnly = mode <> RunModes.Idle
-        txtRecodeNewItemNumber.ReadOnly = mode <> RunModes.Idle
-        txtRecodeQty.ReadOnly = mode <> RunModes.Idle
-        btnRWStartStop.Text = If(mode = RunModes.RewriteTags, "", "")
-        btnRWStartStop.Enabled = IsReaderConnected() AndAlso validRW.AllControlsAreValid()
-        txtRWCurrentItemNumber.ReadOnly = mode <> RunModes.Idle
-        txtRWItemNumber.ReadOnly = mode <> RunModes.Idle
-        txtRWQuantity.ReadOnly = mode <> RunModes.Idle
+        btnTagInitStartStop.Text = If(m_runMode = RunModes.TagInitialization, "", "")
+        btnTagInitStartStop.Enabled = m_runMode <> RunModes.ReadTags AndAlso AllowReadWrite() AndAlso m_initValidator.AllControlsAreValid()
+        txtItemNumber.ReadOnly = m_runMode <> RunModes.Idle
+        txtComment.ReadOnly = m_runMode <> RunModes.Idle
+        txtQuantity.ReadOnly = m_runMode <> RunModes.Idle
+        btnWriteTag.Enabled = m_runMode = RunModes.TagInitialization AndAlso Not _EnableWriteTag
+        btnRecodeStartStop.Text = If(m_runMode = RunModes.RecodeTags, "", "")
+        btnRecodeStartStop.Enabled = AllowReadWrite() AndAlso m_recodeValidator.AllControlsAreValid()
+        txtRecodeCurrentItemNumber.ReadOnly = m_runMode <> RunModes.Idle
+        txtRecodeNewItemNumber.ReadOnly = m_runMode <> RunModes.Idle
+        txtRecodeQty.ReadOnly = m_runMode <> RunModes.Idle
+        btnRWStartStop.Text = If(m_runMode = RunModes.RewriteTags, "", "")
+        btnRWStartStop.Enabled = AllowReadWrite() AndAlso m_rewriteValidator.AllControlsAreValid()
+        txtRWCurrentItemNumber.ReadOnly = m_runMode <> RunModes.Idle
+        txtRWItemNumber.ReadOnly = m_runMode <> RunModes.Idle
+        txtRWQuantity.ReadOnly = m_runMode <> RunModes.Idle
         If btnEnableMultiKill.BackColor = Color.LightGreen Then
-            btnKillTag.Enabled = _LastActionedTag IsNot Nothing AndAlso dgvTags.Rows.Count > 0
+            btnKillTag.Enabled = m_ContinueToKill IsNot Nothing AndAlso dgvTags.Rows.Count > 0
         Else
-            btnKillTag.Enabled = _PreviouslyActionedTag IsNot Nothing
+            btnKillTag.Enabled = m_ContinueKillTag IsNot Nothing
         End If
-        btnReadTagsStartStop.Text = If(mode = RunModes.ReadTags, "", "")
-        btnReadTagsStartStop.Enabled = mode <> RunModes.TagInitialization AndAlso IsReaderConnected()
+        btnReadTagsStartStop.Text = If(m_runMode = RunModes.ReadTags, "", "")
+        btnReadTagsStartStop.Enabled = m_runMode <> RunModes.TagInitialization AndAlso AllowReadWrite()
 
     End Sub
 
@@ -627,7 +566,7 @@ Partial Public Class frmMain
 
     Private Sub MenuButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnMenuRecodeTag.Click, btnMenuRepairTag.Click, btnMenuInitTag.Click, btnMenuKillTag.Click, btnMenuReadTag.Click, btnMenuEmployeeTag.Click, btnMenuPaintedRecode.Click, btnMenuBayTag.Click, btnMenuRewrite.Click
 
-        If mode = RunModes.Idle Then
+        If m_runMode = RunModes.Idle Then
             Dim button As Button = TryCast(sender, Button)
             SetRunMode(button)
         End If

@@ -113,16 +113,16 @@ Partial Public Class frmMain
 
     Private m_epc As String
 
-    Private m_formValidator1 As FormValidator
-    Private m_formValidator2 As FormValidator
-    Private m_formValidator3 As FormValidator
-    Private m_formValidator4 As FormValidator
-    Private m_formValidator5 As FormValidator
-    Private m_formValidator6 As FormValidator
-    Private m_formValidator7 As FormValidator
+    Private m_initValidator As FormValidator
+    Private m_recodeValidator As FormValidator
+    Private m_paintRecodeValidator As FormValidator
+    Private m_repairValidator As FormValidator
+    Private m_killValidator As FormValidator
+    Private m_bayTagValidator As FormValidator
+    Private m_rewriteValidator As FormValidator
 
-    Private m5eNetwork As M5eControl
-    Private m_calvenexClient As CoreClientControl
+    Private m_rfidControl As M5eControl
+    Private m_coreClient As CoreClientControl
     Private m_badgeReader As BadgeControl
     Private m_dbManager As DBManager
 
@@ -166,7 +166,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region "Declarations - Tag Initializing"
-    Private m_daManager As ShiftManager
+    Private m_shiftManager As ShiftManager
     Private m_tagManager As TagManager
 #End Region
 

@@ -61,8 +61,8 @@ Partial Public Class frmOptions
             If Not Value.ToString.StartsWith("_") Then cboFilterValue.Items.Add(String.Format("{0}", Value))
         Next
 
-        mValidator = New FormValidator
-        AddHandler mValidator.MovingFocusToControl, AddressOf mValidator_MovingFocusToControl
+        validator = New FormValidator
+        AddHandler validator.MovingFocusToControl, AddressOf mValidator_MovingFocusToControl
 
         InitializeForm()
     End Sub
@@ -171,7 +171,7 @@ Partial Public Class frmOptions
     End Sub
 
     Private Sub InitializeForm()
-        mValidator.AddIPAddress(txtHostIPAdrs, App.Configuration.HostIPAdrs)
+        validator.AddIPAddress(txtHostIPAdrs, App.Configuration.HostIPAdrs)
         txtStationName.Text = App.Configuration.StationName
 
         BadgeControl.NormalizeInactivityTimespan(App.Configuration.InactivityTimeout)
@@ -189,7 +189,7 @@ Partial Public Class frmOptions
             cboBadgeReaderPort.SelectedIndex = cboBadgeReaderPort.FindStringExact(App.Configuration.BadgeReaderComPort)
         End If
 
-        mValidator.AddNotBlank(txtHelpLink, App.Configuration.HelpScreenLink)
+        validator.AddNotBlank(txtHelpLink, App.Configuration.HelpScreenLink)
 
         cboFilterValue.SelectedIndex = App.Configuration.CALVENEX96_FilterValue
         txtMfrCode.Text = App.Configuration.CALVENEX96_MfrCode.ToString
@@ -204,7 +204,7 @@ Partial Public Class frmOptions
         dtpShift3StartTime.Value = DateTime.Now.Date.Add(App.Configuration.Shift3StartTime)
 
         cboRG900SerialNumber.SelectedIndex = cboRG900SerialNumber.FindString(App.Configuration.RG900_SerialNumber)
-        mValidator.AddDouble(txtRG900Power, App.Configuration.RG900_TxPower_dBm, mReaderCtrl.MinTxPower_dBm, mReaderCtrl.MaxTxPower_dBm, 5)
+        validator.AddDouble(txtRG900Power, App.Configuration.RG900_TxPower_dBm, mReaderCtrl.MinTxPower_dBm, mReaderCtrl.MaxTxPower_dBm, 5)
 
         cbInsertCharacteristicEnable.Checked = App.Configuration.CW_InsertCharacteristicEnabled
         cbInsertCharacteristicLogic.Checked = App.Configuration.CW_InsertCharacteristicLogic
@@ -224,8 +224,8 @@ Partial Public Class frmOptions
 
         txtCathedralWarningMessage.Text = App.Configuration.CW_WarningMessage
 
-        mValidator.AddNotBlank(txtSnapShotSQLDataSource, App.Configuration.SQLDataSource)
-        mValidator.AddNotBlank(txtSnapshotInitialCatalog, App.Configuration.SQLSnapshotInitialCatalog)
+        validator.AddNotBlank(txtSnapShotSQLDataSource, App.Configuration.SQLDataSource)
+        validator.AddNotBlank(txtSnapshotInitialCatalog, App.Configuration.SQLSnapshotInitialCatalog)
         cbSnapshotUseSQLLogin.Checked = Not App.Configuration.SQLIntegratedSecurity
         verifiedConnectionString = WriteSqlBuilderIntoStructuredConnectionStringBuilder()
     End Sub
@@ -243,7 +243,7 @@ Partial Public Class frmOptions
             Return False
         End If
 
-        If Not mValidator.IsControlValid(txtHostIPAdrs) Then
+        If Not validator.IsControlValid(txtHostIPAdrs) Then
             BigMessageBox.Show("The IP address of the host computer (cathedral part) must be specified correctly." & vbCrLf & vbCrLf &
                                 "Please correct the problem.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             UpdateOptionTabsAndMenu(btnGeneral)
@@ -251,7 +251,7 @@ Partial Public Class frmOptions
             Return False
         End If
 
-        If Not mValidator.IsControlValid(txtHelpLink) Then
+        If Not validator.IsControlValid(txtHelpLink) Then
             If BigMessageBox.Show("The help screen link as specified is not a valid web address. " &
                                    "Without this address, you will not be able to view context-sensitive help." & vbCrLf & vbCrLf &
                                    "Are you sure that you want to leave this address blank?", "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1) <> DialogResult.Yes Then
@@ -316,14 +316,14 @@ Partial Public Class frmOptions
         End If
 
 
-        If Not mValidator.IsControlValid(txtSnapShotSQLDataSource) AndAlso
+        If Not validator.IsControlValid(txtSnapShotSQLDataSource) AndAlso
            MessageBox.Show("The database server as specified does not appear to be a valid Sql Server. " &
                            "Without this address, you will not be able to guarantee that inventory information is properly maintained." & vbCrLf & vbCrLf &
                            "Are you sure that you want to leave this address blank?", "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> DialogResult.Yes Then
             UpdateOptionTabsAndMenu(btnDatabase)
             txtSnapShotSQLDataSource.Select()
             Return False
-        ElseIf Not mValidator.IsControlValid(txtSnapshotInitialCatalog) AndAlso
+        ElseIf Not validator.IsControlValid(txtSnapshotInitialCatalog) AndAlso
                MessageBox.Show("The database name as specified does not appear to be a valid Sql Server database. " &
                                "Without this address, you will not be able to guarantee that inventory information is properly maintained." & vbCrLf & vbCrLf &
                                "Are you sure that you want to leave this address blank?", "Possible Problem with Help Link", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> DialogResult.Yes Then
@@ -332,13 +332,13 @@ Partial Public Class frmOptions
             Return False
         Else
             If cbSnapshotUseSQLLogin.Checked Then
-                If Not mValidator.IsControlValid(txtSnapshotSQLUser) Then
+                If Not validator.IsControlValid(txtSnapshotSQLUser) Then
                     MessageBox.Show("The SQL user name must be specified if SQL authentication will be used." & vbCrLf & vbCrLf & "Please correct the problem.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     UpdateOptionTabsAndMenu(btnDatabase)
                     txtSnapshotSQLUser.Select()
                     Return False
                 End If
-                If Not mValidator.IsControlValid(txtSnapshotSQLPassword) Then
+                If Not validator.IsControlValid(txtSnapshotSQLPassword) Then
                     MessageBox.Show("The SQL user password must be specified if SQL authentication will be used. " & vbCrLf & vbCrLf & "Please correct the problem.", "Problem Shift Times", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     UpdateOptionTabsAndMenu(btnDatabase)
                     txtSnapshotSQLPassword.Select()

@@ -15,19 +15,6 @@ Partial Public Class frmOptions
     ''' </summary>
     Private actingCurrentTab As TabPage
 
-    Private Property formValidator As RenleTro.Windows.Forms.FormValidator ' another name of validator
-        Get
-            Return validator : End Get
-        Set(value As RenleTro.Windows.Forms.FormValidator)
-            validator = value : End Set
-    End Property
-    Private Property mValidator As RenleTro.Windows.Forms.FormValidator ' another name of validator
-        Get
-            Return validator : End Get
-        Set(value As RenleTro.Windows.Forms.FormValidator)
-            validator = value : End Set
-    End Property
-
     Private mReadOnlyMode As Boolean       ' view only: every page disabled
     Private mFocusedControl As Control
 
@@ -338,11 +325,11 @@ Partial Public Class frmOptions
         If (cbSnapshotUseSQLLogin.Checked) Then
             ' The not-blank rules exist only while SQL login is on, so blank user and password
             ' fields pass validation when integrated security is used.
-            formValidator.AddNotBlank(txtSnapshotSQLUser, App.Configuration.SQLUser)
-            formValidator.AddNotBlank(txtSnapshotSQLPassword, App.Configuration.SQLPassword)
+            validator.AddNotBlank(txtSnapshotSQLUser, App.Configuration.SQLUser)
+            validator.AddNotBlank(txtSnapshotSQLPassword, App.Configuration.SQLPassword)
         Else
-            formValidator.RemoveControl(Me.txtSnapshotSQLUser)
-            formValidator.RemoveControl(Me.txtSnapshotSQLPassword)
+            validator.RemoveControl(Me.txtSnapshotSQLUser)
+            validator.RemoveControl(Me.txtSnapshotSQLPassword)
         End If
     End Sub
 
