@@ -179,7 +179,7 @@ Partial Public Class frmMain
         m_rfidControl.Start()
 
         dtPaintDate = App.Configuration.LastPaintStartShiftDateTime
-        shiftDate = App.Configuration.LastPaintShiftNum
+        shiftNum = App.Configuration.LastPaintShiftNum
         shiftPaintCount = App.Configuration.LastPaintShiftCount
 
         ' The form always opens in the recode tool.
@@ -194,9 +194,9 @@ Partial Public Class frmMain
         If Me.m_runMode <> RunModes.Idle Then
 
             ' Only TagInitialization shows INITIALIZING; every other active mode shows READING.
-            Dim tneo As String = If(Me.m_runMode = RunModes.TagInitialization, "INITIALIZING", "READING")
+            Dim activity As String = If(Me.m_runMode = RunModes.TagInitialization, "INITIALIZING", "READING")
 
-            MessageBox.Show(String.Format("TAGS ARE STILL BEING {0}!", tneo), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("TAGS ARE STILL BEING {0}!", activity), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
             ' Re-selects the tool for the mode that is running, so the user is returned to the
             ' active operation.
@@ -462,7 +462,7 @@ Partial Public Class frmMain
             AddHandler _
                 m_badgeReader.Inactivity,
                        AddressOf _
-                       HandleCodeChange
+                       HandleInactivity
             m_badgeReader.Start()
 
         End If
@@ -488,7 +488,7 @@ Partial Public Class frmMain
             RemoveHandler _
                 m_badgeReader.Inactivity,
                           AddressOf _
-                          HandleCodeChange
+                          HandleInactivity
             m_badgeReader = _
                 Nothing
         End If

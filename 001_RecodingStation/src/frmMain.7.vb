@@ -546,7 +546,7 @@ Partial Public Class frmMain
 
             Case TagObservation.ObservationType.FinishRepair
                 m_completedCount += 1
-                Beep1_Tick(True)
+                BeepAndCountPaintTag(True)
                 UpdateCountStatusLbl(lblPaintCountStatus)
 
         End Select
@@ -822,7 +822,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub btnScanBayTag_Click(sender As Object, e As EventArgs) Handles btnBayWriteTag.Click
+    Private Sub btnBayWriteTag_Click(sender As Object, e As EventArgs) Handles btnBayWriteTag.Click
 
         If AllowReadWrite() Then
 

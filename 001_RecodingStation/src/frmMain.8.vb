@@ -145,7 +145,7 @@ Partial Public Class frmMain
     Private Sub LogPaintTag(ByVal bRecodeRequired As Boolean)
 
         Dim recodeStartDateTime As DateTime = dtPaintDate
-        Dim recodeShiftNum As Integer = shiftDate
+        Dim recodeShiftNum As Integer = shiftNum
         Dim recodeCount As Integer = shiftPaintCount
 
         If IsPastCurrentShift(Now, recodeStartDateTime) Then
@@ -160,8 +160,8 @@ Partial Public Class frmMain
         dtPaintDate = recodeStartDateTime
         App.Configuration.LastPaintStartShiftDateTime = dtPaintDate
 
-        shiftDate = recodeShiftNum
-        App.Configuration.LastPaintShiftNum = shiftDate
+        shiftNum = recodeShiftNum
+        App.Configuration.LastPaintShiftNum = shiftNum
 
         shiftPaintCount = recodeCount
         App.Configuration.LastPaintShiftCount = shiftPaintCount
@@ -469,10 +469,10 @@ Partial Public Class frmMain
 
     End Function
 
-    Private Sub HandleCodeChange(ByVal sender As BadgeControl)
+    Private Sub HandleInactivity(ByVal sender As BadgeControl)
 
         If Me.InvokeRequired Then
-            BeginInvoke(New BadgeControl.InactivityDelegate(AddressOf HandleCodeChange), sender)
+            BeginInvoke(New BadgeControl.InactivityDelegate(AddressOf HandleInactivity), sender)
         Else
             HandleLogOut()
         End If

@@ -6,7 +6,7 @@ Partial Public Class frmMain
 
 #Region " Paint Shift Count "
     Private dtPaintDate As DateTime        ' start of the shift the paint count belongs to
-    Private shiftDate As Integer           ' that shift's number
+    Private shiftNum As Integer            ' that shift's number
     Private shiftPaintCount As Integer     ' tags painted in that shift
 #End Region
 
@@ -66,7 +66,7 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>A finish tag was recoded: beeps and adds it to the shift's paint count (LogPaintTag keeps it in the settings).</summary>
-    Private Sub Beep1_Tick(ByVal beepNow As Boolean)
+    Private Sub BeepAndCountPaintTag(ByVal beepNow As Boolean)
         If beepNow Then Beep()
         LogPaintTag(beepNow)
     End Sub
