@@ -123,8 +123,7 @@ Public Module Globals
         End Property
 
         Public Overrides Function ToString() As String
-            Dim Ret As String = String.Format("{0} {1}", Code, Data1)
-            Return Ret
+            Return String.Format("{0} {1}", Code, Data1)
         End Function
 
         Public Sub New()

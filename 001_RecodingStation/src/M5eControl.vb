@@ -905,7 +905,7 @@ Public Class M5eControl
 
                             Case WriteTagRecord.TagStatus.WriteSuccess
 
-                                If Not CType(TA.EPCData, EPCMemory).Equals(CType(WriteRec.NewTag, EPCMemory)) Then
+                                If Not TA.EPCData.Equals(WriteRec.NewTag) Then
                                     AppLogger.LogMsgUncond(LogLevel.Error, "Write tag did not match")
                                     WriteRec.Status = WriteTagRecord.TagStatus.WriteError
 
@@ -1100,7 +1100,7 @@ Public Class M5eControl
 
                                 End If
                             Case WriteTagRecord.TagStatus.WriteSuccess
-                                If Not CType(TA.EPCData, EPCMemory).Equals(CType(WriteRec.NewTag, EPCMemory)) Then
+                                If Not TA.EPCData.Equals(WriteRec.NewTag) Then
                                     AppLogger.LogMsgUncond(LogLevel.Error, "Write tag did not match")
                                     WriteRec.Status = WriteTagRecord.TagStatus.WriteError
 
@@ -1389,7 +1389,7 @@ Next1:
                             End If
 
                         Case WriteTagRecord.TagStatus.WriteSuccess
-                            If Not CType(TA.EPCData, EPCMemory).Equals(CType(WriteRec.NewTag, EPCMemory)) Then
+                            If Not TA.EPCData.Equals(WriteRec.NewTag) Then
                                 WriteRec.Status = WriteTagRecord.TagStatus.WriteError
                                 If WriteTagEPC(WriteRec.TIDAsBytes, CType(WriteRec.NewTag, EPCMemory).GetFullData()) Then
                                     WriteRec.Status = WriteTagRecord.TagStatus.WriteSuccess
@@ -1495,7 +1495,7 @@ Next1:
         If Not RetVal AndAlso Me.mTagRewrite Then
             ' The GetType comparison is exact, so CALVENEX96 data cannot rewrite an CALVENEX128 tag,
             ' or the reverse.
-            If Not CType(Me.mTagDataToWrite, Object).GetType Is CType(CALVENEXTag, Object).GetType() Then
+            If Not Me.mTagDataToWrite.GetType Is CALVENEXTag.GetType() Then
                 WriteRec.LastError = "Already CALVENEX Tag"
                 WriteRec.Status = WriteTagRecord.TagStatus.CALVENEXEncodingMismatch
                 RetVal = True
@@ -1635,7 +1635,7 @@ Next1:
 
             TagResult = New WriteTagResult(EPCData, TagEPC)
 
-            If Not Me.mMercuryComm.C1G2WriteMemoryBank(1UI, C1G2.MemoryBank.EPC, 0, CType(TagEPC, EPCMemory).GetFullData()) Then
+            If Not Me.mMercuryComm.C1G2WriteMemoryBank(1UI, C1G2.MemoryBank.EPC, 0, TagEPC.GetFullData()) Then
                 LastError = "Write error"
                 Return False
             End If
@@ -1647,7 +1647,7 @@ Next1:
             End If
 
             For Each tTagData As C1G2.RFIDTag In TagList
-                If CType(tTagData.EPCData, EPCMemory).Equals(CType(TagEPC, EPCMemory)) Then
+                If tTagData.EPCData.Equals(TagEPC) Then
                     Return True
                 End If
             Next

@@ -19,7 +19,7 @@ Public Class TagManager
         mShiftMgr = ShiftMgr
 
         mFilterValue = CType(App.Configuration.CALVENEX96_FilterValue, FilterValues)
-        mProcCode = CType(0, ProcessCodes)
+        mProcCode = ProcessCodes.NoMark
         mItemNumber = "HOL-7000"
         mMfrCode = App.Configuration.CALVENEX96_MfrCode
         mPlantCode = App.Configuration.CALVENEX96_PlantCode
