@@ -424,45 +424,21 @@ Partial Public Class frmMain
 
         'Make sure we have a valid badge reader com port setup
         'before trying to start it
-        If Not _
-            String.IsNullOrWhiteSpace _
-                (App.Configuration.BadgeReaderComPort) Then
-            If _
-                App.Configuration.BadgeReaderIsUSB Then
+        If Not String.IsNullOrWhiteSpace(App.Configuration.BadgeReaderComPort) Then
+            If App.Configuration.BadgeReaderIsUSB Then
                 ' A USB reader set to "AUTO" gets only the inactivity timeout. Any other USB
                 ' setting is converted with CUInt, which throws for non-numeric text.
-                If _
-                    App.Configuration.BadgeReaderComPort =
-                        "AUTO" _
-                Then m_badgeReader = _
-                        New _
-                        BadgeControl _
-                        (App.Configuration _
-                    .InactivityTimeout) _
-                Else m_badgeReader = _
-                        New _
-                        BadgeControl _
-                        (CUInt _
-                    (App.Configuration _
-                         .BadgeReaderComPort),
-                         App.Configuration _
-                             .InactivityTimeout)
-            Else : m_badgeReader = _
-                    New BadgeControl _
-                    (App.Configuration _
-                 .BadgeReaderComPort,
-                     App.Configuration _
-                         .InactivityTimeout)
+                If App.Configuration.BadgeReaderComPort = "AUTO" Then
+                    m_badgeReader = New BadgeControl(App.Configuration.InactivityTimeout)
+                Else
+                    m_badgeReader = New BadgeControl(CUInt(App.Configuration.BadgeReaderComPort), App.Configuration.InactivityTimeout)
+                End If
+            Else
+                m_badgeReader = New BadgeControl(App.Configuration.BadgeReaderComPort, App.Configuration.InactivityTimeout)
             End If
 
-            AddHandler _
-                m_badgeReader.RxBarcode,
-                       AddressOf _
-                       m_badgecontrol_RxBarcode_ScannedCode
-            AddHandler _
-                m_badgeReader.Inactivity,
-                       AddressOf _
-                       HandleInactivity
+            AddHandler m_badgeReader.RxBarcode, AddressOf m_badgecontrol_RxBarcode_ScannedCode
+            AddHandler m_badgeReader.Inactivity, AddressOf HandleInactivity
             m_badgeReader.Start()
 
         End If
@@ -473,24 +449,13 @@ Partial Public Class frmMain
     ''' Setting the field to Nothing makes a second call a no-op, as happens when
     ''' InitializeBadgeReader runs again or the form closes.
     ''' </summary>
-    Private _
-        Sub ShutdownBadgeReader(
-        )
-        If m_badgeReader IsNot _
-            Nothing Then
+    Private Sub ShutdownBadgeReader()
+        If m_badgeReader IsNot Nothing Then
             ' Waits up to 5000 before detaching the handlers.
-            m_badgeReader.ShutdownWithWait(
-                5000)
-            RemoveHandler _
-                m_badgeReader.RxBarcode,
-                          AddressOf _
-                          m_badgecontrol_RxBarcode_ScannedCode
-            RemoveHandler _
-                m_badgeReader.Inactivity,
-                          AddressOf _
-                          HandleInactivity
-            m_badgeReader = _
-                Nothing
+            m_badgeReader.ShutdownWithWait(5000)
+            RemoveHandler m_badgeReader.RxBarcode, AddressOf m_badgecontrol_RxBarcode_ScannedCode
+            RemoveHandler m_badgeReader.Inactivity, AddressOf HandleInactivity
+            m_badgeReader = Nothing
         End If
     End Sub
 
@@ -671,15 +636,9 @@ Partial Public Class frmMain
     ''' <summary>
     ''' False whenever the RFID control has not been created.
     ''' </summary>
-    Private _
-         ReadOnly _
-        Property _
-        AllowReadWrite(
-        ) As _
-        Boolean
+    Private ReadOnly Property AllowReadWrite() As Boolean
         Get
-            Return _
-                If(m_rfidControl Is Nothing, False, m_rfidControl.IsConnected)
+            Return If(m_rfidControl Is Nothing, False, m_rfidControl.IsConnected)
         End Get
     End Property
 
