@@ -99,12 +99,12 @@ Public Class BarcodeComm
         System.Threading.Thread.Sleep(750)
         mCom.Send(BARCODE_SET_DEFAULT)
         System.Threading.Thread.Sleep(500)
-        Dim m As String = ""
+        Dim reply As String = ""
         ' Takes only lines already queued and joins them with no separator.
         While mLineQueue.Count > 0
-          m &= mLineQueue.Dequeue
+          reply &= mLineQueue.Dequeue
         End While
-        If (m.Contains(BARCODE_ID_PATTERN)) Then
+        If (reply.Contains(BARCODE_ID_PATTERN)) Then
           Rtrn = True
         End If
       Catch ex As Exception
@@ -266,19 +266,19 @@ Public Class BarcodeComm
   ''' Errors are logged and give False. ComPort is not changed.
   ''' </summary>
   Public Shared Function DetectReader(ByRef ComPort As String) As Boolean
-    Dim S As Boolean = False
+    Dim detected As Boolean = False
     Dim BC As BarcodeComm = New BarcodeComm
     Try
       BC.mHandShake = Handshake.XOnXOff
       BC.Connect(ComPort)
-      S = BC.IsConnected
+      detected = BC.IsConnected
     Catch ex As Exception
       LogMsg(LogLevel.Exception, "Exception (Port: {0}): {1}", ComPort, ex.Message)
     Finally
       BC.Disconnect()
       BC = Nothing
     End Try
-    Return S
+    Return detected
   End Function
   ''' <summary>
   ''' Detect USB Reader by looking for product ID on an either
@@ -289,14 +289,14 @@ Public Class BarcodeComm
     'Declare an empty but valid device list
     Dim result As Boolean = False
     Dim NumDevs As UInteger = 0
-    Dim D As List(Of RenleTro.FTDI.FTDI.DeviceInfo) = Nothing
+    Dim devices As List(Of RenleTro.FTDI.FTDI.DeviceInfo) = Nothing
     Dim Status As FTDI.FTDI.StatusCode = 0
     'Get the number of FTDI Devices
     If FTDI.FTDIUSBPort.GetNumberAttachedDevices(NumDevs, Status) Then
       Status = 0
-      If FTDI.FTDIUSBPort.GetDeviceList(D, Status) Then
+      If FTDI.FTDIUSBPort.GetDeviceList(devices, Status) Then
         'Places the device description of device unique to reader into buffer
-        For Each dv As FTDI.FTDI.DeviceInfo In D
+        For Each dv As FTDI.FTDI.DeviceInfo In devices
           'Found BarcodeComm
           If dv.ID = 67330049 Then
             ' Each matching device gets a temporary 9600 baud, 8N1, XON/XOFF connection. A device

@@ -140,14 +140,14 @@ Public Class BarcodeControl
     'Declare an empty but valid device list
     Dim Rtrn As Boolean = False
     Dim NumDevs As UInteger = 0
-    Dim D As List(Of FTDI.FTDI.DeviceInfo) = Nothing
+    Dim devices As List(Of FTDI.FTDI.DeviceInfo) = Nothing
     Dim Status As FTDI.FTDI.StatusCode = 0
     'Get the number of FTDI Devices
     If FTDI.FTDIUSBPort.GetNumberAttachedDevices(NumDevs, Status) Then
       Status = 0
-      If FTDI.FTDIUSBPort.GetDeviceList(D, Status) Then
+      If FTDI.FTDIUSBPort.GetDeviceList(devices, Status) Then
         'Places the device description of device unique to reader into buffer
-        For Each dv As FTDI.FTDI.DeviceInfo In D
+        For Each dv As FTDI.FTDI.DeviceInfo In devices
           'Found BarcodeComm
           If dv.ID = 67330049 Then
             ' Probes each matching FTDI device directly. LocationId and ComPort (that device's COM

@@ -84,27 +84,27 @@ Public Class DBManager
                             TagHistory = New List(Of TagObservation)
 
                             While mSQLData.Read
-                                Dim mobs As New TagObservation
+                                Dim obs As New TagObservation
                                 ' Null columns fall back to defaults: MinValue for the time, 0
                                 ' for ids, empty text.
-                                mobs.Timestamp = GetDateValue(mSQLData("Timestamp"), Date.MinValue)
-                                mobs.EPCData = GetStringValue(mSQLData("EPCData"), "", True)
+                                obs.Timestamp = GetDateValue(mSQLData("Timestamp"), Date.MinValue)
+                                obs.EPCData = GetStringValue(mSQLData("EPCData"), "", True)
                                 ' StationName comes from AreaName, and ProviderBasedScrap from
                                 ' RecodeDeterminesScrapStatus.
-                                mobs.StationName = GetStringValue(mSQLData("AreaName"), "", True)
-                                mobs.ReaderId = GetIntegerValue(mSQLData("ReaderId"), 0)
-                                mobs.Antenna = GetIntegerValue(mSQLData("Antenna"), 0)
-                                mobs.SetObsType(GetStringValue(mSQLData("ObservationType"), String.Empty, True))
+                                obs.StationName = GetStringValue(mSQLData("AreaName"), "", True)
+                                obs.ReaderId = GetIntegerValue(mSQLData("ReaderId"), 0)
+                                obs.Antenna = GetIntegerValue(mSQLData("Antenna"), 0)
+                                obs.SetObsType(GetStringValue(mSQLData("ObservationType"), String.Empty, True))
                                 ' These three default to Nothing rather than empty, so callers
                                 ' can tell a missing value from a blank one.
-                                mobs.Location = GetStringValue(mSQLData("Location"), Nothing, True)
-                                mobs.UserId = GetStringValue(mSQLData("UserId"), Nothing, True)
-                                mobs.LocationCode = GetStringValue(mSQLData("LocationCode"), Nothing, True)
-                                mobs.DefectCode = GetStringValue(mSQLData("DefectCode"), "", True)
-                                mobs.Comment = GetStringValue(mSQLData("Comment"), "", True)
-                                mobs.ProviderBasedScrap = GetBooleanValue(mSQLData("RecodeDeterminesScrapStatus"), False)
-                                mobs.GroupId = GetStringValue(mSqlData("GroupId"), "", True)
-                                TagHistory.Add(mobs)
+                                obs.Location = GetStringValue(mSQLData("Location"), Nothing, True)
+                                obs.UserId = GetStringValue(mSQLData("UserId"), Nothing, True)
+                                obs.LocationCode = GetStringValue(mSQLData("LocationCode"), Nothing, True)
+                                obs.DefectCode = GetStringValue(mSQLData("DefectCode"), "", True)
+                                obs.Comment = GetStringValue(mSQLData("Comment"), "", True)
+                                obs.ProviderBasedScrap = GetBooleanValue(mSQLData("RecodeDeterminesScrapStatus"), False)
+                                obs.GroupId = GetStringValue(mSqlData("GroupId"), "", True)
+                                TagHistory.Add(obs)
                             End While
                             ' Returning here still disposes the reader, the command and the
                             ' connection.
@@ -150,21 +150,21 @@ Public Class DBManager
             TagHistory = New List(Of TagObservation)
 
             While mData.Read
-                Dim mobs As New TagObservation
-                mobs.Timestamp = GetDateValue(mData("Timestamp"), Date.MinValue)
-                mobs.EPCData = GetStringValue(mData("EPCData"), "", True)
-                mobs.StationName = GetStringValue(mData("AreaName"), "", True)
-                mobs.ReaderId = GetIntegerValue(mData("ReaderId"), 0)
-                mobs.Antenna = GetIntegerValue(mData("Antenna"), 0)
-                mobs.SetObsType(GetStringValue(mData("ObservationType"), String.Empty, True))
-                mobs.Location = GetStringValue(mData("Location"), Nothing, True)
-                mobs.UserId = GetStringValue(mData("UserId"), Nothing, True)
-                mobs.LocationCode = GetStringValue(mData("LocationCode"), Nothing, True)
-                mobs.DefectCode = GetStringValue(mData("DefectCode"), "", True)
-                mobs.Comment = GetStringValue(mData("Comment"), "", True)
-                mobs.ProviderBasedScrap = GetBooleanValue(mData("RecodeDeterminesScrapStatus"), False)
-                mobs.GroupId = GetStringValue(mdata("GroupId"), "", True)
-                TagHistory.Add(mobs)
+                Dim obs As New TagObservation
+                obs.Timestamp = GetDateValue(mData("Timestamp"), Date.MinValue)
+                obs.EPCData = GetStringValue(mData("EPCData"), "", True)
+                obs.StationName = GetStringValue(mData("AreaName"), "", True)
+                obs.ReaderId = GetIntegerValue(mData("ReaderId"), 0)
+                obs.Antenna = GetIntegerValue(mData("Antenna"), 0)
+                obs.SetObsType(GetStringValue(mData("ObservationType"), String.Empty, True))
+                obs.Location = GetStringValue(mData("Location"), Nothing, True)
+                obs.UserId = GetStringValue(mData("UserId"), Nothing, True)
+                obs.LocationCode = GetStringValue(mData("LocationCode"), Nothing, True)
+                obs.DefectCode = GetStringValue(mData("DefectCode"), "", True)
+                obs.Comment = GetStringValue(mData("Comment"), "", True)
+                obs.ProviderBasedScrap = GetBooleanValue(mData("RecodeDeterminesScrapStatus"), False)
+                obs.GroupId = GetStringValue(mdata("GroupId"), "", True)
+                TagHistory.Add(obs)
             End While
             Return True
 

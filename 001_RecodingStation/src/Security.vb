@@ -83,10 +83,10 @@ Public Module Security
 
         ' HMAC first hashes any key longer than its 64-byte block, so salts longer than that do
         ' not lengthen the key used.
-        Dim hmacSHA2 As New HMACSHA256(Encoding.UTF8.GetBytes(Salt))
+        Dim hmac As New HMACSHA256(Encoding.UTF8.GetBytes(Salt))
 
         ' The 32-byte digest encodes to 4 * ceil(32 / 3) = 44 chars, including one padding char.
-        Return Convert.ToBase64String(hmacSHA2.ComputeHash(bytValue))
+        Return Convert.ToBase64String(hmac.ComputeHash(bytValue))
     End Function
 
     ''' <summary>
@@ -107,10 +107,10 @@ Public Module Security
 
         ' The block size here is 128 bytes, so salts up to that length are used as the key
         ' directly.
-        Dim hmacSHA3 As New HMACSHA384(Encoding.UTF8.GetBytes(Salt))
+        Dim hmac As New HMACSHA384(Encoding.UTF8.GetBytes(Salt))
 
         ' The 48-byte digest divides evenly by 3, giving 64 chars with no padding.
-        Return Convert.ToBase64String(hmacSHA3.ComputeHash(bytValue))
+        Return Convert.ToBase64String(hmac.ComputeHash(bytValue))
     End Function
     ''' <summary>
     ''' Creates a checksum of a string based on a SHA512 HMACSHA512 algorithm.
@@ -129,10 +129,10 @@ Public Module Security
         Dim bytValue() As Byte
         bytValue = Encoding.UTF8.GetBytes(PlainTextString)
 
-        Dim hmacSHA4 As New HMACSHA512(Encoding.UTF8.GetBytes(Salt))
+        Dim hmac As New HMACSHA512(Encoding.UTF8.GetBytes(Salt))
 
         ' The 64-byte digest encodes to 4 * ceil(64 / 3) = 88 chars, including two padding chars.
-        Return Convert.ToBase64String(hmacSHA4.ComputeHash(bytValue))
+        Return Convert.ToBase64String(hmac.ComputeHash(bytValue))
     End Function
 
     ''' <summary>
@@ -184,8 +184,8 @@ Public Module Security
         Dim bytValue() As Byte
         bytValue = Encoding.UTF8.GetBytes(PlainTextString)
 
-        Dim sha2 As SHA256 = New SHA256Managed()
-        Return Convert.ToBase64String(sha2.ComputeHash(bytValue))
+        Dim sha256Hasher As SHA256 = New SHA256Managed()
+        Return Convert.ToBase64String(sha256Hasher.ComputeHash(bytValue))
     End Function
     ''' <summary>
     ''' Creates a checksum using a SHA384 hash to hash the input string.
@@ -197,10 +197,10 @@ Public Module Security
         Dim bytValue() As Byte
         bytValue = Encoding.UTF8.GetBytes(PlainTextString)
 
-        Dim sha3 As SHA384 = New SHA384Managed()
+        Dim sha384Hasher As SHA384 = New SHA384Managed()
         ' The 48-byte digest encodes to 64 chars. The SHA512 version below gives 64 bytes, which
         ' encodes to 88 chars.
-        Return Convert.ToBase64String(sha3.ComputeHash(bytValue))
+        Return Convert.ToBase64String(sha384Hasher.ComputeHash(bytValue))
     End Function
 
     ''' <summary>
@@ -213,8 +213,8 @@ Public Module Security
         Dim bytValue() As Byte
         bytValue = Encoding.UTF8.GetBytes(PlainTextString)
 
-        Dim sha4 As SHA512 = New SHA512Managed()
-        Return Convert.ToBase64String(sha4.ComputeHash(bytValue))
+        Dim sha512Hasher As SHA512 = New SHA512Managed()
+        Return Convert.ToBase64String(sha512Hasher.ComputeHash(bytValue))
     End Function
 
 
