@@ -54,7 +54,7 @@ Partial Public Class PaintedItemLookup
     ' The users as TryLoadCalvenexUser reads them (host or cache), found by full read location.
     Private Const tblCALVENEXUserSchema As String = "CREATE TABLE [tblCALVENEXUser] ( [badgenumber] [nchar](10) NOT NULL, [employeename] [nchar](30) NOT NULL, [readlocation] [nchar](10) NULL, [fullreadlocation] [nchar](10) NOT NULL )"
     Private Const tblCALVENEXUserSelect As String = "SELECT [badgenumber],[employeename],[readlocation],[fullreadlocation] FROM [tblCALVENEXUser]"
-    ' The item and painted-item tables as the lookups in PaintedItemLookup.6 read them (host or cache).
+    ' The item and painted-item tables as the lookups in PaintedItemLookup.RfidTagTables read them (host or cache).
     Private Const tbl_rfid_item_baseSchema As String = "CREATE TABLE [tbl_rfid_item_base] ( [rfid_tag] nchar(13) NOT NULL, [item_base] nchar(13) NOT NULL, [status] int NULL, [conversion_factor] numeric(6,3) NULL )"
     Private Const tbl_rfid_item_baseSelect As String = "SELECT [rfid_tag],[item_base],[status],[conversion_factor] FROM [tbl_rfid_item_base]"
     Private Const tbl_painted_item_lookupSchema As String = "CREATE TABLE [tbl_painted_item_lookup] ( [rfid_tag] nchar(13) NOT NULL, [component_item_base] nchar(13) NOT NULL, [component_item_description] nchar(30) NULL, [parent_item_color] nchar(5) NULL, [parent_item_base] nchar(13) NOT NULL, [parent_item_description] nchar(30) NULL )"
