@@ -93,25 +93,4 @@ Partial Public Class PaintedItemLookup
         CheckCacheVersion()
     End Sub
 
-    ' The other parts read the cache's connection string and copy time under these names.
-    Private ReadOnly Property m_cnszDevice As String
-        Get
-            Return _localHostDbConnectString
-        End Get
-    End Property
-    ''' <summary>
-    ''' CreateMissingTables reads this field. CreateDatabaseFile takes its own ConnectionString
-    ''' parameter, which hides this field inside that method.
-    ''' </summary>
-    Private ReadOnly Property ConnectionString As String
-        Get
-            Return _localHostDbConnectString
-        End Get
-    End Property
-    Private ReadOnly Property m_dtLastMasterTableSync As DateTime
-        Get
-            Return _bulkCopyTimeStamp
-        End Get
-    End Property
-
 End Class

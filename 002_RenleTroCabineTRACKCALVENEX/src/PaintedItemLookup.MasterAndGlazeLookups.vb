@@ -27,11 +27,11 @@ Partial Public Class PaintedItemLookup
 
             ' A fresh local connection is built for the fallback. The host connection is not
             ' reused because the two use different providers.
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If LoadGlazeItems(cnLocal, ParentItemColor, GlazedItemList) = True Then
                 ' The local answer carries the last sync time rather than Now, so callers can
                 ' tell how stale it may be.
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetGlazeItems2() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -56,9 +56,9 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If FindPaintedItem(cnLocal, ComponentItem, ParentItemColor, PaintedItem) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetPaintedItemByComponentItemAndParentItemColor2() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -82,9 +82,9 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If RunMasterItemQuery(cnLocal, cszRecordType_COLOR, MasterColorList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetColorsFromMasterTable2() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -105,10 +105,10 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
 
             If RunMasterItemQuery(cnLocal, cszRecordType_GLZCLR, MasterGlazeColorList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetGlazeColorsFromMasterTable2() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -129,10 +129,10 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
 
             If RunMasterItemQuery(cnLocal, cszRecordType_WW2GLZ, MasterGlazeColorList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetWW2GLZColorsFromMasterTable2() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -154,9 +154,9 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If RunMasterItemQuery(cnLocal, cszRecordType_SPCCHRCLR, MasterSPCCHRColorList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetSPCCHRColorsFromMasterTable() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -178,9 +178,9 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If RunMasterItemQuery(cnLocal, cszRecordType_ANTCFG, MasterANTCFGList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetANTCFGFromMasterTable() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -205,9 +205,9 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If FindMasterItems(cnLocal, RecordType, CodeData2, MasterList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetItemsFromMasterTable3() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -230,10 +230,10 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
 
             If RunMasterItemQuery(cnLocal, RecordType, MasterList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetItemsFromMasterTable2Filters() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -258,9 +258,9 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If ReadMasterItems(cnLocal, GroupingType, Code1, MasterList) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetItemsFromMasterTableXRefGroupingTypeCode1() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)
@@ -283,9 +283,9 @@ Partial Public Class PaintedItemLookup
                 Return True
             End If
 
-            Dim cnLocal As New SqlCeConnection(Me.m_cnszDevice)
+            Dim cnLocal As New SqlCeConnection(Me._localHostDbConnectString)
             If ReadPalletItems(cnLocal, PalletID, GlazePallet) = True Then
-                RetrievedFromHost = False : LocalCopyTimestamp = Me.m_dtLastMasterTableSync : Return True
+                RetrievedFromHost = False : LocalCopyTimestamp = Me._bulkCopyTimeStamp : Return True
             End If
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.ERR, "GetItemsFromMasterTableXRefGroupingTypeCode1() - unexpected failure." + Chr(10) + " Exception details: {0}", ex)

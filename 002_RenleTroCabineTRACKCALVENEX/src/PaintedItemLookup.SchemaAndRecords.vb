@@ -276,7 +276,7 @@ Partial Public Class PaintedItemLookup
         Dim TableNames As List(Of String) = Nothing
         ' The connection is opened here so that GetTableNames, which closes only a connection it
         ' opened itself, leaves it open for the CREATE statements below.
-        Dim Connection As New SqlCeConnection(ConnectionString)
+        Dim Connection As New SqlCeConnection(_localHostDbConnectString)
         Connection.Open()
 
         If Me.GetTableNames(Connection, TableNames) Then
