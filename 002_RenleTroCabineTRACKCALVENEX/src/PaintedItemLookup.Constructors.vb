@@ -39,9 +39,6 @@ Partial Public Class PaintedItemLookup
     Private Const cszRecordType_SPCCHRCLR As String = "WHERE RTRIM([TYPE]) = 'SPCCHR'"
     Private Const cszRecordType_ANTCFG As String = "WHERE RTRIM([TYPE]) = 'ANTCFG'"
 
-    ''' <summary>Every item base record, as the cache copies them.</summary>
-    Private Const strBulkSQL As String = RFIDItemBaseSelect
-
     ''' <summary>
     ''' One item base record and, as ParentItemNR, the process code of its product group and
     ''' finishing characteristic. {0} is the item base as a SQL literal.

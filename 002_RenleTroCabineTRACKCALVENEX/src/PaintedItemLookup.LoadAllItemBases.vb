@@ -10,7 +10,7 @@ Partial Public Class PaintedItemLookup
 #Region " Private Methods "
 
     ''' <summary>
-    ''' Loads every item base record returned by strBulkSQL. Returns True with the full list, or
+    ''' Loads every item base record returned by RFIDItemBaseSelect. Returns True with the full list, or
     ''' False after logging the exception. On False, bds is Nothing if the failure came before the
     ''' list was created, or else holds the rows read so far.
     ''' </summary>
@@ -23,7 +23,7 @@ Partial Public Class PaintedItemLookup
         ' running the query fails.
         bds = Nothing
 
-        Dim sql As String = strBulkSQL
+        Dim sql As String = RFIDItemBaseSelect
         Dim blnClose As Boolean = False
         Dim rdr As IDataReader = Nothing
 
