@@ -115,7 +115,7 @@ Partial Public Class PaintedItemLookup
                         Case "modular_detail_characteristics"
                             rec.ModularDetailCharacteristics = SqlConnectionManager.GetStringValue(reader(i), "", True)
                         Case "status"
-                            ' The fallback passed here is 255, while LoadItemByteValue passes 0
+                            ' The fallback passed here is 255, while LoadItemStatus passes 0
                             ' for the same column. Keep this in mind when comparing statuses from
                             ' the two methods.
                             status = SqlConnectionManager.GetIntegerValue(reader(i), 255)
@@ -150,7 +150,7 @@ Partial Public Class PaintedItemLookup
     ''' This reads only the status for the tag. It returns True when a row exists and False for no
     ''' row or an error, with status left at 0 in both of those cases.
     ''' </summary>
-    Private Function LoadItemByteValue(ByVal s As System.Data.IDbConnection, ByVal rfid As String, ByRef status As Byte) As Boolean
+    Private Function LoadItemStatus(ByVal s As System.Data.IDbConnection, ByVal rfid As String, ByRef status As Byte) As Boolean
         status = 0
 
         'Setup our query.
@@ -318,7 +318,7 @@ Partial Public Class PaintedItemLookup
     ''' <param name="s">A SQL connection.</param>
     ''' <param name="col">The collection to load.</param>
     ''' <returns>True on success.</returns>
-    Private Function LoadItemNames(ByVal s As System.Data.IDbConnection, ByRef col As Generic.List(Of String)) As Boolean
+    Private Function LoadParentItemColors(ByVal s As System.Data.IDbConnection, ByRef col As Generic.List(Of String)) As Boolean
 
         'Setup our return value.
         col = Nothing

@@ -351,14 +351,14 @@ Partial Public Class PaintedItemLookup
 
         Try
             Dim HostSqlConnection As System.Data.SqlClient.SqlConnection = New System.Data.SqlClient.SqlConnection(_hostConnectString)
-            If LoadItemByteValue(HostSqlConnection, ItemBase, ProcessCode) Then
+            If LoadItemStatus(HostSqlConnection, ItemBase, ProcessCode) Then
                 RetrievedFromHost = True
                 LocalCopyTimestamp = DateTime.Now
                 Return True
             End If
 
             Dim LocalSqlConnection As System.Data.SqlServerCe.SqlCeConnection = New System.Data.SqlServerCe.SqlCeConnection(_localHostDbConnectString)
-            If LoadItemByteValue(LocalSqlConnection, ItemBase, ProcessCode) Then
+            If LoadItemStatus(LocalSqlConnection, ItemBase, ProcessCode) Then
                 RetrievedFromHost = False
                 LocalCopyTimestamp = _bulkCopyTimeStamp
                 Return True
@@ -473,14 +473,14 @@ Partial Public Class PaintedItemLookup
 
         Try
             Dim HostSqlConnection As System.Data.SqlClient.SqlConnection = New System.Data.SqlClient.SqlConnection(_hostConnectString)
-            If LoadItemNames(HostSqlConnection, ParentItemColorList) Then
+            If LoadParentItemColors(HostSqlConnection, ParentItemColorList) Then
                 RetrievedFromHost = True
                 LocalCopyTimestamp = DateTime.Now
                 Return True
             End If
 
             Dim LocalSqlConnection As System.Data.SqlServerCe.SqlCeConnection = New System.Data.SqlServerCe.SqlCeConnection(_localHostDbConnectString)
-            If LoadItemNames(LocalSqlConnection, ParentItemColorList) Then
+            If LoadParentItemColors(LocalSqlConnection, ParentItemColorList) Then
                 RetrievedFromHost = False
                 LocalCopyTimestamp = _bulkCopyTimeStamp
                 Return True
