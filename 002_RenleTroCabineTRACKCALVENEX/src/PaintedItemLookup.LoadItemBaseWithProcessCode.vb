@@ -14,24 +14,24 @@ Partial Public Class PaintedItemLookup
     ''' always get defined values on a miss or an error.
     ''' </summary>
     Private Function TryLoadItem(ByVal sqlConnection As System.Data.IDbConnection, _
-		ByVal itemLabel As String, _
-		ByRef paintedItem As RFIDItemBaseRecord, ByRef numRUpdates As Byte) As Boolean
+		ByVal itemBase As String, _
+		ByRef paintedItem As RFIDItemBaseRecord, ByRef processCode As Byte) As Boolean
 
-        numRUpdates = 0
+        processCode = 0
         paintedItem = Nothing
 
-		' The label passes through AsValueString before being substituted into the
+		' The item base passes through AsValueString before being substituted into the
 		' sqlLookForPaintedItemData text.
-		Dim queryString As String = String.Format(sqlLookForPaintedItemData, SqlConnectionManager.AsValueString(itemLabel, 13, False))
+		Dim queryString As String = String.Format(sqlLookForPaintedItemData, SqlConnectionManager.AsValueString(itemBase, 13, False))
         ' True means this method opened the connection itself. Only then is it closed, so a
         ' connection the caller passed in open stays open.
-        Dim initialConnectionState As Boolean = False
+        Dim openedHere As Boolean = False
         Dim sqlDataReader As IDataReader = Nothing
 
 		Try
 			If sqlConnection.State = ConnectionState.Closed Then
 				sqlConnection.Open()
-                initialConnectionState = True
+                openedHere = True
 			End If
 
             Dim sqlCmd As IDbCommand = sqlConnection.CreateCommand
@@ -115,7 +115,7 @@ Partial Public Class PaintedItemLookup
                             ' A null value gives 255. Any value outside 0 to 255 makes CByte throw
                             ' an OverflowException. The catch then reports False while paintedItem
                             ' is already partly filled.
-                            numRUpdates = CByte(SqlConnectionManager.GetIntegerValue(sqlDataReader(fieldN), 255))
+                            processCode = CByte(SqlConnectionManager.GetIntegerValue(sqlDataReader(fieldN), 255))
 
                     End Select
                 Next
@@ -132,7 +132,7 @@ Partial Public Class PaintedItemLookup
             ' The Finally block also runs after the Return statements inside Try, so the
             ' reader and a connection opened here are closed on every path.
             If sqlDataReader IsNot Nothing Then sqlDataReader.Close()
-            If initialConnectionState Then
+            If openedHere Then
 				sqlConnection.Close()
             End If
         End Try
