@@ -1,7 +1,6 @@
 Imports RenleTro.Utility
 Imports System.IO
 Imports System.Runtime.Serialization
-Imports Message99918 = RenleTro.CabineTRACK.CALVENEX.TagObservation
 
 <Serializable(), DataContract(), DebuggerDisplay("{ToString(),nq}")> _
 Public MustInherit Class HostMessage
@@ -22,7 +21,7 @@ Public MustInherit Class HostMessage
     ''' </summary>
     Protected Shared ReadOnly ConcreteMessageTypes() As Type = New Type() _
     {
-      GetType(Message99918)
+      GetType(TagObservation)
     }
 
 #End Region
