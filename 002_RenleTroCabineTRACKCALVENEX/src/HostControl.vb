@@ -554,7 +554,7 @@ Partial Public Class HostControl
                     ' Only then is the station status resent, so it doubles as a heartbeat
                     ' while connected. Any signalled handle simply wakes the loop. The
                     ' manual-reset events stay set until the loop handles and resets them.
-                    If (intWaitHandleIndex = 258) Then 'Timeout (Neither signal nor Request)
+                    If (intWaitHandleIndex = WaitHandle.WaitTimeout) Then 'Timeout (Neither signal nor Request)
                         If blnHostConnected Then
                             ' The same lock as SetStationStatus, as in the send above.
                             SyncLock mStationStatusChanged
