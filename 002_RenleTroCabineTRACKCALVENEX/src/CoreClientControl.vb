@@ -4,7 +4,6 @@ Imports System.Threading
 Imports RenleTro.Logger
 Imports RenleTro.Utility
 Imports RenleTro.Threading
-Imports CoreClient = RenleTro.CabineTRACK.CALVENEX.CabineTRACKDataClient
 
 
 #Region "CoreClientControl class"
@@ -55,7 +54,7 @@ Public Class CoreClientControl : Inherits ThreadManager
     ' DataMembers
     ' ===========
     '
-    Private m_CoreClient As CoreClient
+    Private m_CoreClient As CabineTRACKDataClient
     Private m_Session_Id As String
     Private m_StationLogOnReply As StationLogOnReply
     Private m_StationId As String
@@ -602,12 +601,12 @@ Public Class CoreClientControl : Inherits ThreadManager
     ''' </summary>
     Public Function GetTagRepairCount(ByVal TagUniqueId As System.UInt64) As Integer
         Dim RetVal As Integer = -1
-        Dim CoreClient As CoreClient
+        Dim CoreClient As CabineTRACKDataClient
 
         If (Me.m_DefaultEndpointAddress Is Nothing) Then
-            CoreClient = New CoreClient(Me.m_EndPointConfigName)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName)
         Else
-            CoreClient = New CoreClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
         End If
 
         Try
@@ -638,12 +637,12 @@ Public Class CoreClientControl : Inherits ThreadManager
     Public Function GetGlazePalletByPalletID(ByVal PalletID As String, ByRef reply As GlazePalletListResponse) As Boolean
         reply = Nothing
 
-        Dim CoreClient As CoreClient
+        Dim CoreClient As CabineTRACKDataClient
 
         If (Me.m_DefaultEndpointAddress Is Nothing) Then
-            CoreClient = New CoreClient(Me.m_EndPointConfigName)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName)
         Else
-            CoreClient = New CoreClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
         End If
 
         Try
@@ -749,9 +748,9 @@ Public Class CoreClientControl : Inherits ThreadManager
                         RaiseEvent ConnectionStatusChanged(Me, False, Nothing)
 
                         If (Me.m_DefaultEndpointAddress Is Nothing) Then
-                            Me.m_CoreClient = New CoreClient(Me.m_EndPointConfigName)
+                            Me.m_CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName)
                         Else
-                            Me.m_CoreClient = New CoreClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
+                            Me.m_CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
                         End If
 
                         '
