@@ -84,7 +84,7 @@ Public Class CoreClientControl : Inherits ThreadManager
     ' Internal events used to control this Thread
     '
     Private m_SessionUpdateDue As DateTime
-    Private m_LastSessionEventCode As DateTime
+    Private m_LastSessionEventTime As DateTime
     Private m_RestartEvent As ManualResetEvent
     Private m_UpdateStationInfoEvent As ManualResetEvent
     '
@@ -690,7 +690,7 @@ Public Class CoreClientControl : Inherits ThreadManager
         '
         '       When will next session Id update occur?
         Me.m_SessionUpdateDue = DateTime.Now
-        Me.m_LastSessionEventCode = DateTime.Now.Subtract(New TimeSpan(0, 0, 10))
+        Me.m_LastSessionEventTime = DateTime.Now.Subtract(New TimeSpan(0, 0, 10))
         ' The store is opened before any reading is appended to it or sent from it.
         Me.m_TagObservations.Open()
 
