@@ -1115,10 +1115,10 @@ Public Class CoreClientControl : Inherits ThreadManager
     ''' </summary>
     Private Function GetNextRandomCopyTime() As DateTime
         Dim _timeOffset As Integer = New Random().Next(60)
-        Dim YetAnotherTime As New TimeSpan(6, _timeOffset, 30)
-        ApplyTimeRanage(YetAnotherTime)
+        Dim CopyTimeOfDay As New TimeSpan(6, _timeOffset, 30)
+        ApplyTimeRanage(CopyTimeOfDay)
 
-        Dim dtAfterTimeNow As DateTime = DateTime.Now.Date.Add(YetAnotherTime)
+        Dim dtAfterTimeNow As DateTime = DateTime.Now.Date.Add(CopyTimeOfDay)
         ' A time less than one hour ahead, or already past today, rolls to the next day.
         If (dtAfterTimeNow.Subtract(DateTime.Now).TotalHours < 1) Then
             dtAfterTimeNow = dtAfterTimeNow.AddDays(1)
