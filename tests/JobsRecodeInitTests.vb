@@ -150,7 +150,7 @@ Public Class JobsRecodeInitTests
         Wait(Function() F.Cursor Is Cursors.Default, "write ended")
         Assert.DoesNotContain("Error writing tag", F.lblResultValue.Text) ' nothing on the Initialize page
         Assert.Equal({"DF0630OAK", "DR1530MPL", "DR1530MPLC"}, FieldTags().Select(Function(t) t.ItemNumber).Distinct().OrderBy(Function(s) s))
-        Assert.Equal(3, FieldTags().Where(Function(t) t.ItemNumber = "DR1530MPLC" AndAlso t.ProcCodes = ProcessCodes.Glaze).Count())
+        Assert.Equal(3, FieldTags().Where(Function(t) t.ItemNumber = "DR1530MPLC" AndAlso t.ProcCode = ProcessCodes.Glaze).Count())
     End Sub
 
     <Fact>

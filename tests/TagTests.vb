@@ -57,7 +57,7 @@ Public Class TagTests
     Public Sub RecodeChangesOnlyTheFirstWords()
         Dim Tag As CALVENEX128 = NewTag()
         Dim Recoded As IAWCTag = New CALVENEX128(Tag)
-        Recoded.ProcCodes = ProcessCodes.FinalRepair
+        Recoded.ProcCode = ProcessCodes.FinalRepair
         Recoded.ItemNumber = "W3030/B.12-X"
         Assert.NotEqual(0, EPCMemory.Compare(Recoded, Tag))
         Assert.Equal(Tag.UniqueId, Recoded.UniqueId)
@@ -87,10 +87,10 @@ Public Class TagTests
     <Fact>
     Public Sub ProcCodeCheckReadsUndefinedCodesAsNoMark()
         Dim Tag As CALVENEX128 = NewTag()
-        Tag.ProcCodes = CType(9, ProcessCodes)
+        Tag.ProcCode = CType(9, ProcessCodes)
         Assert.Equal(CType(9, ProcessCodes), Tag.ProcCode)
         Assert.Equal(ProcessCodes.NoMark, Tag.ProcCodeCheck)
-        Tag.ProcCodes = ProcessCodes.SCRAP
+        Tag.ProcCode = ProcessCodes.SCRAP
         Assert.Equal(ProcessCodes.SCRAP, Tag.ProcCodeCheck)
     End Sub
 

@@ -1002,7 +1002,7 @@ Public Class M5eControl
                 NewTag = New CALVENEX96(CType(CALVENEXTag, CALVENEX96))
             End If
 
-            NewTag.ProcCodes = Me.mRecodeTagReq.NewProcessCode
+            NewTag.ProcCode = Me.mRecodeTagReq.NewProcessCode
 
             Try
                 ' Setting ItemNumber can throw EPCFieldInvalidException. The tag is then recorded
@@ -1231,20 +1231,20 @@ Public Class M5eControl
             'Create one tag with new item number and Op Code
             If Me.mFinishTagReq.IsSPCCHRChange Then
                 'We missed SPCCHR and just need to flip Flag
-                NewTag.ProcCodes = ProcessCodes.Single
+                NewTag.ProcCode = ProcessCodes.Single
             ElseIf Me.mFinishTagReq.IsUnRecode Then
                 'UnRecode
                 If Me.mFinishTagReq.IsGlaze Then
-                    NewTag.ProcCodes = ProcessCodes.Double
+                    NewTag.ProcCode = ProcessCodes.Double
                 Else
-                    NewTag.ProcCodes = ProcessCodes.Single
+                    NewTag.ProcCode = ProcessCodes.Single
                 End If
             Else
                 'Finish Normal Recode or Glazing
                 If Me.mFinishTagReq.IsGlaze Then
-                    NewTag.ProcCodes = ProcessCodes.Glaze
+                    NewTag.ProcCode = ProcessCodes.Glaze
                 Else
-                    NewTag.ProcCodes = ProcessCodes.Double
+                    NewTag.ProcCode = ProcessCodes.Double
                 End If
             End If
             NewTag.ItemNumber = ItemRefId

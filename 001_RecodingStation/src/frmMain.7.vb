@@ -208,11 +208,11 @@ Partial Public Class frmMain
                 If mo_CabineTRACKComp.GetPaintedItemByComponentItemAndParentItemColor(mo_RepairFinishItem.PreFinishTagId.ItemNumber, mo_RepairFinishItem.PreFinishTagObs.Comment, mo_RepairFinishItem.FinishItemRecord) Then
 
 
-                    ' Builds the tag to write: the read tag's id with ProcCodes set to FinalRepair
+                    ' Builds the tag to write: the read tag's id with ProcCode set to FinalRepair
                     ' and ItemNumber replaced by the parent item base. DoStartReWriteTag writes
                     ' this value.
                     mo_RepairFinishItem.SetFinishTagId(e)
-                    mo_RepairFinishItem.FinishTagId.ProcCodes = ProcessCodes.FinalRepair
+                    mo_RepairFinishItem.FinishTagId.ProcCode = ProcessCodes.FinalRepair
                     mo_RepairFinishItem.FinishTagId.ItemNumber = mo_RepairFinishItem.FinishItemRecord.ParentItemBase
 
                     ' Zero means the built tag equals the tag just read.

@@ -6,8 +6,7 @@ Imports RenleTro.RFID.EPCglobal.TDS.SGTIN
 ''' </summary>
 Public Interface IAWCTag
     Property ItemNumber As String
-    Property ProcCodes As ProcessCodes
-    ReadOnly Property ProcCode As ProcessCodes
+    Property ProcCode As ProcessCodes
     ReadOnly Property ProcCodeCheck As ProcessCodes
     Property MfrCode As Byte
     Property PlantCode As Byte
@@ -49,7 +48,7 @@ Public MustInherit Class CALVENEXItemTag
                       ByVal MfrCode As Byte, ByVal PlantCode As Byte, ByVal StationId As Byte, ByVal ShiftDate As Date, ByVal Shift As Byte, ByVal SerialNumber As UShort)
         MyBase.New(Header, Bits)
         SetBits(8, 3, FilterValue, "Filter value")
-        Me.ProcCodes = ProcCode
+        Me.ProcCode = ProcCode
         Me.ItemNumber = ItemNumber
         Me.MfrCode = MfrCode
         Me.PlantCode = PlantCode
@@ -93,7 +92,7 @@ Public MustInherit Class CALVENEXItemTag
         End Set
     End Property
 
-    Public Property ProcCodes As ProcessCodes Implements IAWCTag.ProcCodes
+    Public Property ProcCode As ProcessCodes Implements IAWCTag.ProcCode
         Get
             Return CType(GetBits(11, 5), ProcessCodes)
         End Get
@@ -102,16 +101,10 @@ Public MustInherit Class CALVENEXItemTag
         End Set
     End Property
 
-    Public ReadOnly Property ProcCode As ProcessCodes Implements IAWCTag.ProcCode
-        Get
-            Return ProcCodes
-        End Get
-    End Property
-
     ''' <summary>The process code when ProcessCodes names it, NoMark for any other value.</summary>
     Public ReadOnly Property ProcCodeCheck As ProcessCodes Implements IAWCTag.ProcCodeCheck
         Get
-            Return If([Enum].IsDefined(GetType(ProcessCodes), ProcCodes), ProcCodes, ProcessCodes.NoMark)
+            Return If([Enum].IsDefined(GetType(ProcessCodes), ProcCode), ProcCode, ProcessCodes.NoMark)
         End Get
     End Property
 
@@ -192,7 +185,7 @@ Public MustInherit Class CALVENEXItemTag
     ''' <summary>The item number and the process code.</summary>
     Public ReadOnly Property ItemData As String Implements IAWCTag.ItemData
         Get
-            Return ItemNumber & " " & ProcCodes.ToString()
+            Return ItemNumber & " " & ProcCode.ToString()
         End Get
     End Property
 
@@ -201,6 +194,6 @@ Public MustInherit Class CALVENEXItemTag
     End Function
 
     Protected Overrides Function FieldValues() As Object()
-        Return New Object() {GetBits(8, 3), ProcCodes, ItemNumber, MfrCode, PlantCode, StationId, ShiftDate.ToString("yyyyMMdd"), Shift, SerialNumber}
+        Return New Object() {GetBits(8, 3), ProcCode, ItemNumber, MfrCode, PlantCode, StationId, ShiftDate.ToString("yyyyMMdd"), Shift, SerialNumber}
     End Function
 End Class
