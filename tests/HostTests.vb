@@ -104,7 +104,7 @@ Public Class HostTests
 
         Dim History As List(Of TagObservation) = Nothing
         Dim Db As New DBManager(SqlConnectString(SqlPort))
-        Assert.True(Db.GetTagHistoryByObservationType(Tag.UniqueId, TagObservation.ObservationType.FinishGenerated, History))
+        Assert.True(Db.GetTagHistoryByObservationType(Tag.UniqueId, TagObservation.ObservationType.PreFinishIn, History))
         Assert.Equal("CH", Assert.Single(History).Comment)
         Assert.True(Db.GetTagHistory(Tag.UniqueId, History))
         Assert.Equal(New TagObservation.ObservationType() {TagObservation.ObservationType.PreFinishIn, TagObservation.ObservationType.Repair}, History.Select(Function(o) o.ObsType).ToArray())

@@ -128,7 +128,7 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub TagObservationComesBackFromXmlAsAHostMessage()
-        Dim Sent As TagObservation = Obs("RC1", TagObservation.ObservationType.Initialized)
+        Dim Sent As TagObservation = Obs("RC1", TagObservation.ObservationType.Initialize)
         Sent.EPCData = "not a tag"
         Sent.SubCodes = New List(Of TagObservation.CALVENEXCodeFlag) From {New TagObservation.CALVENEXCodeFlag("A", "B", True)}
         Dim Back As TagObservation = TryCast(HostMessage.XmlDeserialize(Sent.XmlSerialize()), TagObservation)

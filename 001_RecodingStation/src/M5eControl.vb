@@ -1806,7 +1806,7 @@ Next1:
         Dim RecodeComp As New FinishActivity
 
         RecodeComp.TagObs.Timestamp = Now
-        RecodeComp.TagObs.ObsType = TagObservation.ObservationType.TagRead
+        RecodeComp.TagObs.ObsType = TagObservation.ObservationType.Visibility
         RecodeComp.TagObs.ReaderId = 1
         RecodeComp.TagObs.Antenna = 1
         RecodeComp.TagObs.TagId = CALVENEXTag
@@ -1820,7 +1820,7 @@ Next1:
 
         RecodeComp.IsWrite = True
         RecodeComp.TagObs.Timestamp = Now
-        RecodeComp.TagObs.ObsType = TagObservation.ObservationType.TagWrite
+        RecodeComp.TagObs.ObsType = TagObservation.ObservationType.Repair
         RecodeComp.TagObs.ReaderId = 1
         RecodeComp.TagObs.Antenna = 1
         RecodeComp.TagObs.TagId = TagRec.NewTag

@@ -121,7 +121,7 @@ Partial Public Class frmMain
                 MoveToTopOfList(lsvRecodeRecords, lvi)
 
                 ' Update tag observation
-                SendTagObservation(CType(Record.OriginalTag, IAWCTag).ItemNumber, CType(Record.NewTag, IAWCTag), TagObservation.ObservationType.Revised)
+                SendTagObservation(CType(Record.OriginalTag, IAWCTag).ItemNumber, CType(Record.NewTag, IAWCTag), TagObservation.ObservationType.Modified)
 
                 ' update the count status
                 zJKWWsKxus += 1
@@ -153,7 +153,7 @@ Partial Public Class frmMain
         Dim lvi As ListViewItem
         ' The tag must also be an EPCEncoding, or the CType throws.
         Dim epc As EPCEncoding = CType(Tag, EPCEncoding)
-        ' The Scanned observation is sent only the first time a tag's hex appears in the list, so
+        ' The Visibility observation is sent only the first time a tag's hex appears in the list, so
         ' repeated reads do not resend it.
         If lsvRecodeRecords.Items.ContainsKey(epc.GetHexStringFull) Then
             lvi = lsvRecodeRecords.Items.Item(epc.GetHexStringFull)
@@ -165,20 +165,20 @@ Partial Public Class frmMain
             lsvRecodeRecords.Items.Insert(0, lvi)
 
             ' update tag observation
-            SendTagObservation(Tag, TagObservation.ObservationType.Scanned)
+            SendTagObservation(Tag, TagObservation.ObservationType.Visibility)
         End If
     End Sub
 
     ''' <summary>
-    ''' Sends a Scanned observation for the original tag, then a Revised one for the new tag.
+    ''' Sends a Visibility observation for the original tag, then a Modified one for the new tag.
     ''' </summary>
     Private Sub UpdateTagObservations(ByVal OriginalTag As IAWCTag, ByVal NewTag As IAWCTag, ByVal IsSuccess As Boolean, ByVal ErrorMessage As String)
         If IsSuccess Then
 
             ' update the original tag observation
-            SendTagObservation(OriginalTag, TagObservation.ObservationType.Scanned)
+            SendTagObservation(OriginalTag, TagObservation.ObservationType.Visibility)
             ' update the new tag observation
-            SendTagObservation(NewTag, TagObservation.ObservationType.Revised)
+            SendTagObservation(NewTag, TagObservation.ObservationType.Modified)
 
             ' update the count status
             zJKWWsKxus += 1
@@ -403,7 +403,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub WriteTagHandler(ByVal Record As WriteTagRecord)
         If Record.IsSuccess Then
-            SendTagObservation(CType(Record.NewTag, IAWCTag), TagObservation.ObservationType.Initialized)
+            SendTagObservation(CType(Record.NewTag, IAWCTag), TagObservation.ObservationType.Initialize)
 
             ' update the count status
             zJKWWsKxus += 1

@@ -91,7 +91,7 @@ Partial Public Class frmMain
                 lvm.SubItems(2).Text = "SUCCESS"
                 MoveToTopOfList(Me.lsvRWRecords, lvm)
                 ' The original tag must implement IAWCTag here, because CType throws otherwise.
-                SendTagObservation(CType(record.OriginalTag, IAWCTag).ItemNumber, record.NewTag, TagObservation.ObservationType.ReadWrite)
+                SendTagObservation(CType(record.OriginalTag, IAWCTag).ItemNumber, record.NewTag, TagObservation.ObservationType.Modified)
                 Me.m_TotalKillsCompleted += 1
                 UpdateCountStatus(Me.lblRWCountStatus)
             Else
@@ -112,7 +112,7 @@ Partial Public Class frmMain
         'update the observation and list view to indicate that the tag has been read successfully
         Dim encoding As EPCEncoding = CType(tag, EPCEncoding)
         Dim lvm As ListViewItem
-        ' The Release observation is added only the first time a tag's hex appears in the list.
+        ' The Visibility observation is added only the first time a tag's hex appears in the list.
         ' Yellow marks a tag that has been read but not yet written.
         If Me.lsvRWRecords.Items.ContainsKey(encoding.GetHexStringFull) Then
             lvm = Me.lsvRWRecords.Items(encoding.GetHexStringFull)
@@ -122,7 +122,7 @@ Partial Public Class frmMain
             lvm.BackColor = Color.LightGoldenrodYellow
             Me.lsvRWRecords.Items.Insert(0, lvm)
 
-            AddObservation(tag, ObservationType.Release)
+            AddObservation(tag, ObservationType.Visibility)
         End If
     End Sub
 

@@ -197,7 +197,7 @@ Partial Public Class frmMain
 
         Dim lo_TagHistList As List(Of TagObservation) = Nothing
 
-        If mo_DBManager.GetTagHistoryByObservationType(e.UniqueId, TagObservation.ObservationType.FinishGenerated, lo_TagHistList) Then
+        If mo_DBManager.GetTagHistoryByObservationType(e.UniqueId, TagObservation.ObservationType.PreFinishIn, lo_TagHistList) Then
 
             If lo_TagHistList.Count = 1 Then    'Only if there is only one is it valid.
 
@@ -320,9 +320,9 @@ Partial Public Class frmMain
 
             Else
 
-                ' The new tag is recorded as a FinishRepair observation before the screen shows
+                ' The new tag is recorded as a Repair observation before the screen shows
                 ' it.
-                SendTagObservation(lo_newFinishTag, TagObservation.ObservationType.FinishRepair)
+                SendTagObservation(lo_newFinishTag, TagObservation.ObservationType.Repair)
 
                 lblRFTTagId.BackColor = Color.PaleGreen
                 lblRFTTagId.Text = lo_newFinishTag.ToString()
@@ -610,11 +610,11 @@ Partial Public Class frmMain
 
         End If
 
-        ' Only FinishRepair observations advance the paint count. Other observation types are
+        ' Only Repair observations advance the paint count. Other observation types are
         ' listed but never bring the run closer to its limit.
         Select Case e.TagObs.ObsType
 
-            Case TagObservation.ObservationType.FinishRepair
+            Case TagObservation.ObservationType.Repair
                 mi_FIPaintCount += 1
                 Beep1_Tick(True)
                 UpdateCountStatusLbl(lblPaintCountStatus)
@@ -622,7 +622,7 @@ Partial Public Class frmMain
         End Select
 
         ' The start step only accepts a limit of 1 or more, so this ends the run once that many
-        ' FinishRepair observations have been counted. A quantity of 3 stops on the third.
+        ' Repair observations have been counted. A quantity of 3 stops on the third.
         If mi_FIPaintLimit > 0 And mi_FIPaintCount >= mi_FIPaintLimit Then
 
             DoStopFinishRecode()

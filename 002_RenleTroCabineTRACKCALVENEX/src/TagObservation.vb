@@ -32,17 +32,6 @@ Public Class TagObservation
         CycleCount = 10
         SAP = 11
         <Obsolete()> Write = &H7FFFFFFF
-        ' Names the station's code uses for the members above; declared after them so that
-        ' both serializers keep writing the names above.
-        Initialized = Initialize
-        Scanned = Visibility
-        TagRead = Visibility
-        Release = Visibility
-        Revised = Modified
-        ReadWrite = Modified
-        FinishGenerated = PreFinishIn
-        FinishRepair = Repair
-        TagWrite = Repair
     End Enum
 
     ''' <summary>
