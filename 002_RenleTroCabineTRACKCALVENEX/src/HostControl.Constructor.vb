@@ -12,7 +12,7 @@ Partial Public Class HostControl
     ''' the link at the host and builds the lookup on its first pass, as after a Restart.
     ''' </summary>
     Public Sub New(ByVal HostUri As Uri, ByVal HostDBConnectionString As String)
-        mHostUnavailableRetrySeconds = UNAVAILABLE_HOST_RETRY_INTERVAL_SECONDS
+        mHostUnavailableRetryMilliseconds = UNAVAILABLE_HOST_RETRY_INTERVAL_MILLISECONDS
         mLocalTagStore = New BlockingQueue(Of TagObservation)(1000)
         mHostComm = New HostComm(HostUri)
         mConnectionStatusChange = New ManualResetEvent(False)

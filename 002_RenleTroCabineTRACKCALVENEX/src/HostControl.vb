@@ -20,11 +20,11 @@ Partial Public Class HostControl
     ''' The refresh falls back to the daily slot once consecutive failures exceed this.
     ''' </summary>
     Private Const MAX_CONSECUTIVE_FAILED_ATTEMPTS_WARNING As Integer = 4
-    Private Const UNAVAILABLE_HOST_RETRY_INTERVAL_SECONDS As Integer = 1000
+    Private Const UNAVAILABLE_HOST_RETRY_INTERVAL_MILLISECONDS As Integer = 1000
 
 
     '//FIELDS
-    Private mHostUnavailableRetrySeconds As Integer
+    Private mHostUnavailableRetryMilliseconds As Integer
     Private mDBCipherPassword As String
     Private mHostURI As Uri
     Private mHostDBConnectionString As String
@@ -404,7 +404,7 @@ Partial Public Class HostControl
                 'Try to logon only if it is still offline.
                 If (Not blnHostConnected) Then
                     'If already Disconnected AND the time exceeded allowability, reset the clock
-                    If (sw.ElapsedMilliseconds > mHostUnavailableRetrySeconds) Then
+                    If (sw.ElapsedMilliseconds > mHostUnavailableRetryMilliseconds) Then
                         sw.Reset()
                         blnLogOn = True
                     End If
@@ -544,7 +544,7 @@ Partial Public Class HostControl
                     Else
                         ' Sleep only for what remains of the retry interval, with a 10 ms
                         ' floor once it has passed.
-                        intTimeoutms = CInt(mHostUnavailableRetrySeconds - sw.ElapsedMilliseconds)
+                        intTimeoutms = CInt(mHostUnavailableRetryMilliseconds - sw.ElapsedMilliseconds)
                         If intTimeoutms <= 0 Then
                             intTimeoutms = 10 'ms
                         End If
