@@ -127,7 +127,7 @@ Partial Public Class frmMain
 
         Dim lo_TagHistList As List(Of TagObservation) = Nothing
 
-        If m_dbManager.GetTagHistoryByObservationType(e.UniqueId, TagObservation.ObservationType.FinishGenerated, lo_TagHistList) Then
+        If m_dbManager.GetTagHistoryByObservationType(e.UniqueId, TagObservation.ObservationType.PreFinishIn, lo_TagHistList) Then
 
             If lo_TagHistList.Count = 1 Then    'Only if there is only one is it valid.
 
@@ -138,11 +138,11 @@ Partial Public Class frmMain
                 If m_coreClient.GetPaintedItemByComponentItemAndParentItemColor(mo_RepairFinishItem.PreFinishTagId.ItemNumber, mo_RepairFinishItem.PreFinishTagObs.Comment, mo_RepairFinishItem.FinishItemRecord) Then
 
 
-                    ' Builds the tag to write: the read tag's id with ProcCodes set to FinalRepair
+                    ' Builds the tag to write: the read tag's id with ProcCode set to FinalRepair
                     ' and ItemNumber replaced by the parent item base. DoStartReWriteTag writes
                     ' this value.
                     mo_RepairFinishItem.SetFinishTagId(e)
-                    mo_RepairFinishItem.FinishTagId.ProcCodes = ProcessCodes.FinalRepair
+                    mo_RepairFinishItem.FinishTagId.ProcCode = ProcessCodes.FinalRepair
                     mo_RepairFinishItem.FinishTagId.ItemNumber = mo_RepairFinishItem.FinishItemRecord.ParentItemBase
 
                     ' Zero means the built tag equals the tag just read.
@@ -250,9 +250,9 @@ Partial Public Class frmMain
 
             Else
 
-                ' The new tag is recorded as a FinishRepair observation before the screen shows
+                ' The new tag is recorded as a Repair observation before the screen shows
                 ' it.
-                SendTagObservation(lo_newFinishTag, TagObservation.ObservationType.FinishRepair)
+                SendTagObservation(lo_newFinishTag, TagObservation.ObservationType.Repair)
 
                 lblRFTTagId.BackColor = Color.PaleGreen
                 lblRFTTagId.Text = lo_newFinishTag.ToString()
@@ -540,11 +540,11 @@ Partial Public Class frmMain
 
         End If
 
-        ' Only FinishRepair observations advance the paint count. Other observation types are
+        ' Only Repair observations advance the paint count. Other observation types are
         ' listed but never bring the run closer to its limit.
         Select Case e.TagObs.ObsType
 
-            Case TagObservation.ObservationType.FinishRepair
+            Case TagObservation.ObservationType.Repair
                 m_completedCount += 1
                 BeepAndCountPaintTag(True)
                 UpdateCountStatusLbl(lblPaintCountStatus)
@@ -552,7 +552,7 @@ Partial Public Class frmMain
         End Select
 
         ' The start step only accepts a limit of 1 or more, so this ends the run once that many
-        ' FinishRepair observations have been counted. A quantity of 3 stops on the third.
+        ' Repair observations have been counted. A quantity of 3 stops on the third.
         If m_requestedCount > 0 And m_completedCount >= m_requestedCount Then
 
             DoStopFinishRecode()

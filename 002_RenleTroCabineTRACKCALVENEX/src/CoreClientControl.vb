@@ -4,7 +4,6 @@ Imports System.Threading
 Imports RenleTro.Logger
 Imports RenleTro.Utility
 Imports RenleTro.Threading
-Imports CoreClient = RenleTro.CabineTRACK.CALVENEX.CabineTRACKDataClient
 
 
 #Region "CoreClientControl class"
@@ -55,7 +54,7 @@ Public Class CoreClientControl : Inherits ThreadManager
     ' DataMembers
     ' ===========
     '
-    Private m_CoreClient As CoreClient
+    Private m_CoreClient As CabineTRACKDataClient
     Private m_Session_Id As String
     Private m_StationLogOnReply As StationLogOnReply
     Private m_StationId As String
@@ -85,7 +84,7 @@ Public Class CoreClientControl : Inherits ThreadManager
     ' Internal events used to control this Thread
     '
     Private m_SessionUpdateDue As DateTime
-    Private m_LastSessionEventCode As DateTime
+    Private m_LastSessionEventTime As DateTime
     Private m_RestartEvent As ManualResetEvent
     Private m_UpdateStationInfoEvent As ManualResetEvent
     '
@@ -602,12 +601,12 @@ Public Class CoreClientControl : Inherits ThreadManager
     ''' </summary>
     Public Function GetTagRepairCount(ByVal TagUniqueId As System.UInt64) As Integer
         Dim RetVal As Integer = -1
-        Dim CoreClient As CoreClient
+        Dim CoreClient As CabineTRACKDataClient
 
         If (Me.m_DefaultEndpointAddress Is Nothing) Then
-            CoreClient = New CoreClient(Me.m_EndPointConfigName)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName)
         Else
-            CoreClient = New CoreClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
         End If
 
         Try
@@ -638,12 +637,12 @@ Public Class CoreClientControl : Inherits ThreadManager
     Public Function GetGlazePalletByPalletID(ByVal PalletID As String, ByRef reply As GlazePalletListResponse) As Boolean
         reply = Nothing
 
-        Dim CoreClient As CoreClient
+        Dim CoreClient As CabineTRACKDataClient
 
         If (Me.m_DefaultEndpointAddress Is Nothing) Then
-            CoreClient = New CoreClient(Me.m_EndPointConfigName)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName)
         Else
-            CoreClient = New CoreClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
+            CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
         End If
 
         Try
@@ -691,7 +690,7 @@ Public Class CoreClientControl : Inherits ThreadManager
         '
         '       When will next session Id update occur?
         Me.m_SessionUpdateDue = DateTime.Now
-        Me.m_LastSessionEventCode = DateTime.Now.Subtract(New TimeSpan(0, 0, 10))
+        Me.m_LastSessionEventTime = DateTime.Now.Subtract(New TimeSpan(0, 0, 10))
         ' The store is opened before any reading is appended to it or sent from it.
         Me.m_TagObservations.Open()
 
@@ -749,9 +748,9 @@ Public Class CoreClientControl : Inherits ThreadManager
                         RaiseEvent ConnectionStatusChanged(Me, False, Nothing)
 
                         If (Me.m_DefaultEndpointAddress Is Nothing) Then
-                            Me.m_CoreClient = New CoreClient(Me.m_EndPointConfigName)
+                            Me.m_CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName)
                         Else
-                            Me.m_CoreClient = New CoreClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
+                            Me.m_CoreClient = New CabineTRACKDataClient(Me.m_EndPointConfigName, Me.m_DefaultEndpointAddress)
                         End If
 
                         '
@@ -1116,10 +1115,10 @@ Public Class CoreClientControl : Inherits ThreadManager
     ''' </summary>
     Private Function GetNextRandomCopyTime() As DateTime
         Dim _timeOffset As Integer = New Random().Next(60)
-        Dim YetAnotherTime As New TimeSpan(6, _timeOffset, 30)
-        ApplyTimeRanage(YetAnotherTime)
+        Dim CopyTimeOfDay As New TimeSpan(6, _timeOffset, 30)
+        ApplyTimeRanage(CopyTimeOfDay)
 
-        Dim dtAfterTimeNow As DateTime = DateTime.Now.Date.Add(YetAnotherTime)
+        Dim dtAfterTimeNow As DateTime = DateTime.Now.Date.Add(CopyTimeOfDay)
         ' A time less than one hour ahead, or already past today, rolls to the next day.
         If (dtAfterTimeNow.Subtract(DateTime.Now).TotalHours < 1) Then
             dtAfterTimeNow = dtAfterTimeNow.AddDays(1)
