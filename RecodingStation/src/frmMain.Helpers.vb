@@ -1,6 +1,5 @@
 Imports RenleTro.Logger
 Imports RenleTro.Windows.Forms
-Imports RenleTro.CabineTRACK.CALVENEX
 
 Partial Public Class frmMain
 
